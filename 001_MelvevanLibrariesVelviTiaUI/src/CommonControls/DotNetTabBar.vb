@@ -1,0 +1,190 @@
+#Region "Namespace Imports"
+
+Imports System.Drawing
+
+Imports System.Drawing.Drawing2D
+
+#End Region
+
+Namespace CommonControls
+
+#Region "DotNet TabBar"
+
+	''' <summary>
+	''' .Net Tabbar Control
+	''' </summary>
+	Public Class DotNetTabBar
+		Inherits TabControl
+
+#Region "Properties"
+		<ComponentModel.DefaultValue(GetType(Color), "White")>
+		Public Property TabPageBackColor As Color
+
+		<ComponentModel.DefaultValue(GetType(Color), "246, 248, 252")>
+		Public Property TabHeaderBackColor As Color = Color.FromArgb(246, 248, 252)
+
+		<ComponentModel.DefaultValue(GetType(Color), "246, 248, 252")>
+		Public Property TabBackColor As Color = Color.FromArgb(246, 248, 252)
+
+		<ComponentModel.DefaultValue(GetType(Color), "232, 232, 240")>
+		Public Property SelectedTabBackColor As Color = Color.FromArgb(232, 232, 240)
+
+		<ComponentModel.DefaultValue(GetType(Color), "White")>
+		Public Property ChevronBackColor As Color = Color.White
+
+		<ComponentModel.DefaultValue(GetType(Boolean), "False")>
+		Public Property DrawBorders As Boolean
+
+		<ComponentModel.DefaultValue(GetType(Boolean), "False")>
+		Public Property UnderlineSelectedTab As Boolean
+
+		<ComponentModel.DefaultValue(GetType(Boolean), "True")>
+		Public Property DrawChevron As Boolean = True
+
+		<ComponentModel.DefaultValue(GetType(Integer), "15")>
+		Public Property ChevronHeight As Integer = 16
+
+		<ComponentModel.DefaultValue(GetType(Integer), "5")>
+		Public Property ChevronWidth As Integer = 5
+#End Region
+
+		''' <summary>
+		''' Generates a new instance
+		''' </summary>
+		Public Sub New()
+			MyBase.New()
+
+			' UserPaint hands all drawing to OnPaint instead of the native tab control.
+			SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or
+			ControlStyles.DoubleBuffer Or ControlStyles.ResizeRedraw, True)
+
+			DoubleBuffered = True
+			SizeMode = TabSizeMode.Fixed
+			' With left-aligned tabs the control swaps the item size, so Height (136) is each
+			' tab's width across the strip and Width (50) is its height down it.
+			ItemSize = New Size(50, 136)
+		End Sub
+
+		''' <summary>
+		''' Executed when the handle for the <see cref="TabControl"/> is created
+		''' </summary>
+		Protected Overrides Sub CreateHandle()
+			MyBase.CreateHandle()
+
+			' Set after the base handle exists, so each created handle ends up with the tabs on
+			' the left.
+			Alignment = TabAlignment.Left
+		End Sub
+
+		''' <summary>
+		''' Executed when the control is drawn
+		''' </summary>
+		''' <param name="e">Provides data for the Paint event.</param>
+		Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+			' Everything is composed on an off-screen bitmap and copied to the screen in one call.
+			Dim bmpImage As New Bitmap(Width, Height),
+				grphHelper As Graphics = Graphics.FromImage(bmpImage),
+				penLines As New Pen(Color.FromArgb(170, 187, 204)),
+				brshBackColor As New SolidBrush(TabBackColor),
+				brshSelectedTab As New SolidBrush(SelectedTabBackColor)
+
+			grphHelper.Clear(Color.White)
+
+			grphHelper.SmoothingMode = SmoothingMode.HighQuality
+			grphHelper.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
+
+			grphHelper.FillRectangle(New SolidBrush(TabPageBackColor), New Rectangle(0, 0, Width, Height))
+
+			' The header strip is ItemSize.Height + 4 wide (140 px at the defaults); the chevron's
+			' base sits on its right edge.
+			grphHelper.FillRectangle(New SolidBrush(TabHeaderBackColor), New Rectangle(0, 0, ItemSize.Height + 4, Height))
+
+			If DrawBorders Then
+				grphHelper.DrawLine(penLines, New Point(Width - 1, 0), New Point(Width - 1, Height - 1))
+				grphHelper.DrawLine(penLines, New Point(ItemSize.Height + 1, 0), New Point(Width - 1, 0))
+				grphHelper.DrawLine(penLines, New Point(ItemSize.Height + 3, Height - 1), New Point(Width - 1, Height - 1))
+			End If
+
+			grphHelper.DrawLine(penLines, New Point(ItemSize.Height + 3, 0), New Point(ItemSize.Height + 3, 999))
+
+			For iTabIndex As Integer = 0 To TabCount - 1
+				' Example: a tab rect of (2, 2, 136, 50) gives a working area of (0, 0, 139, 49).
+				Dim rtTab As Rectangle = GetTabRect(iTabIndex),
+					rtWorkingArea As New Rectangle(New Point(rtTab.Location.X - 2, rtTab.Location.Y - 2), New Size(rtTab.Width + 3, rtTab.Height - 1))
+
+				If iTabIndex = SelectedIndex Then
+					grphHelper.FillRectangle(brshSelectedTab, rtWorkingArea)
+					grphHelper.DrawRectangle(penLines, rtWorkingArea)
+
+					If DrawChevron Then
+						' At the defaults the tip is at x = 131 and the base at x = 140, spanning
+						' 8 px above and below the tab's centre.
+						Dim iCenterMarker As Integer = CInt(rtTab.Height / 2) + rtTab.Location.Y - 2,
+							iTopMarker As Integer = iCenterMarker - (ChevronHeight / 2),
+							iBottomMarker As Integer = iCenterMarker + (ChevronHeight / 2),
+							ptChevron As Point() = {
+								New Point(ItemSize.Height - ChevronWidth, iCenterMarker),
+								New Point(ItemSize.Height + 4, iTopMarker),
+								New Point(ItemSize.Height + 4, iBottomMarker)
+							}
+
+						grphHelper.FillPolygon(New SolidBrush(ChevronBackColor), ptChevron)
+						grphHelper.DrawPolygon(penLines, ptChevron)
+					End If
+
+					DrawTabContents(grphHelper, iTabIndex, rtWorkingArea, New Font(Font.FontFamily, Font.Size, FontStyle.Bold))
+
+					If UnderlineSelectedTab Then
+						grphHelper.DrawLine(New Pen(Color.Orange, 2.0F), New Point(rtWorkingArea.Location.X, rtWorkingArea.Bottom), New Point(rtWorkingArea.Right, rtWorkingArea.Bottom))
+					End If
+				Else
+					grphHelper.FillRectangle(brshBackColor, rtWorkingArea)
+					grphHelper.DrawLine(penLines, New Point(rtWorkingArea.Right, rtWorkingArea.Top), New Point(rtWorkingArea.Right, rtWorkingArea.Bottom))
+
+					DrawTabContents(grphHelper, iTabIndex, rtWorkingArea, Font)
+				End If
+			Next
+
+			penLines.Dispose()
+			brshBackColor.Dispose()
+			brshSelectedTab.Dispose()
+
+			e.Graphics.DrawImage(CType(bmpImage.Clone(), Image), 0, 0)
+
+			grphHelper.Dispose()
+			bmpImage.Dispose()
+		End Sub
+
+#Region "Helper Functions"
+		Private Sub DrawTabContents(ByVal G As Graphics, ByVal iTabIndex As Integer, ByVal rtTab As Rectangle, ByVal fntTabFont As Font)
+			Dim rtNew As Rectangle = rtTab
+
+			If ImageList IsNot Nothing Then
+				' An ImageIndex outside the list throws here; that tab then shows no icon and its
+				' text keeps the left position.
+				Try
+					If ImageList.Images(TabPages(iTabIndex).ImageIndex) IsNot Nothing Then
+						' The icon starts 8 px in, so the text starts 2 px after it; with 16 px
+						' icons that is 26 px in.
+						rtNew = New Rectangle(rtTab.X + ImageList.ImageSize.Width + 10, rtTab.Y, rtTab.Width, rtTab.Height)
+
+						G.DrawImage(ImageList.Images(TabPages(iTabIndex).ImageIndex), New Point(rtTab.Location.X + 8, CInt(rtTab.Location.Y + (rtTab.Height / 2) - (ImageList.ImageSize.Height / 2))))
+					End If
+				Catch ex As Exception
+				End Try
+			End If
+
+			DrawTabText(G, iTabIndex, rtNew, fntTabFont)
+		End Sub
+
+		Private Sub DrawTabText(ByVal G As Graphics, ByVal iTabIndex As Integer, ByVal rt As Rectangle, ByVal fntTabFont As Font)
+			' Captions are always centred vertically, left-aligned and dim grey.
+			G.DrawString(TabPages(iTabIndex).Text, fntTabFont, Brushes.DimGray, rt, New StringFormat() With {.LineAlignment = StringAlignment.Center, .Alignment = StringAlignment.Near})
+		End Sub
+#End Region
+
+	End Class
+
+#End Region
+
+End Namespace

@@ -1,0 +1,11 @@
+using System;
+
+namespace Melvevan.Libraries.VelviTia.EmailHelpers
+{
+    public class EmailResultEventArgs : EventArgs
+    {
+        public bool Status { get; set; }
+
+        public string Message { get; set; }
+    }
+}

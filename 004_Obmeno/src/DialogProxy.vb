@@ -1,0 +1,101 @@
+Imports WindowsFormsAero
+Imports WindowsFormsAero.TaskDialog
+
+Namespace Obmeno
+Public Class DialogProxy
+
+    Public Shared Function ShowDialog(sTitle As String, sCaption As String, sBody As String, eButton As TaskDialogButton, eIcon As TaskDialogIcon) As Result
+
+        Dim eResult As Result = Nothing
+
+        ' Task dialogs need Windows Vista or later; older systems use the classic message box
+        ' below.
+        If WindowsFormsAero.OsSupport.IsVistaOrBetter Then
+            eResult = WindowsFormsAero.TaskDialog.TaskDialog.Show(sTitle, sCaption, sBody, eButton, eIcon)
+        Else
+            ' Starts at OK, so a button set with no matching message box set (e.g. Yes alone)
+            ' shows OK.
+            Dim eKryptonMessageBoxButtons As MessageBoxButtons = MessageBoxButtons.OK
+            ' An icon not listed below keeps the default 0, which is MessageBoxIcon.None.
+            Dim eKryptonMessageBoxIcon As MessageBoxIcon
+            Dim eDialogResult As DialogResult = DialogResult.None
+            ' Message boxes offer only fixed sets, so Cancel is checked first, then OK, Retry, Yes
+            ' in that order.
+            If eButton.HasFlag(TaskDialogButton.Cancel) Then
+                If eButton.HasFlag(TaskDialogButton.OK) Then
+                    eKryptonMessageBoxButtons = MessageBoxButtons.OKCancel
+                ElseIf eButton.HasFlag(TaskDialogButton.Retry) Then
+                    eKryptonMessageBoxButtons = MessageBoxButtons.RetryCancel
+                ElseIf eButton.HasFlag(TaskDialogButton.Yes) Then
+                    If eButton.HasFlag(TaskDialogButton.No) Then
+                        eKryptonMessageBoxButtons = MessageBoxButtons.YesNoCancel
+                    End If
+                Else
+                    ' A message box cannot show Cancel alone, so OK is added.
+                    eKryptonMessageBoxButtons = MessageBoxButtons.OKCancel
+                End If
+            Else
+                If eButton.HasFlag(TaskDialogButton.OK) Then
+                    eKryptonMessageBoxButtons = MessageBoxButtons.OK
+                ElseIf eButton.HasFlag(TaskDialogButton.Yes) Then
+                    If eButton.HasFlag(TaskDialogButton.No) Then
+                        eKryptonMessageBoxButtons = MessageBoxButtons.YesNo
+                    End If
+                End If
+            End If
+
+            Select Case eIcon
+                Case TaskDialogIcon.None
+                    eKryptonMessageBoxIcon = MessageBoxIcon.None
+                Case TaskDialogIcon.Error, TaskDialogIcon.SecurityError
+                    eKryptonMessageBoxIcon = MessageBoxIcon.Error
+                Case TaskDialogIcon.Information
+                    eKryptonMessageBoxIcon = MessageBoxIcon.Information
+                ' Message boxes have no shield icon; Question stands in.
+                Case TaskDialogIcon.Shield, TaskDialogIcon.SecurityShieldBlue, TaskDialogIcon.SecurityShieldGray
+                    eKryptonMessageBoxIcon = MessageBoxIcon.Question
+                Case TaskDialogIcon.Warning, TaskDialogIcon.SecurityWarning
+                    eKryptonMessageBoxIcon = MessageBoxIcon.Warning
+            End Select
+
+            ' A message box has no separate main instruction, so the title leads the body after a
+            ' blank line, e.g. "Backup failed", blank line, "Disk full".
+            eDialogResult = MessageBox.Show(sTitle + vbCrLf + vbCrLf + sBody, sCaption, eKryptonMessageBoxButtons, eKryptonMessageBoxIcon)
+
+            ' Callers get a TaskDialog Result from both paths.
+            Select Case eDialogResult
+                Case DialogResult.Abort
+                    eResult = Result.Abort
+                Case DialogResult.Cancel
+                    eResult = Result.Cancel
+                Case DialogResult.Ignore
+                    eResult = Result.Ignore
+                Case DialogResult.No
+                    eResult = Result.None
+                Case DialogResult.None
+                    eResult = Result.None
+                Case DialogResult.OK
+                    eResult = Result.OK
+                Case DialogResult.Retry
+                    eResult = Result.Retry
+                Case DialogResult.Yes
+                    eResult = Result.Yes
+            End Select
+
+        End If
+
+        Return eResult
+
+    End Function
+
+    Public Shared Function ShowDialogOK(sTitle As String, sCaption As String, sBody As String, eIcon As TaskDialogIcon) As Result
+        Return ShowDialog(sTitle, sCaption, sBody, TaskDialogButton.OK, eIcon)
+    End Function
+
+    Public Shared Function ShowDialogYesNo(sTitle As String, sCaption As String, sBody As String, eIcon As TaskDialogIcon) As Result
+        Return ShowDialog(sTitle, sCaption, sBody, TaskDialogButton.Yes Or TaskDialogButton.No, eIcon)
+    End Function
+
+
+End Class
+End Namespace

@@ -1,0 +1,53 @@
+using System;
+using System.Collections.Concurrent;
+using System.Collections.Generic;
+using NLog;
+
+namespace Obmeno.Core.Events
+{
+    /// <summary>
+    /// Routes messages by their exact static type T; a subscriber to a base type does not receive
+    /// derived messages.
+    /// </summary>
+    public class EventBus : IEventBus
+    {
+        /// <summary>
+        /// Shared single bus for the process.
+        /// </summary>
+        public static IEventBus Instance { get; } = new EventBus();
+
+        private readonly ConcurrentDictionary<Type, List<object>> subscriptions = new ConcurrentDictionary<Type, List<object>>();
+
+        public void Dispose()
+        {
+            subscriptions.Clear();
+        }
+
+        public void Publish<T>(T message) where T : IBusEvent
+        {
+            if (subscriptions.TryGetValue(typeof(T), out List<object> subscribers))
+            {
+                // Invoked without taking the lock, while Subscribe and Unsubscribe lock the same
+                // list.
+                subscribers.ForEach(action => ((Action<T>)action).Invoke(message));
+            }
+        }
+
+        public void Subscribe<T>(Action<T> action) where T : IBusEvent
+        {
+            // GetOrAdd creates the subscriber list the first time a type is subscribed.
+            var subscribers = subscriptions.GetOrAdd(typeof(T), t => new List<object>());
+            lock (subscribers) { subscribers.Add(action); }
+        }
+
+        public void Unsubscribe<T>(Action<T> action) where T : IBusEvent
+        {
+            if (subscriptions.TryGetValue(typeof(T), out List<object> subscribers))
+            {
+                // Removes by delegate equality, so the same delegate that was subscribed must be
+                // passed.
+                lock (subscribers) { subscribers.Remove(action); }
+            }
+        }
+    }
+}

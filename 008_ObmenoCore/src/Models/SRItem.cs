@@ -1,0 +1,28 @@
+using Melvevan.Libraries.VelviTia.Extensions;
+using XenAPI;
+
+namespace Obmeno.Core.Models
+{
+    public class SRItem
+    {
+        public string Type { get; set; }
+        public string UUID { get; set; }
+
+        public string Name { get; internal set; }
+
+        public string Host { get; internal set; }
+
+        public long PhysicalSize { get; internal set; }
+
+        public long PhysicalUtilisation { get; internal set; }
+
+        /// <summary>
+        /// Free space is physical size minus utilisation, e.g. 500 GB size with 320 GB used shows
+        /// "180.00 GB available" style text.
+        /// </summary>
+        public string DisplayName
+        {
+            get => $"{this.Name} on {this.Host}, {(this.PhysicalSize - this.PhysicalUtilisation).AsByteString("0.00")} available";
+        }
+    }
+}
