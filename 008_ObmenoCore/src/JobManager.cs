@@ -1,9 +1,7 @@
 using Melvevan.Libraries.VelviTia;
 using Melvevan.Libraries.VelviTia.ApplicationFeedback;
-using Melvevan.Libraries.VelviTia.Crypto;
 using Melvevan.Libraries.VelviTia.Files;
 using LiteDB;
-using Microsoft.Extensions.Logging;
 using Microsoft.Win32;
 using Newtonsoft.Json;
 using System;

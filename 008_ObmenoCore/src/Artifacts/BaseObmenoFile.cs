@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Obmeno.Core.Models.Jobs;
 using System.Globalization;
 using System.IO;
 using Ionic.Zip;

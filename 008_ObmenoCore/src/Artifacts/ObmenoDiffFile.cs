@@ -1,5 +1,4 @@
 using System;
-using Obmeno.Core.Models.Jobs;
 using Ionic.Zip;
 using System.IO;
 

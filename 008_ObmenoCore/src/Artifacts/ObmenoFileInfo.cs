@@ -8,14 +8,9 @@ using Obmeno.Core.Jobs;
 using System.Data.SqlTypes;
 using System.Globalization;
 using Obmeno.Core.Properties;
-using Obmeno.Core.IO;
-using Obmeno.Core.Versions;
 using Ionic.Zip;
 using Melvevan.Libraries.VelviTia.Files;
 using Obmeno.Core.Settings;
-using Obmeno.Core.Jobs.Definitions;
-using Obmeno.Core.Services;
-using Obmeno.Core.Providers;
 
 namespace Obmeno.Core.Artifacts
 {

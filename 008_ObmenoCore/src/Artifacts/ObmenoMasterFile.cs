@@ -26,8 +26,8 @@ namespace Obmeno.Core.Artifacts
 
             // Expects "vm<splitter>date.NN" after the extension is removed. A name missing either
             // part throws an index error.
-            string[] parts = Path.GetFileNameWithoutExtension(sFullFileName).Split(BaseObmenoFile.FILENAME_SPLITTER.ToCharArray());
-            _sPath = Path.GetDirectoryName(sFullFileName);
+            string[] parts = System.IO.Path.GetFileNameWithoutExtension(sFullFileName).Split(BaseObmenoFile.FILENAME_SPLITTER.ToCharArray());
+            _sPath = System.IO.Path.GetDirectoryName(sFullFileName);
             _sVMName = parts[0];
             string[] dateparts = parts[1].Split(".".ToCharArray());
             _dtBackupDate = BaseObmenoFile.StringToDate(dateparts[0], LEGACY_DATE_FORMAT);

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Obmeno.Core.Models.Jobs;
 using System.Linq;
 using Ionic.Zip;
 using System.IO;

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
-using NLog;
+using Melvevan.Libraries.VelviTia.GenericEventBus;
 
 namespace Obmeno.Core.Events
 {

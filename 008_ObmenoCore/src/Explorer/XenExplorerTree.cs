@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Obmeno.Core.Binders;
 using XenAPI;
 
 namespace Obmeno.Core.Explorer

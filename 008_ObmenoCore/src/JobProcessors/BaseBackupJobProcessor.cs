@@ -1,5 +1,4 @@
 using Melvevan.Libraries.VelviTia.Files;
-using Microsoft.Extensions.Logging;
 using Obmeno.Core.VMProcessors.Base;
 
 namespace Obmeno.Core.JobProcessors

@@ -4,7 +4,6 @@ using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
 using Melvevan.Libraries.VelviTia.Extensions;
-using Microsoft.Extensions.Logging;
 using Renci.SshNet.Common;
 using Obmeno.Core.Jobs;
 using Obmeno.Core.Models;

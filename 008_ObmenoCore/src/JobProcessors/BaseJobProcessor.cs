@@ -16,7 +16,7 @@ using Melvevan.Libraries.VelviTia.Files;
 using Renci.SshNet;
 using Obmeno.Core.Exceptions;
 using Obmeno.Core.Jobs;
-using Obmeno.Core.Jobs.LastRun;
+using static Obmeno.Core.Jobs.LastRun;
 using Obmeno.Core.Settings;
 using Obmeno.Core.VMProcessors;
 using Obmeno.Core.Events;

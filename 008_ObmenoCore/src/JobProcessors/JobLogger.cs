@@ -2,7 +2,7 @@ using Melvevan.Libraries.VelviTia.ApplicationFeedback;
 using Melvevan.Libraries.VelviTia.Files;
 using System;
 using System.IO;
-using Obmeno.Core.Jobs.LastRun;
+using static Obmeno.Core.Jobs.LastRun;
 using Melvevan.Libraries.VelviTia.Extensions;
 
 namespace Obmeno.Core.JobProcessors

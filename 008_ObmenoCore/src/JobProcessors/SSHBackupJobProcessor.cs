@@ -2,7 +2,6 @@ using System;
 using System.Net.Sockets;
 
 using Obmeno.Core.Exceptions;
-using Obmeno.Core.FileSystemProcessors.Remote;
 using Obmeno.Core.Jobs;
 using Obmeno.Core.MultiFSBrowser;
 using Obmeno.Core.VMProcessors.Backup;
@@ -10,7 +9,6 @@ using Obmeno.Core.VMProcessors.Base;
 
 using XenAPI;
 
-using static Obmeno.Core.Exceptions.RecurrableProcessingException;
 
 namespace Obmeno.Core.JobProcessors;
 

@@ -60,14 +60,14 @@ namespace Obmeno.Core.MultiFSBrowser
                 {
                     sftp.Connect();
 
-                    var items = await Task.Factory.FromAsync<IEnumerable<SftpFile>>(
+                    var items = await Task.Factory.FromAsync<IEnumerable<ISftpFile>>(
                         (callback, stateObject) => sftp.BeginListDirectory(mountPoint.TempMountPoint, callback, stateObject, null),
                         sftp.EndListDirectory,
                         null);
 
                     // Symlinks and special files are left out, as are the "." and ".." entries
                     // SFTP returns.
-                    foreach (SftpFile sFile in items.Where(d=> d.IsDirectory || d.IsRegularFile).Where(d=> d.Name != "." && d.Name != ".."))
+                    foreach (ISftpFile sFile in items.Where(d=> d.IsDirectory || d.IsRegularFile).Where(d=> d.Name != "." && d.Name != ".."))
                     {
                         FileSystemEntry fsi = new FileSystemEntry();
 

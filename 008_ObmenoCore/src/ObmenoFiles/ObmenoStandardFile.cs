@@ -78,9 +78,9 @@ namespace Obmeno.Core.ObmenoFiles
         public ObmenoStandardFile(string sFullFileName)
         {
             /* Tease fields out of given updateFile info */
-            string[] arrParts = Path.GetFileNameWithoutExtension(sFullFileName).Split(FILENAME_SPLITTER.ToCharArray());
-            _sExt = Path.GetExtension(sFullFileName);
-            _sPath = Path.GetDirectoryName(sFullFileName);
+            string[] arrParts = System.IO.Path.GetFileNameWithoutExtension(sFullFileName).Split(FILENAME_SPLITTER.ToCharArray());
+            _sExt = System.IO.Path.GetExtension(sFullFileName);
+            _sPath = System.IO.Path.GetDirectoryName(sFullFileName);
             // The VM name is the text before the first splitter and only the second piece is read
             // as the date; any further pieces are ignored.
             _sVMName = arrParts[0];
@@ -216,7 +216,7 @@ namespace Obmeno.Core.ObmenoFiles
             string sRet  = null;
             
             /* Tease fields out of given updateFile info */
-            string[] arrParts = Path.GetFileNameWithoutExtension(sFile).Split(FILENAME_SPLITTER.ToCharArray());
+            string[] arrParts = System.IO.Path.GetFileNameWithoutExtension(sFile).Split(FILENAME_SPLITTER.ToCharArray());
             // Split always returns at least one element, so a name without the splitter is
             // returned whole.
             if( arrParts.Count() > 0 )
@@ -237,7 +237,7 @@ namespace Obmeno.Core.ObmenoFiles
             DateTime dtRet  = DateTime.MinValue;
             
             /* Tease fields out of given updateFile info */
-            string[] arrParts = Path.GetFileNameWithoutExtension(sFile).Split(FILENAME_SPLITTER.ToCharArray());
+            string[] arrParts = System.IO.Path.GetFileNameWithoutExtension(sFile).Split(FILENAME_SPLITTER.ToCharArray());
             // The date is taken from the last piece, so a VM name that contains the splitter still
             // yields its date; without a splitter the whole name is passed to StringToDate.
             if( arrParts.Count() > 0 )

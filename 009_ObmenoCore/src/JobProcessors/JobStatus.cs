@@ -1,8 +1,9 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using Melvevan.Libraries.VelviTia.GenericEventBus;
 using Obmeno.Core.Events;
-using Obmeno.Core.Jobs.LastRun;
+using static Obmeno.Core.Jobs.LastRun;
 using Obmeno.Core.VMProcessors;
 
 namespace Obmeno.Core.JobProcessors

@@ -13,8 +13,11 @@ namespace Obmeno.Core.Jobs
             Success = 1,
             Info = 2,
             Warning = 4,
+            // The engine's names for the same levels. The order of the lines keeps Enum.GetName on the names above.
+            CompleteWithErrors = 5,
             Error = 5,
-            Fatal = 6
+            Fatal = 6,
+            Running = Info, Complete = Info, CompleteWithSuccess = Info, CompleteWithWarnings = Warning, FatalError = Error, Exception = Fatal
 
         }
         public LastRun()

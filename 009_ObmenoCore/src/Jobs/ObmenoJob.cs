@@ -15,7 +15,8 @@ namespace Obmeno.Core.Jobs
             Backup,
             Migration,
             Restore,
-            Replicate
+            Replicate,
+            Replication = Replicate
         }
 
         public string Group { get; set; } = "Default";

@@ -13,7 +13,8 @@ namespace Obmeno.Core.Jobs
         public enum TaskTypeEnum
         {
             Generic,
-            ObmenoJob
+            ObmenoJob,
+            Process = Generic
         }
 
         public string Process { get; set; }

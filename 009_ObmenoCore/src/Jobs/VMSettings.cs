@@ -11,8 +11,10 @@ namespace Obmeno.Core.Jobs
     {
         public enum eVMActionBeforeSnapshotting
         {
+            // The engine's names, declared first so that Enum.GetName keeps the names below.
+            DoNothing = None, Shutdown = ShutDown, Shutdown_With_One_Attempt_Of_Force = ShutDownWithForce,
             [Description("None")]
-            None,
+            None = 0,
             [Description("Halted")]
             ShutDown,
             [Description("Halted (Allow Force)")]
@@ -29,7 +31,8 @@ namespace Obmeno.Core.Jobs
         {
             Disks = 1,
             DisksWithQuiesce = 2,
-            DiskAndMemory = 3
+            DiskAndMemory = 3,
+            Snapshot = Disks, Quiesced_Snapshot = DisksWithQuiesce, Checkpoint = DiskAndMemory
         }
 
         

@@ -542,7 +542,7 @@ namespace Obmeno.Core.VMProcessors.Backup
             return ret;
         }
 
-        private VDI? FindVDIByDevice(Session oSession, string sSearchDevice, string sVMRef)
+        private VDI? FindVDIByDevice(XenAPI.Session oSession, string sSearchDevice, string sVMRef)
         {
             VDI? ret = null;
             var oVBD = VM.get_VBDs(oSession, sVMRef);

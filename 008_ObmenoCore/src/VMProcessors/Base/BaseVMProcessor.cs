@@ -1,4 +1,3 @@
-using Melvevan.Libraries.VelviTia.Exceptions;
 using Melvevan.Libraries.VelviTia.Extensions;
 using Melvevan.Libraries.VelviTia.Streams;
 using Renci.SshNet;
@@ -6,7 +5,7 @@ using System;
 using System.Threading;
 using Obmeno.Core.Exceptions;
 using Obmeno.Core.Jobs;
-using Obmeno.Core.Jobs.LastRun;
+using static Obmeno.Core.Jobs.LastRun;
 using Obmeno.Core.JobProcessors;
 using Obmeno.Core.Models;
 using Obmeno.Core.MultiFSBrowser;
@@ -242,7 +241,7 @@ namespace Obmeno.Core.VMProcessors.Base
         /// With bDeleteIt the existing VM and its storage are removed and null is returned;
         /// otherwise it is renamed with an "[Existing]" prefix and the renamed ref is returned.
         /// </summary>
-        protected XenRef<VM> ManagePreExistingMachine(Session oSession, string sVMName, bool bDeleteIt)
+        protected XenRef<VM> ManagePreExistingMachine(XenAPI.Session oSession, string sVMName, bool bDeleteIt)
         {
             RaiseVMAction("Looking for existing Machine with name : " + sVMName, true);
             XenRef<VM> oExistingVM = XenAPITools.FindVMRef(null, oSession, sVMName);
@@ -269,7 +268,7 @@ namespace Obmeno.Core.VMProcessors.Base
             return oExistingVM;
         }
 
-        protected void CleanUpFailedImport(Session oSession, Task creationTask)
+        protected void CleanUpFailedImport(XenAPI.Session oSession, Task creationTask)
         {
             if (creationTask != null)
             {

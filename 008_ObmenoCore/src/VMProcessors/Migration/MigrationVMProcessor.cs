@@ -334,7 +334,7 @@ namespace Obmeno.Core.VMProcessors.Migration
             }
         }
 
-        protected void CleanUpPreexitingMachine(Session oSession, XenRef<VM> oExistingNewVMRef)
+        protected void CleanUpPreexitingMachine(XenAPI.Session oSession, XenRef<VM> oExistingNewVMRef)
         {
             if (oExistingNewVMRef != null)
             {

@@ -11,5 +11,6 @@ namespace Obmeno.Core.Models.MultiFSBrowser
         Local,
         [System.ComponentModel.Description("Remotely Accessible via Mount")]
         Remote,
+        LocalFileSystem = Local
     }
 }

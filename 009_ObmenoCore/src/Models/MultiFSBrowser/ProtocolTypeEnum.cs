@@ -17,7 +17,10 @@ namespace Obmeno.Core.Models.MultiFSBrowser
         [System.ComponentModel.Description("Windows SMB")]
         SMB,
         [System.ComponentModel.Description("Local File System")]
-        LocalFileSystem
+        LocalFileSystem,
+        SSHFS = Mount, LocalDir = LocalFileSystem, UNC = SMB,
+        [System.ComponentModel.Description("HTTP")]
+        HTTP = 7
         
     }
 }

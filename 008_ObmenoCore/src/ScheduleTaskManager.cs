@@ -1,7 +1,5 @@
-using Melvevan.Libraries.VelviTia.Network;
 using Microsoft.Win32.TaskScheduler;
 using System;
-using System.Text.Json;
 using System.Collections.Generic;
 using System.IO;
 using System.Security.Principal;
@@ -13,7 +11,7 @@ using Obmeno.Core.Models;
 using Obmeno.Core;
 using Obmeno.Core.Jobs;
 
-namespace Obmeno
+namespace Obmeno.Core
 {
     public class ScheduleTaskManager
     {

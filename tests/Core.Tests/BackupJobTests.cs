@@ -1,0 +1,138 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
+using Obmeno.Core.JobProcessors;
+using Obmeno.Core.Jobs;
+using Obmeno.Core.Settings;
+using XenAPI;
+using Xunit;
+using static Obmeno.Core.Jobs.LastRun;
+
+namespace Obmeno.Core.Tests
+{
+    /// <summary>
+    /// Backup jobs run as the programs run them (BaseJobProcessor.CreateProcessor, ProcessJobAsync)
+    /// against the sample pool of the XenAPI stand-in.
+    /// </summary>
+    [Collection("Core")]
+    public class BackupJobTests
+    {
+        private readonly CoreEnvironment _env;
+
+        public BackupJobTests(CoreEnvironment env) => _env = env;
+
+        private ServerDetails SampleServer() => new ServerDetails
+        {
+            ServerAddress = SamplePool.Host,
+            Port = SamplePool.Port,
+            UserName = SamplePool.User,
+            Password = SamplePool.Password,
+            SSHPort = _env.SSHPort,
+            SSHUserName = Environment.UserName,
+            SSHKeyFile = _env.SSHKeyFile
+        };
+
+        private static Session Login()
+        {
+            var session = new Session(SamplePool.Host, SamplePool.Port);
+            session.login_with_password(SamplePool.User, SamplePool.Password);
+            return session;
+        }
+
+        private static VM SampleVM(Session session)
+        {
+            var kvp = VM.get_all_records(session).First(x => !x.Value.is_a_template && !x.Value.is_a_snapshot && !x.Value.is_control_domain);
+            kvp.Value.opaque_ref = kvp.Key;
+            return kvp.Value;
+        }
+
+        private ObmenoJob BackupJob(VM vm)
+        {
+            var job = new ObmenoJob(ObmenoJob.JobTypeEnum.Backup) { SourceServer = SampleServer() };
+            job.VMs.IncludedVMs.Add(new VMInfo { UUID = vm.uuid, DisplayName = vm.name_label });
+            job.Backup.RetentionCount = 2;
+            JobManager.SaveJob(job);
+            return job;
+        }
+
+        private static async Task<BaseJobProcessor> RunAsync(ObmenoJob job)
+        {
+            var processor = BaseJobProcessor.CreateProcessor(job);
+            await processor.ProcessJobAsync(job);
+            return processor;
+        }
+
+        [Fact]
+        public async Task AStandardBackupWritesTheVMsDisksAndKeepsTheRetentionCount()
+        {
+            var session = Login();
+            VM vm = SampleVM(session);
+            byte[] disk = SamplePool.DiskBytes(session, vm);
+            session.logout();
+            var location = new SavedLocation { Id = Guid.NewGuid().ToString(), RootPath = Path.Combine(_env.Root, "backups-" + Guid.NewGuid().ToString("N")) };
+            Directory.CreateDirectory(location.RootPath);
+            ObmenoCoreSettings.Instance.SavedLocations.Add(location);
+            ObmenoCoreSettings.Instance.Save();
+            string label = vm.name_label;
+            string oldest = Path.Combine(location.RootPath, label + "#2020-Jan-01-00-00.xva");
+            string older = Path.Combine(location.RootPath, label + "#2020-Jan-02-00-00.xva");
+            File.WriteAllText(oldest, "old");
+            File.WriteAllText(older, "old");
+
+            var job = BackupJob(vm);
+            job.Backup.SavedLocationId = location.Id;
+            var processor = await RunAsync(job);
+
+            Assert.Equal(RunStatusEnum.Info, processor.Status.OverallStatus);
+            var files = Directory.GetFiles(location.RootPath, label + "#*.xva");
+            Assert.Equal(2, files.Length);
+            Assert.False(File.Exists(oldest));
+            string backup = files.Single(f => f != older);
+            Assert.True(SamplePool.Contains(File.ReadAllBytes(backup), disk));
+            Assert.Equal(RunStatusEnum.Info, JobManager.GetJob(job.UniqueID).LastRun.RunStatus);
+            Assert.False(JobManager.IsJobLocked(job.UniqueID));
+        }
+
+        [Fact]
+        public async Task ASnapshotOnlyJobLeavesATaggedSnapshotAndRemovesTheOldest()
+        {
+            var session = Login();
+            VM vm = SampleVM(session);
+            var job = BackupJob(vm);
+            job.Backup.SnapshotOnly = true;
+            string oldest = VM.snapshot(session, vm.opaque_ref, "Obmeno-" + job.UniqueID + "|" + vm.name_label + "#2020-Jan-01-00-00");
+            string older = VM.snapshot(session, vm.opaque_ref, "Obmeno-" + job.UniqueID + "|" + vm.name_label + "#2020-Jan-02-00-00");
+
+            var processor = await RunAsync(job);
+
+            Assert.Equal(RunStatusEnum.Info, processor.Status.OverallStatus);
+            var snapshots = VM.get_snapshots(session, vm.opaque_ref).Select(r => VM.get_record(session, r)).Where(s => s.name_label.Contains(job.UniqueID)).ToList();
+            Assert.Equal(2, snapshots.Count);
+            Assert.DoesNotContain(snapshots, s => s.name_label.EndsWith("2020-Jan-01-00-00"));
+            var taken = snapshots.Single(s => !s.name_label.EndsWith("2020-Jan-02-00-00"));
+            Assert.Contains(job.UniqueID, taken.tags);
+            Assert.Contains("owned_by_obmeno", taken.tags);
+            session.logout();
+        }
+
+        [Fact]
+        public async Task ABackupWhoseServerCannotBeReachedEndsFatalWithALogLine()
+        {
+            var location = new SavedLocation { Id = Guid.NewGuid().ToString(), RootPath = Path.Combine(_env.Root, "unreached") };
+            ObmenoCoreSettings.Instance.SavedLocations.Add(location);
+            ObmenoCoreSettings.Instance.Save();
+            var job = new ObmenoJob(ObmenoJob.JobTypeEnum.Backup);
+            job.SourceServer = new ServerDetails { ServerAddress = "127.0.0.1", Port = CoreEnvironment.FreePort(), UserName = "root", Password = "none" };
+            job.Backup.SavedLocationId = location.Id;
+            JobManager.SaveJob(job);
+
+            var processor = await RunAsync(job);
+
+            Assert.Equal(RunStatusEnum.Fatal, processor.Status.OverallStatus);
+            Assert.True(processor.Status.Complete);
+            Assert.Contains(File.ReadAllLines(processor.Status.LogFile), l => l.Contains("Fatal") && l.Contains("127.0.0.1"));
+            Assert.Equal(RunStatusEnum.Fatal, JobManager.GetJob(job.UniqueID).LastRun.RunStatus);
+        }
+    }
+}

@@ -1,0 +1,47 @@
+using System.IO;
+using System.Linq;
+using Obmeno.Core.Jobs;
+using Obmeno.Core.Settings;
+using Xunit;
+
+namespace Obmeno.Core.Tests
+{
+    [Collection("Core")]
+    public class JobStoreTests
+    {
+        private readonly CoreEnvironment _env;
+
+        public JobStoreTests(CoreEnvironment env) => _env = env;
+
+        [Fact]
+        public void AJobIsSavedListedLoadedClonedLockedAndUnlocked()
+        {
+            var job = new ObmenoJob(ObmenoJob.JobTypeEnum.Migration) { DisplayName = "Store test" };
+            JobManager.SaveJob(job);
+
+            Assert.Contains(JobManager.GetJobs(ObmenoJob.JobTypeEnum.Migration), j => j.UniqueID == job.UniqueID);
+            Assert.DoesNotContain(JobManager.GetJobs(ObmenoJob.JobTypeEnum.Restore), j => j.UniqueID == job.UniqueID);
+            Assert.Equal("Store test", JobManager.GetJob(job.UniqueID).DisplayName);
+
+            var clone = JobManager.CloneJob(JobManager.GetJob(job.UniqueID));
+            Assert.NotEqual(job.UniqueID, clone.UniqueID);
+            Assert.Equal("Clone of Store test", JobManager.GetJob(clone.UniqueID).DisplayName);
+
+            JobManager.LockJob(job.UniqueID, JobManager.LockReasonEnum.Editing);
+            Assert.True(JobManager.IsJobLocked(job.UniqueID));
+            Assert.True(JobManager.UnlockJob(job.UniqueID));
+            Assert.False(JobManager.IsJobLocked(job.UniqueID));
+        }
+
+        [Fact]
+        public void AJobOfTheOlderStoreIsConvertedWithItsLocationSaved()
+        {
+            var job = JobManager.GetJobs().Single(j => j.DisplayName == CoreEnvironment.OLD_JOB_NAME);
+
+            Assert.True(File.Exists(JobManager.OldJobsDatabase + ".old"));
+            Assert.False(File.Exists(JobManager.OldJobsDatabase));
+            var location = ObmenoCoreSettings.Instance.SavedLocations.Single(l => l.Id == job.Backup.SavedLocationId);
+            Assert.Equal(_env.OldJobLocation, location.RootPath);
+        }
+    }
+}
