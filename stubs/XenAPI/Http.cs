@@ -1,7 +1,8 @@
 // Stand-in for the HTTP side of a XenServer host (the export/import handlers) and for the SDK's HTTP client
 // calls, written from the callers and the handlers' public documentation, not from the SDK's source.
 // The handlers are served over plain HTTP on the pool master's address and port by the first process on the
-// machine that opens a Session to it (or calls HTTP.GET/PUT on it); any process serves the same pool folder.
+// machine that opens a Session to it (or calls HTTP.GET/PUT on it); any process serves the same pool folder
+// (looked up for each request from the pool root, Pool.cs).
 //   GET /export?session_id=&uuid=|ref=[&use_compression=true][&task_id=]         an XVA (gzip with compression)
 //   PUT /import?session_id=[&sr_id=|sr_uuid=][&task_id=][&restore=true]          reads an XVA (or gzip'd XVA), makes the VM
 //   GET /export_raw_vdi?session_id=&vdi=&format=vhd|raw[&base=][&task_id=]      the disk (with base=, the changed blocks)
@@ -61,8 +62,7 @@ namespace XenAPI
 
         static TcpClient Connect(Uri uri, string method, long? length)
         {
-            string folder = Pools.Folder(uri.Host, uri.Port);
-            if (folder != null) HttpServer.Ensure(uri.Host, uri.Port, folder);
+            if (Pools.Folder(uri.Host, uri.Port) != null) HttpServer.Ensure(uri.Host, uri.Port);
             var client = new TcpClient(uri.Host, uri.Port);
             string head = method + " " + uri.PathAndQuery + " HTTP/1.1\r\nHost: " + uri.Host + ":" + uri.Port + "\r\nConnection: close\r\n"
                 + (length.HasValue ? "Content-Length: " + length + "\r\n" : "") + "\r\n";
@@ -91,7 +91,7 @@ namespace XenAPI
         static readonly Dictionary<string, TcpListener> Listeners = new Dictionary<string, TcpListener>();
 
         /// <summary>Serves the pool's handlers on host:port unless this or another process already does.</summary>
-        public static void Ensure(string host, int port, string folder)
+        public static void Ensure(string host, int port)
         {
             string key = host.ToLowerInvariant() + ":" + port;
             lock (Listeners)
@@ -103,25 +103,26 @@ namespace XenAPI
                         : IPAddress.TryParse(host, out var ip) ? ip
                         : Dns.GetHostAddresses(host).First(a => a.AddressFamily == AddressFamily.InterNetwork);
                     var listener = new TcpListener(address, port);
-                    listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, false);
+                    listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, true);
                     listener.Start();
                     Listeners[key] = listener;
-                    new Thread(() => Accept(listener, folder)) { IsBackground = true, Name = "XenAPI stub host " + key }.Start();
+                    new Thread(() => Accept(listener, host, port)) { IsBackground = true, Name = "XenAPI stub host " + key }.Start();
                 }
                 catch (SocketException) { }
             }
         }
 
-        static void Accept(TcpListener listener, string folder)
+        static void Accept(TcpListener listener, string host, int port)
         {
             while (true)
             {
                 var client = listener.AcceptTcpClient();
-                new Thread(() => Serve(client, folder)) { IsBackground = true }.Start();
+                new Thread(() => Serve(client, host, port)) { IsBackground = true }.Start();
             }
         }
 
-        static void Serve(TcpClient client, string folder)
+        /// <summary>The pool is looked up for each request, so that it follows the pool root this process is given.</summary>
+        static void Serve(TcpClient client, string host, int port)
         {
             Call call = null;
             using (client)
@@ -137,7 +138,7 @@ namespace XenAPI
                         .ToDictionary(g => g.Key, g => Uri.UnescapeDataString(g.First().ElementAtOrDefault(1) ?? ""));
                     var body = new Wire.Body(net, Wire.Headers(head), line[0] == "PUT" || line[0] == "POST");
                     string path = target.Split('?')[0];
-                    call = new Call(folder, query, net);
+                    call = new Call(Pools.Folder(host, port) ?? throw new Failure("HOST_OFFLINE", host), query, net);
                     call.Begin(path);
                     switch (path)
                     {

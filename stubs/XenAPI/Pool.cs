@@ -23,7 +23,6 @@ namespace XenAPI
     internal static class Pools
     {
         static readonly object Gate = new object();
-        static bool _samplesChecked;
 
         internal static readonly JsonSerializer Json = JsonSerializer.Create(new JsonSerializerSettings
         {
@@ -43,23 +42,21 @@ namespace XenAPI
         public static string Folder(string host, int port)
         {
             string root = Root;
-            lock (Gate)
-            {
-                if (!_samplesChecked)
+            if (!HasPools(root))
+                lock (Gate)
                 {
                     Directory.CreateDirectory(root);
                     Locked(Path.Combine(root, "root.lock"), () =>
                     {
-                        if (!Directory.GetDirectories(root).Any(d => File.Exists(Path.Combine(d, "pool.json"))))
-                            SamplePool.Create(root);
+                        if (!HasPools(root)) SamplePool.Create(root);
                         return 0;
                     });
-                    _samplesChecked = true;
                 }
-            }
             string folder = Path.Combine(root, host.ToLowerInvariant() + "_" + port);
             return File.Exists(Path.Combine(folder, "pool.json")) ? folder : null;
         }
+
+        static bool HasPools(string root) => Directory.Exists(root) && Directory.GetDirectories(root).Any(d => File.Exists(Path.Combine(d, "pool.json")));
 
         /// <summary>The port of the pool on which a session is open (for calls given only a host name).</summary>
         public static int PortOfSession(string session)
@@ -238,7 +235,7 @@ namespace XenAPI
 
         public string DiskPath(VDI vdi) => Path.Combine(Folder, "disks", vdi.uuid + ".img");
 
-        public Host Master => Get<Host>(All<Pool>().First().master);
+        [JsonIgnore] public Host Master => Get<Host>(All<Pool>().First().master);
 
         public XenRef<Task> NewTask(string label, string description) =>
             Add(new Task { name_label = label, name_description = description, status = task_status_type.pending, created = DateTime.UtcNow });

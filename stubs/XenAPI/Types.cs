@@ -72,7 +72,7 @@ namespace XenAPI
             Host = uri.Host;
             Port = uri.Port;
             Folder = Pools.Folder(Host, Port);
-            if (Folder != null) HttpServer.Ensure(Host, Port, Folder);
+            if (Folder != null) HttpServer.Ensure(Host, Port);
         }
 
         public Session(int timeout, string url) : this(url) { }
