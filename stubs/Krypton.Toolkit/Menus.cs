@@ -14,7 +14,7 @@ namespace Krypton.Toolkit;
 /// <summary>A small button shown at the right edge of the control that owns it.</summary>
 public class ButtonSpecAny : Component
 {
-    internal Button Button;
+    internal SpecButton Button;
     Image _image; string _text; bool _enabled = true, _visible = true;
     public Image Image { get => _image; set { _image = value; Sync(); } }
     public string Text { get => _text; set { _text = value; Sync(); } }
@@ -35,27 +35,63 @@ public class ButtonSpecAny : Component
     {
         if (Button == null) return;
         Button.Image = _image;
+        Button.Invalidate();
         Button.Text = _image == null ? (_text ?? "...") : "";
         Button.Enabled = _enabled;
         Button.Visible = _visible;
-        Button.Width = _image == null ? Math.Max(22, TextRenderer.MeasureText(Button.Text, Button.Font).Width + 8) : _image.Width + 8;
+        Button.Width = _image == null ? Math.Max(24, TextRenderer.MeasureText(Button.Text, Button.Font).Width + 10) : _image.Width + 8;
+    }
+}
+
+/// <summary>Button specs of a control. A text box or combo box cannot show child controls on every
+/// platform, so there the buttons sit over its right edge in its parent and follow it.</summary>
+/// <summary>Draws a button spec's image or text; a click performs the spec.</summary>
+class SpecButton : Control
+{
+    public Image Image;
+    public SpecButton() { BackColor = SystemColors.Control; Cursor = Cursors.Hand; SetStyle(ControlStyles.OptimizedDoubleBuffer, true); }
+    protected override void OnPaint(PaintEventArgs e)
+    {
+        if (Image != null) e.Graphics.DrawImage(Image, (Width - Image.Width) / 2, (Height - Image.Height) / 2, Image.Width, Image.Height);
+        else TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText, TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter);
     }
 }
 
 public class ButtonSpecAnyCollection : Collection<ButtonSpecAny>
 {
     readonly Control _owner;
-    public ButtonSpecAnyCollection(Control owner) { _owner = owner; }
+    public ButtonSpecAnyCollection(Control owner)
+    {
+        _owner = owner;
+        if (!Overlay) return;
+        foreach (var ev in new Action<EventHandler>[] { h => owner.ParentChanged += h, h => owner.LocationChanged += h, h => owner.SizeChanged += h, h => owner.VisibleChanged += h })
+            ev((s, e) => Place());
+    }
+    bool Overlay => _owner is TextBoxBase || _owner is ComboBox;
     public void AddRange(ButtonSpecAny[] specs) { foreach (var s in specs) Add(s); }
     protected override void InsertItem(int index, ButtonSpecAny spec)
     {
         base.InsertItem(index, spec);
         if (_owner == null) return;
-        spec.Button = new Button { Dock = DockStyle.Right, FlatStyle = FlatStyle.Flat, Cursor = Cursors.Default, TabStop = false };
-        spec.Button.FlatAppearance.BorderSize = 0;
+        spec.Button = new SpecButton { Dock = Overlay ? DockStyle.None : DockStyle.Right };
         spec.Button.Click += (s, e) => spec.PerformClick();
         spec.Sync();
-        _owner.Controls.Add(spec.Button);
+        if (Overlay) Place(); else _owner.Controls.Add(spec.Button);
+    }
+
+    void Place()
+    {
+        int right = _owner.Right - 2 - (_owner is ComboBox ? SystemInformation.VerticalScrollBarWidth : 0);
+        foreach (var spec in this)
+        {
+            var b = spec.Button;
+            if (b == null) continue;
+            if (b.Parent != _owner.Parent) { b.Parent?.Controls.Remove(b); _owner.Parent?.Controls.Add(b); }
+            b.SetBounds(right - b.Width, _owner.Top + 2, b.Width, Math.Max(10, _owner.Height - 4));
+            right -= b.Width;
+            b.Visible = spec.Visible && _owner.Visible;
+            b.BringToFront();
+        }
     }
 }
 

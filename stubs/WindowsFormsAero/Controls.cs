@@ -42,7 +42,7 @@ public class TextBox : System.Windows.Forms.TextBox
 public class LabeledDivider : Control
 {
     public enum DividerPositions { Center, Right, Bottom }
-    public LabeledDivider() { SetStyle(ControlStyles.ResizeRedraw | ControlStyles.OptimizedDoubleBuffer, true); }
+    public LabeledDivider() { Size = new Size(150, 23); SetStyle(ControlStyles.ResizeRedraw | ControlStyles.OptimizedDoubleBuffer, true); }
     public Color DividerColor { get; set; } = SystemColors.ControlDark;
     public DividerPositions DividerPosition { get; set; } = DividerPositions.Right;
     protected override void OnTextChanged(System.EventArgs e) { base.OnTextChanged(e); Invalidate(); }

@@ -104,6 +104,7 @@ public class TaskDialog
         if (!string.IsNullOrEmpty(VerificationText)) bar.Controls.Add(verify = new CheckBox { Text = VerificationText, AutoSize = true, Checked = IsVerificationChecked });
         form.Controls.Add(body);
         form.Controls.Add(bar);
+        form.Shown += (s, e) => (form.AcceptButton as Control)?.Focus();
         form.ShowDialog(owner);
         if (chosen == Result.None && buttons.HasFlag(TaskDialogButton.Cancel)) chosen = Result.Cancel;
         if (verify != null) IsVerificationChecked = verify.Checked;
