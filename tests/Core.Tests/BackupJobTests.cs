@@ -6,6 +6,7 @@ using Obmeno.Core.JobProcessors;
 using Obmeno.Core.Jobs;
 using Obmeno.Core.Settings;
 using XenAPI;
+using Task = System.Threading.Tasks.Task;
 using Xunit;
 using static Obmeno.Core.Jobs.LastRun;
 
@@ -84,10 +85,10 @@ namespace Obmeno.Core.Tests
             job.Backup.SavedLocationId = location.Id;
             var processor = await RunAsync(job);
 
-            Assert.Equal(RunStatusEnum.Info, processor.Status.OverallStatus);
+            Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, File.ReadAllText(processor.Status.LogFile));
             var files = Directory.GetFiles(location.RootPath, label + "#*.xva");
             Assert.Equal(2, files.Length);
-            Assert.False(File.Exists(oldest));
+            Assert.False(File.Exists(oldest), File.ReadAllText(processor.Status.LogFile) + string.Join(";", files));
             string backup = files.Single(f => f != older);
             Assert.True(SamplePool.Contains(File.ReadAllBytes(backup), disk));
             Assert.Equal(RunStatusEnum.Info, JobManager.GetJob(job.UniqueID).LastRun.RunStatus);
@@ -106,10 +107,10 @@ namespace Obmeno.Core.Tests
 
             var processor = await RunAsync(job);
 
-            Assert.Equal(RunStatusEnum.Info, processor.Status.OverallStatus);
+            Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, File.ReadAllText(processor.Status.LogFile));
             var snapshots = VM.get_snapshots(session, vm.opaque_ref).Select(r => VM.get_record(session, r)).Where(s => s.name_label.Contains(job.UniqueID)).ToList();
             Assert.Equal(2, snapshots.Count);
-            Assert.DoesNotContain(snapshots, s => s.name_label.EndsWith("2020-Jan-01-00-00"));
+            Assert.False(snapshots.Any(s => s.name_label.EndsWith("2020-Jan-01-00-00")), File.ReadAllText(processor.Status.LogFile));
             var taken = snapshots.Single(s => !s.name_label.EndsWith("2020-Jan-02-00-00"));
             Assert.Contains(job.UniqueID, taken.tags);
             Assert.Contains("owned_by_obmeno", taken.tags);

@@ -77,7 +77,7 @@ namespace Obmeno.Core.Tests
             Run("ssh-keygen", $"-q -t rsa -b 2048 -m PEM -N \"\" -f \"{SSHKeyFile}\"");
             File.Copy(SSHKeyFile + ".pub", Path.Combine(dir, "authorized_keys"));
             File.WriteAllText(Path.Combine(dir, "sshd_config"),
-                $"Port {SSHPort}\nListenAddress 127.0.0.1\nHostKey {dir}/host_key\nPidFile {dir}/sshd.pid\n" +
+                $"Port {SSHPort}\nListenAddress 127.0.0.1\nListenAddress ::1\nHostKey {dir}/host_key\nPidFile {dir}/sshd.pid\n" +
                 $"AuthorizedKeysFile {dir}/authorized_keys\nPermitRootLogin yes\nPasswordAuthentication no\nStrictModes no\nUsePAM no\n");
             var sshd = Process.Start(new ProcessStartInfo("/usr/sbin/sshd", $"-D -e -f \"{dir}/sshd_config\"") { UseShellExecute = false, RedirectStandardError = true });
             sshd.ErrorDataReceived += (s, e) => { };

@@ -65,14 +65,14 @@ namespace Obmeno.Core.Artifacts
         protected static DateTime StringToDate(string sDateString, string sFormat)
         {
             DateTime rc;
-            if (!DateTime.TryParseExact(sDateString, sFormat, new CultureInfo("EN-au"), DateTimeStyles.AssumeLocal, out rc))
+            if (!DateTime.TryParseExact(sDateString, sFormat, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out rc))
                 DateTime.TryParseExact(sDateString, sFormat, null, DateTimeStyles.AssumeLocal, out rc);
             return rc;
         }
 
         protected static string DateToString(DateTime dtDate, string sFormat)
         {
-            return dtDate.ToString(sFormat, new CultureInfo("EN-au"));
+            return dtDate.ToString(sFormat, CultureInfo.InvariantCulture);
         }
     }
 }

@@ -291,7 +291,7 @@ namespace Obmeno.Core.Artifacts
 
                 // The date is parsed with en-AU month names first, then with the current culture.
                 // If both attempts fail, FileTimeStamp stays DateTime.MinValue.
-                if (!DateTime.TryParseExact(FileTimeStampLabel, DATE_FORMAT, new CultureInfo("EN-au"), DateTimeStyles.AssumeLocal, out dt))
+                if (!DateTime.TryParseExact(FileTimeStampLabel, DATE_FORMAT, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out dt))
                     DateTime.TryParseExact(FileTimeStampLabel, DATE_FORMAT, null, DateTimeStyles.AssumeLocal, out dt);
 
                 FileTimeStamp = dt;
@@ -322,7 +322,7 @@ namespace Obmeno.Core.Artifacts
                 // Everything from the first dot on is dropped, so "2020-Jan-01-10-00.03.xmaster"
                 // yields "2020-Jan-01-10-00".
                 string datePart = parts[1].Split(".".ToCharArray())[0];
-                if (!DateTime.TryParseExact(datePart, DATE_FORMAT, new CultureInfo("EN-au"), DateTimeStyles.AssumeLocal, out dt))
+                if (!DateTime.TryParseExact(datePart, DATE_FORMAT, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out dt))
                     DateTime.TryParseExact(datePart, DATE_FORMAT, null, DateTimeStyles.AssumeLocal, out dt);
             }
             return dt;
@@ -419,9 +419,9 @@ namespace Obmeno.Core.Artifacts
 
         private static string DateStamp()
         {
-            // The en-AU culture keeps month names stable, so they parse back with the same
-            // culture.
-            return System.DateTime.Now.ToString(ObmenoFileInfo.DATE_FORMAT, new CultureInfo("EN-au"));
+            // The invariant culture keeps month names the same on every machine ("Dec", where some
+            // runtimes' en-AU gives "Dec."), so they parse back with the same culture.
+            return System.DateTime.Now.ToString(ObmenoFileInfo.DATE_FORMAT, CultureInfo.InvariantCulture);
         }
 
         public static string GenerateSnapshotName(string sMachineLabel)

@@ -46,7 +46,7 @@ namespace Obmeno.Core.Settings
         {
             get
             {
-                return Utils.Decrypt(EncryptedPassword);
+                return Utils.Decrypt(EncryptedPassword, EncryptionKey);
             }
             set
             {

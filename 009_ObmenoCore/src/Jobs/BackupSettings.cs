@@ -55,7 +55,7 @@ namespace Obmeno.Core.Jobs
         {
             get
             {
-                return Utils.Decrypt(EncryptedUNCPassword, "");
+                return Utils.Decrypt(EncryptedUNCPassword, Globals.ENC_KEY);
             }
             set
             {

@@ -71,7 +71,7 @@ namespace Obmeno.Core.Jobs
         {
             get
             {
-                return Utils.Decrypt(EncryptedLocationPassword, "");
+                return Utils.Decrypt(EncryptedLocationPassword, Globals.ENC_KEY);
             }
             set
             {

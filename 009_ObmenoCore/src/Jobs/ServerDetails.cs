@@ -37,7 +37,7 @@ namespace Obmeno.Core.Jobs
         {
             get
             {
-                return Utils.Decrypt(EncryptedPassword, "");
+                return Utils.Decrypt(EncryptedPassword, Obmeno.Core.Globals.ENC_KEY);
             }
             set
             {
@@ -50,7 +50,7 @@ namespace Obmeno.Core.Jobs
         {
             get
             {
-                return Utils.Decrypt(EncryptedSSHPassword, "");
+                return Utils.Decrypt(EncryptedSSHPassword, Obmeno.Core.Globals.ENC_KEY);
             }
             set
             {

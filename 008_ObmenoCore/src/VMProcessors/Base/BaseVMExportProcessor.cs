@@ -567,7 +567,7 @@ namespace Obmeno.Core.VMProcessors.Base
 
             try
             {
-                if (_job.Backup != null)
+                if (_job.Backup != null && !_job.Backup.SnapshotOnly)
                 {
                     // Resolved before any work on the VM so a job pointing to a missing location
                     // fails without touching the VM.
