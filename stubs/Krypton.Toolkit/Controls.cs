@@ -276,8 +276,6 @@ public class KryptonHeader : Control
     public HeaderStyle HeaderStyle { get; set; }
     public PaletteMode PaletteMode { get; set; }
     public VisualOrientation Orientation { get; set; }
-    public ButtonSpecAnyCollection ButtonSpecs => _buttonSpecs ??= new ButtonSpecAnyCollection(this);
-    ButtonSpecAnyCollection _buttonSpecs;
     protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); Invalidate(); }
     protected override void OnPaint(PaintEventArgs e)
     {
@@ -297,8 +295,6 @@ public class KryptonForm : Form
     public PaletteState StateCommon { get; } = new PaletteState(null);
     public bool AllowFormChrome { get; set; }
     public bool AllowStatusStripMerge { get; set; }
-    public ButtonSpecAnyCollection ButtonSpecs => _buttonSpecs ??= new ButtonSpecAnyCollection(this);
-    ButtonSpecAnyCollection _buttonSpecs;
 }
 
 /// <summary>Asks for one line of text; returns it, or an empty string when cancelled.</summary>

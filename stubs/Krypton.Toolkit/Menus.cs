@@ -129,12 +129,6 @@ public class KryptonContextMenuCheckBox : KryptonContextMenuItemBase
     }
 }
 
-public class KryptonContextMenuItem : KryptonContextMenuCheckBox
-{
-    public KryptonContextMenuItem() { AutoCheck = false; }
-    public KryptonContextMenuItem(string text) : this() { Text = text; }
-}
-
 public class KryptonContextMenuSeparator : KryptonContextMenuItemBase
 {
     public bool Horizontal { get; set; } = true;

@@ -98,11 +98,7 @@ static class Aspect
 public class HeaderFormatStyle
 {
     public Color BackColor { get; private set; }
-    public Color ForeColor { get; private set; }
-    public Font Font { get; private set; }
     public void SetBackColor(Color c) => BackColor = c;
-    public void SetForeColor(Color c) => ForeColor = c;
-    public void SetFont(Font f) => Font = f;
 }
 
 public class ObjectListView : ListView, ISupportInitialize
@@ -182,12 +178,8 @@ public class ObjectListView : ListView, ISupportInitialize
     }
     public void AddObject(object model) => AddObjects(new[] { model });
     public virtual void AddObjects(ICollection models) { _objects.AddRange(models); BuildList(true); }
-    public void RemoveObject(object model) => RemoveObjects(new[] { model });
     public virtual void RemoveObjects(ICollection models) { foreach (var m in models) { _objects.Remove(m); _checked.Remove(m); } BuildList(true); }
     public void ClearObjects() => SetObjects(null);
-    public void RefreshObject(object model) => UpdateObject(model);
-    public void RefreshObjects(IList models) { foreach (var m in models) UpdateObject(m); }
-    public void UpdateObjects(ICollection models) { foreach (var m in models) UpdateObject(m); }
 
     /// <summary>Redraws the model's row; a model not in the list is added.</summary>
     public virtual void UpdateObject(object model)
@@ -271,9 +263,7 @@ public class ObjectListView : ListView, ISupportInitialize
 
     // ---- lookups and selection ----
     public OLVListItem ModelToItem(object model) => model == null ? null : Items.Cast<OLVListItem>().FirstOrDefault(i => Equals(i.RowObject, model));
-    public int IndexOf(object model) => ModelToItem(model)?.Index ?? -1;
     public object GetModelObject(int index) => index >= 0 && index < Items.Count ? ((OLVListItem)Items[index]).RowObject : null;
-    public OLVListItem GetItem(int index) => (OLVListItem)Items[index];
     public OLVColumn GetColumn(int index) => (OLVColumn)Columns[index];
     public OLVColumn GetColumn(string name) => AllColumns.FirstOrDefault(c => c.Text == name || c.AspectName == name);
 
@@ -309,9 +299,6 @@ public class ObjectListView : ListView, ISupportInitialize
             }
         }
     }
-    public object CheckedObject { get => CheckedObjects.Count == 1 ? CheckedObjects[0] : null; set => CheckedObjects = new ArrayList { value }; }
-    public void CheckObject(object model) { var i = ModelToItem(model); if (i != null) i.Checked = true; }
-    public void UncheckObject(object model) { var i = ModelToItem(model); if (i != null) i.Checked = false; }
 
     protected override void OnItemCheck(ItemCheckEventArgs e) { if (!Building) base.OnItemCheck(e); }
     protected override void OnItemChecked(ItemCheckedEventArgs e)

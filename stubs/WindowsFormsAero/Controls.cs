@@ -9,7 +9,6 @@ public static class OsSupport
 {
     /// <summary>The stand-in TaskDialog runs everywhere, so callers take its path.</summary>
     public static bool IsVistaOrBetter => true;
-    public static bool IsSevenOrBetter => true;
 }
 
 public class AeroForm : Form { }
