@@ -224,8 +224,9 @@ namespace CommonLicensing.Lib
             if(GetDeviceGUIDMethod == null)
                 throw new Exception("A static callback for getting Device GUIDs has not been set.");
 
-            _host = Settings.LicensingBaseURL;
-            _port = Settings.Port;
+            var baseUri = new Uri(Settings.LicensingBaseURL);
+            _host = baseUri.Host;
+            _port = baseUri.Port;
             _proxyInfo = oProxyInfo;
             ImpersonatedProductName = CommonHelpers.GetVersionInfo()?.ProductName;
         }

@@ -1,10 +1,14 @@
 namespace CommonLicensing.Lib
 {
-    static class Settings
+    public static class Settings
     {
         public static string API_KEY => "YOUR-API-KEY";
         public static string CompanyName => "Melvevan";
-        public static string LicensingBaseURL => "http://localhost:58526/";
+        /// <summary>
+        /// The licensing server; the program's appSettings "LicensingURL" points it elsewhere.
+        /// </summary>
+        public static string LicensingBaseURL => System.Configuration.ConfigurationManager.AppSettings["LicensingURL"] ?? "http://localhost:58526/";
+        public static string LICENSE_SERVER_URL => LicensingBaseURL;
         public static int Port => 80;
     }
 }

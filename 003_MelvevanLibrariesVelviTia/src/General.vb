@@ -438,5 +438,29 @@ Public Shared Function TryWaitRepeat(Of T)(ByVal iRepeats As Integer, ByVal oSta
 ' Waits 1000 ms between attempts.
 Return TryWaitRepeat(iRepeats, 1000, oStateObject, fFunction, fOnFailure, fOnWaiting)
 End Function
+''' <summary>
+''' A byte count in its largest unit (as ReduceBytes), the number written in sFormat: 1536 with "0.0" gives "1.5 KB"
+''' </summary>
+Public Shared Function ReduceBytes(ByVal bytes As Double?, ByVal sFormat As String) As String
+If Not bytes.HasValue Then Return "N/A"
+Dim aUnits As String() = {"B", "KB", "MB", "GB"}
+Dim iUnit As Integer = 0
+Dim dValue As Double = bytes.Value
+While iUnit < aUnits.Length - 1 AndAlso dValue >= 1024
+dValue /= 1024
+iUnit += 1
+End While
+Return dValue.ToString(sFormat) & " " & aUnits(iUnit)
+End Function
+''' <summary>
+''' The product name of the running program (its entry assembly), "" when there is none
+''' </summary>
+Public Shared ReadOnly Property ProductName As String
+Get
+Dim oAssembly As Reflection.Assembly = Reflection.Assembly.GetEntryAssembly()
+If oAssembly Is Nothing Then Return ""
+Return FileVersionInfo.GetVersionInfo(oAssembly.Location).ProductName
+End Get
+End Property
 End Class
 End Namespace

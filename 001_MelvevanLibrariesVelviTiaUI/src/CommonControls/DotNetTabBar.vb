@@ -6,7 +6,6 @@ Imports System.Drawing.Drawing2D
 
 #End Region
 
-Namespace CommonControls
 
 #Region "DotNet TabBar"
 
@@ -155,6 +154,52 @@ Namespace CommonControls
 			bmpImage.Dispose()
 		End Sub
 
+#Region "Wizard Navigation"
+		' The pages in the order they were first shown, so that a suppressed page returns to its place.
+		Private m_lstAllPages As List(Of TabPage)
+
+		Public Sub SelectNextTab()
+			If SelectedIndex < TabCount - 1 Then SelectedIndex += 1
+		End Sub
+
+		Public Sub SelectPrevioustTab()
+			If SelectedIndex > 0 Then SelectedIndex -= 1
+		End Sub
+
+		Public Function IsOnFirstPage() As Boolean
+			Return SelectedIndex <= 0
+		End Function
+
+		Public Function IsOnLastPage() As Boolean
+			Return SelectedIndex >= TabCount - 1
+		End Function
+
+		''' <summary>
+		''' Takes the page out of the tab bar (and of the wizard's Next/Previous order).
+		''' </summary>
+		Public Sub Supress(ByVal tpPage As TabPage)
+			If m_lstAllPages Is Nothing Then m_lstAllPages = TabPages.Cast(Of TabPage)().ToList()
+			If TabPages.Contains(tpPage) Then TabPages.Remove(tpPage)
+		End Sub
+
+		''' <summary>
+		''' Puts a suppressed page back after tpAfter; when tpAfter is itself suppressed, after the
+		''' nearest page before it that is shown.
+		''' </summary>
+		Public Sub Unsupress(ByVal tpPage As TabPage, ByVal tpAfter As TabPage)
+			If TabPages.Contains(tpPage) Then Return
+			Dim iIndex As Integer = 0
+			Dim iAfter As Integer = If(m_lstAllPages Is Nothing, -1, m_lstAllPages.IndexOf(tpAfter))
+			For i As Integer = iAfter To 0 Step -1
+				If TabPages.Contains(m_lstAllPages(i)) Then
+					iIndex = TabPages.IndexOf(m_lstAllPages(i)) + 1
+					Exit For
+				End If
+			Next
+			TabPages.Insert(iIndex, tpPage)
+		End Sub
+#End Region
+
 #Region "Helper Functions"
 		Private Sub DrawTabContents(ByVal G As Graphics, ByVal iTabIndex As Integer, ByVal rtTab As Rectangle, ByVal fntTabFont As Font)
 			Dim rtNew As Rectangle = rtTab
@@ -187,4 +232,3 @@ Namespace CommonControls
 
 #End Region
 
-End Namespace

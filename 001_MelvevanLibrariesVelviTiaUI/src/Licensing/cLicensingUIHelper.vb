@@ -56,7 +56,7 @@ Namespace Licensing
         ''' </summary>
         ''' <remarks></remarks>
         Public Overloads Shared Sub NagUser(ByVal sProductCode As String)
-            Dim pLicInfo As cLicenseInfo
+            Dim pLicInfo As LicenseInfo
             ' The licence is looked up on every call. Unlike the other overload, the website text
             ' and the title are fixed here, the title coming from Application.ProductName.
             pLicInfo = LicensingManager.GetLicenseInformation(sProductCode)

@@ -97,6 +97,14 @@ Namespace Melvevan.Libraries.VelviTia.Extensions
         End Function
 
         ''' <summary>
+        ''' The items as text, joined by sSeparator (AsCommaSeparated with another separator).
+        ''' </summary>
+        <Extension()>
+        Public Function AsCharacterSeparated(lstValues As System.Collections.IList, sSeparator As String) As String
+            Return String.Join(sSeparator, lstValues.Cast(Of Object).Select(Function(element) CType(element, String)).ToArray())
+        End Function
+
+        ''' <summary>
         ''' Rearranges list items to improve ordering by moving them up one.
         ''' </summary>
         ''' <param name="lst">The list that you're modifying the order of.</param>

@@ -35,6 +35,32 @@ Namespace Melvevan.Libraries.VelviTia.Files
             Return sTemp
         End Function
 
+        ''' <summary>
+        ''' Appends one line to the file (created when missing), shared so that others may read it meanwhile.
+        ''' </summary>
+        Public Shared Sub WriteLine(ByVal sFileName As String, ByVal sLine As String)
+            Using oStream As New IO.FileStream(sFileName, IO.FileMode.Append, IO.FileAccess.Write, IO.FileShare.ReadWrite)
+                Using oWriter As New IO.StreamWriter(oStream)
+                    oWriter.WriteLine(sLine)
+                End Using
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' All lines of the file, read while another program may still be writing it.
+        ''' </summary>
+        Public Shared Function ReadLines(ByVal sFileName As String) As List(Of String)
+            Dim lstLines As New List(Of String)
+            Using oStream As New IO.FileStream(sFileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                Using oReader As New IO.StreamReader(oStream)
+                    Do While Not oReader.EndOfStream
+                        lstLines.Add(oReader.ReadLine())
+                    Loop
+                End Using
+            End Using
+            Return lstLines
+        End Function
+
     End Class
 
 End Namespace

@@ -66,10 +66,20 @@ Namespace Melvevan.Libraries.VelviTia.Licensing
         End Sub
 
         Public Sub New(oProxyInfo As ProxyInfo)
+            Me.New()
             m_oProxyInfo = oProxyInfo
         End Sub
 
+        ''' <summary>
+        ''' The program's appSettings "LicensingURL", when set, names the licensing server.
+        ''' </summary>
         Public Sub New()
+            Dim sURL As String = System.Configuration.ConfigurationManager.AppSettings("LicensingURL")
+            If Not String.IsNullOrEmpty(sURL) Then
+                Dim oURI As New Uri(sURL)
+                m_sHost = oURI.Host
+                m_iPort = oURI.Port
+            End If
         End Sub
 
         Public Property ProxyInfo As ProxyInfo

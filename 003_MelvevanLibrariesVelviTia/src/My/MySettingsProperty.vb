@@ -1,0 +1,13 @@
+Namespace My
+    ''' <summary>
+    ''' My.Settings: the property the settings designer places beside MySettings.
+    ''' </summary>
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.My.MySettings
+            Get
+                Return Global.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
