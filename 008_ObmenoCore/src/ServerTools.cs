@@ -1,8 +1,13 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.IO;
 using System.Text;
+using System.Text.RegularExpressions;
 using Obmeno.Core.Jobs;
+using Obmeno.Core.LocationBrowsing;
+using Obmeno.Core.Models.MultiFSBrowser;
+using Obmeno.Core.MultiFSBrowser;
 using Obmeno.Core.Models;
 using Obmeno.Core.Settings;
 using Renci.SshNet;
@@ -222,6 +227,107 @@ namespace Obmeno.Core
             {
                 oSession.logout();
             }
+        }
+
+        /// <summary>
+        /// Tests that the pool host can reach the location: an SSH login, then a mount of the path
+        /// (CIFS, NFS or other, by its form) at a temporary mount point, which is removed again.
+        /// </summary>
+        public static LocationTestResult MountTest(ServerDetails oServer, string sUserName, string sDomain, string sPassword, string sRootPath)
+        {
+            var oResult = new LocationTestResult();
+            var oConnect = new LocationTest("SSH connection to " + oServer.ServerAddress + ":" + oServer.SSHPort);
+            var oMount = new LocationTest("Mount of [" + sRootPath + "]");
+            oResult.Tests.Add(oConnect);
+            oResult.Tests.Add(oMount);
+            try
+            {
+                var oCreds = new BrowseCredentials { Path = sRootPath, SSHHost = oServer.ServerAddress, SSHPort = oServer.SSHPort, SSHUserName = oServer.EffectiveSSHUsername, SSHPassword = oServer.EffectiveSSHPassword, UNCDomain = sDomain, UNCUserName = sUserName, UNCPassword = sPassword };
+                using (var oMountPoint = new MountPoint(oCreds))
+                {
+                    oMountPoint.Connect();
+                    oConnect.SetResult(true, "Connected");
+                    oMountPoint.Mount();
+                    oMount.SetResult(true, oMountPoint.SafeMountCommand);
+                }
+            }
+            catch (Exception ex)
+            {
+                (oConnect.Status == null ? oConnect : oMount).SetResult(false, ex.Message);
+            }
+            return oResult;
+        }
+
+        public static XenServerTestResult MountTest(int iLocationType, string sServer, int iSSHPort, string sSSHUsername, string sSSHPassword, string sLocationUserName, string sLocationPassword, string sLocation)
+        {
+            var oServer = new ServerDetails { ServerAddress = sServer, SSHPort = iSSHPort, SSHUserName = sSSHUsername, SSHPassword = sSSHPassword };
+            LocationTestResult oTest = MountTest(oServer, sLocationUserName, "", sLocationPassword, sLocation);
+            return new XenServerTestResult { Status = oTest.Success ? XenServerTestResult.ResultStatus.Success : XenServerTestResult.ResultStatus.Failure, Message = oTest.ToString() };
+        }
+
+        /// <summary>
+        /// The NFS, CIFS and local file systems mounted on the pool host; those of a storage
+        /// repository carry its name.
+        /// </summary>
+        public static List<MountPointInfo> GetMountPointPaths(ServerDetails oServer)
+        {
+            SessionAndInfo oSession = GenerateSession(oServer, out string sHost, null);
+            try
+            {
+                return GetMountPointPaths(oSession, sHost, oServer.SSHPort, oServer.EffectiveSSHUsername, oServer.EffectiveSSHPassword);
+            }
+            finally
+            {
+                oSession.logout();
+            }
+        }
+
+        public static List<MountPointInfo> GetMountPointPaths(Session oSession, string sServer, int iSSHPort, string sSSHUsername, string sSSHPassword)
+        {
+            var dicSRs = SR.get_all(oSession).Select(r => SR.get_record(oSession, r)).Where(sr => !string.IsNullOrEmpty(sr.uuid)).ToDictionary(sr => sr.uuid, sr => sr.name_label);
+            var lstMounts = new List<MountPointInfo>();
+            using (var oClient = new SshClient(sServer, iSSHPort, sSSHUsername, sSSHPassword))
+            {
+                oClient.Connect();
+                // Lines look like "<source> on <mountpoint> type <fs> (<options>)".
+                foreach (string sLine in oClient.RunCommand("mount -t nfs,cifs,ext3,ext4").Result.Split('\n'))
+                {
+                    var m = Regex.Match(sLine, @"(?<RemotePath>.+)\son\s(?<MountPoint>.+)\stype\s.+\((?<Params>.+)");
+                    if (!m.Success) continue;
+                    string sMountPoint = m.Groups["MountPoint"].Value;
+                    dicSRs.TryGetValue(Path.GetFileName(sMountPoint), out string sSRName);
+                    lstMounts.Add(new MountPointInfo { RemotePath = m.Groups["RemotePath"].Value, MountPoint = sMountPoint, RepositoryName = sSRName });
+                }
+                oClient.Disconnect();
+            }
+            return lstMounts;
+        }
+
+        /// <summary>
+        /// The folders and files of a folder on the host, over SFTP.
+        /// </summary>
+        public static List<BasicFileInfo> BrowseSSH(string sServer, int iSSHPort, string sSSHUsername, string sSSHPassword, string sPath)
+        {
+            using (var oClient = new SftpClient(sServer, iSSHPort, sSSHUsername, sSSHPassword))
+            {
+                oClient.Connect();
+                var lstFiles = oClient.ListDirectory(string.IsNullOrEmpty(sPath) ? "/" : sPath).Where(f => f.Name != "." && f.Name != "..")
+                    .Select(f => new BasicFileInfo { Name = f.Name, DisplayName = f.Name, FullName = f.FullName, IsDirectory = f.IsDirectory, IsRegularFile = f.IsRegularFile, Length = f.Length }).ToList();
+                oClient.Disconnect();
+                return lstFiles;
+            }
+        }
+
+        /// <summary>
+        /// The folders and files of a folder on this machine; the drives when no folder is given.
+        /// </summary>
+        public static List<BasicFileInfo> BrowseLocal(string sPath)
+        {
+            if (string.IsNullOrEmpty(sPath))
+                return DriveInfo.GetDrives().Select(d => new BasicFileInfo { Name = d.Name, DisplayName = d.Name, FullName = d.RootDirectory.FullName, IsDrive = true, IsDirectory = true }).ToList();
+            var oFolder = new DirectoryInfo(sPath);
+            return oFolder.GetDirectories().Select(d => new BasicFileInfo { Name = d.Name, DisplayName = d.Name, FullName = d.FullName, IsDirectory = true })
+                .Concat(oFolder.GetFiles().Select(f => new BasicFileInfo { Name = f.Name, DisplayName = f.Name, FullName = f.FullName, IsRegularFile = true, Length = f.Length })).ToList();
         }
     }
 }
