@@ -1,8 +1,9 @@
 // Stand-in for the HTTP side of a XenServer host (the export/import handlers) and for the SDK's HTTP client
 // calls, written from the callers and the handlers' public documentation, not from the SDK's source.
 // The handlers are served over plain HTTP on the pool master's address and port by the first process on the
-// machine that opens a Session to it (or calls HTTP.GET/PUT on it); any process serves the same pool folder
-// (looked up for each request from the pool root, Pool.cs).
+// machine that opens a Session to it (or calls HTTP.GET/PUT on it), for clients such as curl; each request
+// goes to the pool that holds its session_id, in any pool root in use on the machine (Pool.cs). HTTP.GET/PUT to a pool that the
+// calling process's root holds are served in the calling process itself, through an in-memory pipe.
 //   GET /export?session_id=&uuid=|ref=[&use_compression=true][&task_id=]         an XVA (gzip with compression)
 //   PUT /import?session_id=[&sr_id=|sr_uuid=][&task_id=][&restore=true]          reads an XVA (or gzip'd XVA), makes the VM
 //   GET /export_raw_vdi?session_id=&vdi=&format=vhd|raw[&base=][&task_id=]      the disk (with base=, the changed blocks)
@@ -12,6 +13,7 @@
 // (task_id, or one made for the call) follows the transfer's progress and ends in success or failure with
 // the result (for an import: <value><array><data><value>OpaqueRef:...</value></data></array></value>).
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.IO;
 using System.IO.Compression;
@@ -27,22 +29,24 @@ namespace XenAPI
     {
         public static Stream GET(Uri uri, IWebProxy proxy, int timeout_ms)
         {
-            var client = Connect(uri, "GET", null);
-            var net = client.GetStream();
+            var net = Connect(uri, "GET", null, out _);
             var head = Wire.ReadHead(net);
             var body = new Wire.Body(net, Wire.Headers(head));
             if (!head[0].Contains(" 200 "))
             {
                 string message = new StreamReader(body).ReadToEnd();
-                client.Close();
+                net.Dispose();
                 throw new WebException(head[0] + ": " + message, WebExceptionStatus.ProtocolError);
             }
-            return new Wire.Owned(body, client);
+            return new Wire.Owned(body, net);
         }
 
         /// <summary>The request body: what is written goes to the host; disposing it ends the upload and waits for the host's answer.</summary>
-        public static Stream PUT(Uri uri, IWebProxy proxy, long ContentLength, int timeout_ms) =>
-            new Wire.Upload(Connect(uri, "PUT", ContentLength == long.MaxValue ? (long?)null : ContentLength));
+        public static Stream PUT(Uri uri, IWebProxy proxy, long ContentLength, int timeout_ms)
+        {
+            var net = Connect(uri, "PUT", ContentLength == long.MaxValue ? (long?)null : ContentLength, out var endOfRequest);
+            return new Wire.Upload(net, endOfRequest);
+        }
 
         /// <summary>Copies until the end of inStream; progressDelegate gets the bytes copied so far.</summary>
         public static void CopyStream(Stream inStream, Stream outStream, Action<long> progressDelegate, Func<bool> cancellingDelegate)
@@ -60,15 +64,34 @@ namespace XenAPI
             outStream.Flush();
         }
 
-        static TcpClient Connect(Uri uri, string method, long? length)
+        /// <summary>
+        /// A pool whose folder this process sees is served in this process (through a pipe), so that the
+        /// call reaches the pool of this process's root whichever process listens on the port; other
+        /// addresses are reached over TCP.
+        /// </summary>
+        static Stream Connect(Uri uri, string method, long? length, out Action endOfRequest)
         {
-            if (Pools.Folder(uri.Host, uri.Port) != null) HttpServer.Ensure(uri.Host, uri.Port);
-            var client = new TcpClient(uri.Host, uri.Port);
+            Stream net;
+            if (Pools.Folder(uri.Host, uri.Port) != null)
+            {
+                HttpServer.Ensure(uri.Host, uri.Port);
+                var pipe = new Wire.Pipe();
+                var server = pipe.Other;
+                new Thread(() => HttpServer.Serve(server, uri.Host, uri.Port)) { IsBackground = true }.Start();
+                net = pipe;
+                endOfRequest = pipe.EndWrite;
+            }
+            else
+            {
+                var socket = new TcpClient(uri.Host, uri.Port).Client;
+                net = new NetworkStream(socket, true);
+                endOfRequest = () => socket.Shutdown(SocketShutdown.Send);
+            }
             string head = method + " " + uri.PathAndQuery + " HTTP/1.1\r\nHost: " + uri.Host + ":" + uri.Port + "\r\nConnection: close\r\n"
                 + (length.HasValue ? "Content-Length: " + length + "\r\n" : "") + "\r\n";
             var bytes = Encoding.ASCII.GetBytes(head);
-            client.GetStream().Write(bytes, 0, bytes.Length);
-            return client;
+            net.Write(bytes, 0, bytes.Length);
+            return net;
         }
     }
 
@@ -117,17 +140,16 @@ namespace XenAPI
             while (true)
             {
                 var client = listener.AcceptTcpClient();
-                new Thread(() => Serve(client, host, port)) { IsBackground = true }.Start();
+                new Thread(() => Serve(client.GetStream(), host, port)) { IsBackground = true }.Start();
             }
         }
 
         /// <summary>The pool is looked up for each request, so that it follows the pool root this process is given.</summary>
-        static void Serve(TcpClient client, string host, int port)
+        public static void Serve(Stream net, string host, int port)
         {
             Call call = null;
-            using (client)
+            using (net)
             {
-                var net = client.GetStream();
                 try
                 {
                     var head = Wire.ReadHead(net);
@@ -138,27 +160,34 @@ namespace XenAPI
                         .ToDictionary(g => g.Key, g => Uri.UnescapeDataString(g.First().ElementAtOrDefault(1) ?? ""));
                     var body = new Wire.Body(net, Wire.Headers(head), line[0] == "PUT" || line[0] == "POST");
                     string path = target.Split('?')[0];
-                    call = new Call(Pools.Folder(host, port) ?? throw new Failure("HOST_OFFLINE", host), query, net);
-                    call.Begin(path);
-                    switch (path)
+                    if (!Handlers.TryGetValue(path, out var handler))
                     {
-                        case "/export": Export(call); break;
-                        case "/import": Import(call, body); break;
-                        case "/export_raw_vdi": ExportRawVdi(call); break;
-                        case "/import_raw_vdi": ImportRawVdi(call, body); break;
-                        case "/pool_patch_upload": PatchUpload(call, body); break;
-                        default: throw new Failure("NOT_FOUND", path);
+                        Wire.Respond(net, "404 Not Found", path);
+                        return;
                     }
+                    string folder = Pools.FolderOfSession(host, port, query.TryGetValue("session_id", out var session) ? session : null) ?? Pools.Folder(host, port);
+                    call = new Call(folder ?? throw new Failure("HOST_OFFLINE", host), query, net);
+                    call.Begin(path);
+                    handler(call, body);
                 }
                 catch (Exception ex)
                 {
                     call?.Fail(ex);
                     if (call == null || !call.HeadSent)
-                        try { Wire.Respond(net, ex is Failure f && f.ErrorDescription[0] == "NOT_FOUND" ? "404 Not Found" : "500 Internal Error", ex.Message); }
+                        try { Wire.Respond(net, "500 Internal Error", ex.Message); }
                         catch (Exception) { }
                 }
             }
         }
+
+        static readonly Dictionary<string, Action<Call, Stream>> Handlers = new Dictionary<string, Action<Call, Stream>>
+        {
+            ["/export"] = (call, body) => Export(call),
+            ["/import"] = Import,
+            ["/export_raw_vdi"] = (call, body) => ExportRawVdi(call),
+            ["/import_raw_vdi"] = ImportRawVdi,
+            ["/pool_patch_upload"] = PatchUpload,
+        };
 
         /// <summary>One handler call: its session is checked and its task follows it.</summary>
         class Call
@@ -531,20 +560,20 @@ namespace XenAPI
         /// <summary>A response body that closes its connection when disposed.</summary>
         public class Owned : ReadOnly
         {
-            readonly Stream _body;
-            readonly TcpClient _client;
-            public Owned(Stream body, TcpClient client) { _body = body; _client = client; }
+            readonly Stream _body, _connection;
+            public Owned(Stream body, Stream connection) { _body = body; _connection = connection; }
             public override int Read(byte[] buffer, int offset, int count) => _body.Read(buffer, offset, count);
-            protected override void Dispose(bool disposing) { if (disposing) _client.Close(); base.Dispose(disposing); }
+            protected override void Dispose(bool disposing) { if (disposing) _connection.Dispose(); base.Dispose(disposing); }
         }
 
         public class Upload : Stream
         {
-            readonly TcpClient _client;
+            readonly Stream _net;
+            readonly Action _endOfRequest;
             bool _closed;
-            public Upload(TcpClient client) { _client = client; }
+            public Upload(Stream net, Action endOfRequest) { _net = net; _endOfRequest = endOfRequest; }
 
-            public override void Write(byte[] buffer, int offset, int count) => _client.GetStream().Write(buffer, offset, count);
+            public override void Write(byte[] buffer, int offset, int count) => _net.Write(buffer, offset, count);
 
             /// <summary>Ends the body and waits for the host to answer, which it does once it has dealt with the upload.</summary>
             protected override void Dispose(bool disposing)
@@ -554,12 +583,11 @@ namespace XenAPI
                     _closed = true;
                     try
                     {
-                        _client.Client.Shutdown(SocketShutdown.Send);
-                        var net = _client.GetStream();
-                        new Body(net, Headers(ReadHead(net))).CopyTo(Stream.Null);
+                        _endOfRequest();
+                        new Body(_net, Headers(ReadHead(_net))).CopyTo(Stream.Null);
                     }
                     catch (IOException) { }
-                    finally { _client.Close(); }
+                    finally { _net.Dispose(); }
                 }
                 base.Dispose(disposing);
             }
@@ -571,6 +599,60 @@ namespace XenAPI
             public override long Position { get => throw new NotSupportedException(); set => throw new NotSupportedException(); }
             public override void Flush() { }
             public override int Read(byte[] buffer, int offset, int count) => throw new NotSupportedException();
+            public override long Seek(long offset, SeekOrigin origin) => throw new NotSupportedException();
+            public override void SetLength(long value) => throw new NotSupportedException();
+        }
+
+        /// <summary>One end of an in-memory connection: what one end writes, the other reads.</summary>
+        public class Pipe : Stream
+        {
+            readonly BlockingCollection<byte[]> _in, _out;
+            byte[] _pending;
+            int _at;
+
+            public Pipe() : this(new BlockingCollection<byte[]>(64), new BlockingCollection<byte[]>(64)) { }
+            Pipe(BlockingCollection<byte[]> input, BlockingCollection<byte[]> output) { _in = input; _out = output; }
+
+            Pipe _other;
+            public Pipe Other => _other ?? (_other = new Pipe(_out, _in) { _other = this });
+
+            /// <summary>The other end reads to the end of what was written (as a socket shut down for sending).</summary>
+            public void EndWrite() => _out.CompleteAdding();
+
+            public override int Read(byte[] buffer, int offset, int count)
+            {
+                if (_pending == null || _at == _pending.Length)
+                {
+                    if (!_in.TryTake(out _pending, Timeout.Infinite)) return 0;
+                    _at = 0;
+                }
+                int n = Math.Min(count, _pending.Length - _at);
+                Array.Copy(_pending, _at, buffer, offset, n);
+                _at += n;
+                return n;
+            }
+
+            public override void Write(byte[] buffer, int offset, int count)
+            {
+                if (count == 0) return;
+                var copy = new byte[count];
+                Array.Copy(buffer, offset, copy, 0, count);
+                try { _out.Add(copy); }
+                catch (InvalidOperationException) { throw new IOException("The connection was closed"); }
+            }
+
+            protected override void Dispose(bool disposing)
+            {
+                if (disposing) { _out.CompleteAdding(); _in.CompleteAdding(); }
+                base.Dispose(disposing);
+            }
+
+            public override bool CanRead => true;
+            public override bool CanSeek => false;
+            public override bool CanWrite => true;
+            public override long Length => throw new NotSupportedException();
+            public override long Position { get => throw new NotSupportedException(); set => throw new NotSupportedException(); }
+            public override void Flush() { }
             public override long Seek(long offset, SeekOrigin origin) => throw new NotSupportedException();
             public override void SetLength(long value) => throw new NotSupportedException();
         }

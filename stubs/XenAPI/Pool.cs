@@ -7,6 +7,8 @@
 // opaque reference, the pool's user and password, the open sessions), pool.lock (a file lock guards
 // pool.json against concurrent writers) and disks/<vdi uuid>.img (the bytes of each VDI). A host:port
 // without a folder is unreachable. When the root holds no pool, the sample pools are made (SamplePool.cs).
+// The roots in use are listed in <temp>/xenapi-stub-roots.txt, so that a host's listener (Http.cs) finds the
+// pool of a request's session even when the listening process was given another root.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -52,9 +54,30 @@ namespace XenAPI
                         return 0;
                     });
                 }
+            lock (Gate)
+                if (Registered.Add(root) && !File.ReadLines(Roots).Contains(root)) File.AppendAllLines(Roots, new[] { root });
             string folder = Path.Combine(root, host.ToLowerInvariant() + "_" + port);
             return File.Exists(Path.Combine(folder, "pool.json")) ? folder : null;
         }
+
+        /// <summary>Every pool root in use on the machine, so that the host's listener finds a session's pool whichever root its process has.</summary>
+        static string Roots
+        {
+            get
+            {
+                string file = Path.Combine(Path.GetTempPath(), "xenapi-stub-roots.txt");
+                if (!File.Exists(file)) File.AppendAllText(file, "");
+                return file;
+            }
+        }
+
+        static readonly HashSet<string> Registered = new HashSet<string>();
+
+        /// <summary>The folder of host:port in the root (this process's first) that holds the session.</summary>
+        public static string FolderOfSession(string host, int port, string session) =>
+            new[] { Root }.Concat(File.ReadLines(Roots)).Distinct()
+                .Select(r => Path.Combine(r, host.ToLowerInvariant() + "_" + port))
+                .FirstOrDefault(f => File.Exists(Path.Combine(f, "pool.json")) && Run(f, false, st => st.Sessions.ContainsKey(session ?? "")));
 
         static bool HasPools(string root) => Directory.Exists(root) && Directory.GetDirectories(root).Any(d => File.Exists(Path.Combine(d, "pool.json")));
 
