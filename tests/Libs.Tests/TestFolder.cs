@@ -1,0 +1,15 @@
+using System;
+using System.IO;
+
+namespace Libs.Tests
+{
+    /// <summary>
+    /// The per-user data folder (licence files, the log) of this test run: a new temporary folder.
+    /// </summary>
+    static class TestFolder
+    {
+        public static readonly string Root = Path.Combine(Path.GetTempPath(), "libs-tests-" + Guid.NewGuid().ToString("N"));
+
+        public static void Use() => Environment.SetEnvironmentVariable("XDG_DATA_HOME", Root);
+    }
+}
