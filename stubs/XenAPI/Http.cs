@@ -2,8 +2,9 @@
 // calls, written from the callers and the handlers' public documentation, not from the SDK's source.
 // The handlers are served over plain HTTP on the pool master's address and port by the first process on the
 // machine that opens a Session to it (or calls HTTP.GET/PUT on it), for clients such as curl; each request
-// goes to the pool that holds its session_id, in any pool root in use on the machine (Pool.cs). HTTP.GET/PUT to a pool that the
-// calling process's root holds are served in the calling process itself, through an in-memory pipe.
+// goes to the pool that holds its session_id, in any pool root in use on the machine (Pool.cs).
+// HTTP.GET/PUT to a pool that the calling process's root holds are served in the calling process itself,
+// through an in-memory pipe.
 //   GET /export?session_id=&uuid=|ref=[&use_compression=true][&task_id=]         an XVA (gzip with compression)
 //   PUT /import?session_id=[&sr_id=|sr_uuid=][&task_id=][&restore=true]          reads an XVA (or gzip'd XVA), makes the VM
 //   GET /export_raw_vdi?session_id=&vdi=&format=vhd|raw[&base=][&task_id=]      the disk (with base=, the changed blocks)
