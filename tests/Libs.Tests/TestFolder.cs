@@ -10,6 +10,8 @@ namespace Libs.Tests
     {
         public static readonly string Root = Path.Combine(Path.GetTempPath(), "libs-tests-" + Guid.NewGuid().ToString("N"));
 
+        static TestFolder() => AppDomain.CurrentDomain.ProcessExit += (s, e) => { try { Directory.Delete(Root, true); } catch (Exception) { } };
+
         public static void Use() => Environment.SetEnvironmentVariable("XDG_DATA_HOME", Root);
     }
 }

@@ -6,7 +6,9 @@ Public Class LicensingTests
     Private Const PRODUCT As String = "Obmeno-Elite"
 
     Shared Sub New()
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), "libs-vb-tests-" & Guid.NewGuid().ToString("N")))
+        Dim sRoot As String = Path.Combine(Path.GetTempPath(), "libs-vb-tests-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", sRoot)
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Directory.Exists(sRoot) Then Directory.Delete(sRoot, True)
     End Sub
 
     <Fact>
