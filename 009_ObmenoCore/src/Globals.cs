@@ -29,6 +29,8 @@ namespace Obmeno.Core
 
         public static string GetXDeltaEXE()
         {
+            if (Environment.OSVersion.Platform == PlatformID.Unix)
+                return "/usr/bin/xdelta3";
             if (Environment.Is64BitOperatingSystem)
                 return "xdelta3x64.exe";
             else

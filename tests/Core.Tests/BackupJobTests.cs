@@ -16,30 +16,9 @@ namespace Obmeno.Core.Tests
     /// Backup jobs run as the programs run them (BaseJobProcessor.CreateProcessor, ProcessJobAsync)
     /// against the sample pool of the XenAPI stand-in.
     /// </summary>
-    [Collection("Core")]
-    public class BackupJobTests
+    public class BackupJobTests : JobTest
     {
-        private readonly CoreEnvironment _env;
-
-        public BackupJobTests(CoreEnvironment env) => _env = env;
-
-        private ServerDetails SampleServer() => new ServerDetails
-        {
-            ServerAddress = SamplePool.Host,
-            Port = SamplePool.Port,
-            UserName = SamplePool.User,
-            Password = SamplePool.Password,
-            SSHPort = _env.SSHPort,
-            SSHUserName = Environment.UserName,
-            SSHKeyFile = _env.SSHKeyFile
-        };
-
-        private static Session Login()
-        {
-            var session = new Session(SamplePool.Host, SamplePool.Port);
-            session.login_with_password(SamplePool.User, SamplePool.Password);
-            return session;
-        }
+        public BackupJobTests(CoreEnvironment env) : base(env) { }
 
         private static VM SampleVM(Session session)
         {
@@ -50,18 +29,10 @@ namespace Obmeno.Core.Tests
 
         private ObmenoJob BackupJob(VM vm)
         {
-            var job = new ObmenoJob(ObmenoJob.JobTypeEnum.Backup) { SourceServer = SampleServer() };
-            job.VMs.IncludedVMs.Add(new VMInfo { UUID = vm.uuid, DisplayName = vm.name_label });
+            var job = NewJob(ObmenoJob.JobTypeEnum.Backup, vm);
             job.Backup.RetentionCount = 2;
             JobManager.SaveJob(job);
             return job;
-        }
-
-        private static async Task<BaseJobProcessor> RunAsync(ObmenoJob job)
-        {
-            var processor = BaseJobProcessor.CreateProcessor(job);
-            await processor.ProcessJobAsync(job);
-            return processor;
         }
 
         [Fact]
@@ -71,10 +42,7 @@ namespace Obmeno.Core.Tests
             VM vm = SampleVM(session);
             byte[] disk = SamplePool.DiskBytes(session, vm);
             session.logout();
-            var location = new SavedLocation { Id = Guid.NewGuid().ToString(), RootPath = Path.Combine(_env.Root, "backups-" + Guid.NewGuid().ToString("N")) };
-            Directory.CreateDirectory(location.RootPath);
-            ObmenoCoreSettings.Instance.SavedLocations.Add(location);
-            ObmenoCoreSettings.Instance.Save();
+            var location = NewLocation();
             string label = vm.name_label;
             string oldest = Path.Combine(location.RootPath, label + "#2020-Jan-01-00-00.xva");
             string older = Path.Combine(location.RootPath, label + "#2020-Jan-02-00-00.xva");
@@ -90,7 +58,7 @@ namespace Obmeno.Core.Tests
             Assert.Equal(2, files.Length);
             Assert.False(File.Exists(oldest), File.ReadAllText(processor.Status.LogFile) + string.Join(";", files));
             string backup = files.Single(f => f != older);
-            Assert.True(SamplePool.Contains(File.ReadAllBytes(backup), disk));
+            Assert.True(SamplePool.Contains(File.ReadAllBytes(backup), SamplePool.FirstData(disk)));
             Assert.Equal(RunStatusEnum.Info, JobManager.GetJob(job.UniqueID).LastRun.RunStatus);
             Assert.False(JobManager.IsJobLocked(job.UniqueID));
         }
@@ -120,9 +88,7 @@ namespace Obmeno.Core.Tests
         [Fact]
         public async Task ABackupWhoseServerCannotBeReachedEndsFatalWithALogLine()
         {
-            var location = new SavedLocation { Id = Guid.NewGuid().ToString(), RootPath = Path.Combine(_env.Root, "unreached") };
-            ObmenoCoreSettings.Instance.SavedLocations.Add(location);
-            ObmenoCoreSettings.Instance.Save();
+            var location = NewLocation(Path.Combine(_env.Root, "unreached"));
             var job = new ObmenoJob(ObmenoJob.JobTypeEnum.Backup);
             job.SourceServer = new ServerDetails { ServerAddress = "127.0.0.1", Port = CoreEnvironment.FreePort(), UserName = "root", Password = "none" };
             job.Backup.SavedLocationId = location.Id;

@@ -122,7 +122,7 @@ namespace Obmeno.Core.VMProcessors.Backup
             // Process for Master.
             var sSetId = t.ToString("yyMMddHHmm");
             var sMasterSnapshotMask = String.Format(TruDiffMasterFile.MASTER_SNAP_MASK, _job.UniqueID, _vmStatus.MachineName, sSetId);
-            var oMasterFile = GetMasterFile(_vmStatus.MachineName);
+            var oMasterFile = GetMasterFile(_vmStatus.MachineName, sSetId);
 
 
             _vmStatus.ArtifactName = oMasterFile.FileName;
