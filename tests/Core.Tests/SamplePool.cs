@@ -43,10 +43,10 @@ namespace Obmeno.Core.Tests
         }
 
         /// <summary>
-        /// A new VM on the pool: an export of a snapshot of the named one, imported under a new name
-        /// (halted).
+        /// A new VM on the pool (or the pool of into): an export of a snapshot of the named one,
+        /// imported under a new name (halted).
         /// </summary>
-        public static VM CopyVM(Session session, string name, string newName)
+        public static VM CopyVM(Session session, string name, string newName, Session into = null)
         {
             string snapshot = VM.snapshot(session, VM.get_by_name_label(session, name).First(), "copy");
             var export = new MemoryStream();
@@ -55,6 +55,7 @@ namespace Obmeno.Core.Tests
             var disks = VM.get_VBDs(session, snapshot).Select(r => VBD.get_record(session, r).VDI).Where(r => !Helper.IsNullOrEmptyOpaqueRef(r)).ToList();
             VM.destroy(session, snapshot);
             disks.ForEach(d => VDI.destroy(session, d));
+            session = into ?? session;
             string task = Task.create(session, "copy", "");
             using (var s = HTTP.PUT(new Uri(session.Url + "/import?session_id=" + session.opaque_ref + "&task_id=" + task), null, export.Length, 0))
                 s.Write(export.ToArray(), 0, (int)export.Length);
