@@ -20,6 +20,9 @@ using Newtonsoft.Json;
 using Newtonsoft.Json.Converters;
 using Newtonsoft.Json.Linq;
 
+// The xe stand-in (stubs/Xe) acts on the pools as the host's own xe does, without a session.
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("xe")]
+
 namespace XenAPI
 {
     internal static class Pools
@@ -78,6 +81,11 @@ namespace XenAPI
             new[] { Root }.Concat(File.ReadLines(Roots)).Distinct()
                 .Select(r => Path.Combine(r, host.ToLowerInvariant() + "_" + port))
                 .FirstOrDefault(f => File.Exists(Path.Combine(f, "pool.json")) && Run(f, false, st => st.Sessions.ContainsKey(session ?? "")));
+
+        /// <summary>Every pool folder in the roots in use on the machine, this process's root first.</summary>
+        public static IEnumerable<string> AllFolders() =>
+            new[] { Root }.Concat(File.ReadLines(Roots)).Distinct().Where(Directory.Exists)
+                .SelectMany(Directory.GetDirectories).Where(f => File.Exists(Path.Combine(f, "pool.json")));
 
         static bool HasPools(string root) => Directory.Exists(root) && Directory.GetDirectories(root).Any(d => File.Exists(Path.Combine(d, "pool.json")));
 

@@ -15,7 +15,8 @@ namespace Obmeno.Core.Tests
     /// <summary>
     /// One temp folder for the whole run: the program's data folder (jobs, settings) through
     /// XDG_DATA_HOME, the simulated pool through XENAPI_STUB_POOL, the job logs through the log
-    /// company folder, and a local sshd on loopback that stands for the host's SSH shell. It also
+    /// company folder, and a local sshd on loopback that stands for the host's SSH shell (with the xe
+    /// stand-in on its PATH). It also
     /// leaves a job store of the older format (obmeno-jobs.db) for JobManager to convert when it
     /// first starts.
     /// </summary>
@@ -76,9 +77,14 @@ namespace Obmeno.Core.Tests
             Run("ssh-keygen", $"-q -t rsa -b 2048 -m PEM -N \"\" -f \"{dir}/host_key\"");
             Run("ssh-keygen", $"-q -t rsa -b 2048 -m PEM -N \"\" -f \"{SSHKeyFile}\"");
             File.Copy(SSHKeyFile + ".pub", Path.Combine(dir, "authorized_keys"));
+            // The host's xe is the stand-in (stubs/Xe), on the PATH of the shell, acting on this run's pools.
+            Directory.CreateDirectory(Path.Combine(dir, "bin"));
+            File.WriteAllText(Path.Combine(dir, "bin", "xe"), $"#!/bin/sh\nexec mono \"{Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "xe.exe")}\" \"$@\"\n");
+            Run("chmod", $"+x \"{dir}/bin/xe\"");
             File.WriteAllText(Path.Combine(dir, "sshd_config"),
                 $"Port {SSHPort}\nListenAddress 127.0.0.1\nListenAddress ::1\nHostKey {dir}/host_key\nPidFile {dir}/sshd.pid\n" +
-                $"AuthorizedKeysFile {dir}/authorized_keys\nPermitRootLogin yes\nPasswordAuthentication no\nStrictModes no\nUsePAM no\n");
+                $"AuthorizedKeysFile {dir}/authorized_keys\nPermitRootLogin yes\nPasswordAuthentication no\nStrictModes no\nUsePAM no\n" +
+                $"SetEnv PATH={dir}/bin:/usr/local/bin:/usr/bin:/bin XENAPI_STUB_POOL={Environment.GetEnvironmentVariable("XENAPI_STUB_POOL")}\n");
             var sshd = Process.Start(new ProcessStartInfo("/usr/sbin/sshd", $"-D -e -f \"{dir}/sshd_config\"") { UseShellExecute = false, RedirectStandardError = true });
             sshd.ErrorDataReceived += (s, e) => { };
             sshd.BeginErrorReadLine();

@@ -43,6 +43,7 @@ namespace Obmeno.Core.Models.MultiFSBrowser
             else
             {
                 if (path.StartsWith(@"\")) return AccessibilityTypeEnum.Unknown; // \temp but on a unix based machine
+                if (path.StartsWith("//")) return AccessibilityTypeEnum.Remote; // //server/share, a CIFS share
                 if (path.StartsWith("/")) return AccessibilityTypeEnum.Local;
                 return AccessibilityTypeEnum.Remote;
             }
