@@ -22,10 +22,10 @@ Namespace Obmeno.API
 		''' </summary>
 		''' <returns>Obmeno.Core.ServerVersionInfo</returns>
 		<HttpGet, Route("getserverversion")>
-		Public Function GetServerVersion() As Obmeno.Core.ServerVersionInfo
+		Public Function GetServerVersion() As Obmeno.Core.Models.ServerVersionInfo
 			Trace()
 
-			Dim result As New Obmeno.Core.ServerVersionInfo
+			Dim result As New Obmeno.Core.Models.ServerVersionInfo
 			Dim vi As FileVersionInfo = Melvevan.Libraries.VelviTia.ErrorHandling.cDebugInfo.GetVersionInfo
 			result.Version = vi.ProductVersion.ToString
 			result.CompanyName = vi.CompanyName
@@ -53,7 +53,7 @@ Namespace Obmeno.API
 			vi = Nothing
 
 			Dim Backupjobs As List(Of ObmenoJob) = GetJobs(ObmenoJob.JobTypeEnum.Backup)
-			Dim Migrationjobs As List(Of ObmenoJob) = GetJobs(ObmenoJob.JobTypeEnum.MigrateFromXenServer)
+			Dim Migrationjobs As List(Of ObmenoJob) = GetJobs(ObmenoJob.JobTypeEnum.Migration)
 
 			' JobCount covers only Backup and MigrateFromXenServer jobs. Jobs of any other type
 			' are not counted.
@@ -154,11 +154,10 @@ Namespace Obmeno.API
 			Trace()
 			Dim bResult As Boolean
 			Try
-				Dim jm As Obmeno.Core.BackupJobManager = Obmeno.API.Helpers.CreateJobManager
 				' A locked job is never deleted. The result stays False both for a locked job and
 				' when an exception is caught.
-				If Not jm.GetJobState(sUniqueId).HasFlag(Obmeno.Core.BackupJobManager.JobStateEnum.Locked) Then
-					bResult = jm.DeleteJob(sUniqueId)
+				If Not JobManager.GetJobState(sUniqueId).HasFlag(JobManager.JobStateEnum.Locked) Then
+					bResult = JobManager.DeleteJob(sUniqueId)
 					Trace("Deleted Job with id : " & sUniqueId)
 				Else
 					Trace("Cant delete locked Job with id : " & sUniqueId)
@@ -180,7 +179,7 @@ Namespace Obmeno.API
 			Dim result As Jobs.ObmenoJob
 			Try
 				' On any failure the error is only traced and Nothing is returned.
-				result = Obmeno.API.Helpers.CreateJobManager.GetJob(sUniqueId)
+				result = JobManager.GetJob(sUniqueId)
 				Trace("Found Job with id : " & result.UniqueID)
 			Catch ex As Exception
 				Trace(ex.ToString)
@@ -192,7 +191,7 @@ Namespace Obmeno.API
 			Trace()
 			Dim result As List(Of Jobs.ObmenoJob)
 			Try
-				result = Obmeno.API.Helpers.CreateJobManager.GetJobs(eType)
+				result = JobManager.GetJobs(eType)
 				Trace("Found : " & result.Count.ToString & " Jobs")
 			Catch ex As Exception
 				Trace(ex.ToString)
@@ -213,20 +212,33 @@ Namespace Obmeno.API
 			Return GetJobs(ObmenoJob.JobTypeEnum.Backup)
 		End Function
 
+		<HttpGet, Route("getreplicationjobs")>
+		Public Function GetReplicationJobs() As List(Of ObmenoJob)
+			Return GetJobs(ObmenoJob.JobTypeEnum.Replication)
+		End Function
+
+		''' <summary>
+		''' Save a copy of the posted job under a new id and a new name, and return the copy.
+		''' </summary>
+		<HttpPost, Route("clonejob")>
+		Public Function CloneJob(<FromBody()> ByVal job As ObmenoJob) As ObmenoJob
+			Trace()
+			Return JobManager.CloneJob(job)
+		End Function
+
 		<HttpGet, Route("unlockjob")>
 		Public Function UnlockJob(<FromUri(Name:="id")> ByVal sUniqueId As String) As HttpResponseMessage
 			Trace()
 			Dim result As New HttpResponseMessage
 			Try
-				Dim jm As BackupJobManager = Obmeno.API.Helpers.CreateJobManager
-				Dim job As ObmenoJob = jm.GetJob(sUniqueId)
+				Dim job As ObmenoJob = JobManager.GetJob(sUniqueId)
 
 				' All three outcomes (unlocked, not locked, not found) return 200. Only an
 				' exception yields 500.
 				If Not job Is Nothing Then
 
-					If jm.GetJobState(sUniqueId).HasFlag(BackupJobManager.JobStateEnum.Locked) Then
-						jm.UnlockJob(job)
+					If JobManager.GetJobState(sUniqueId).HasFlag(JobManager.JobStateEnum.Locked) Then
+						JobManager.UnlockJob(job.UniqueID)
 						result.StatusCode = Net.HttpStatusCode.OK
 						result.Content = New StringContent("Un-Locked Job with id :  " & job.UniqueID)
 						Trace("Un-Locked Job with id : " & job.UniqueID)
@@ -253,13 +265,12 @@ Namespace Obmeno.API
 			Trace()
 			Dim result As New HttpResponseMessage
 			Try
-				Dim jm As BackupJobManager = Obmeno.API.Helpers.CreateJobManager
-				Dim job As ObmenoJob = jm.GetJob(sUniqueId)
+				Dim job As ObmenoJob = JobManager.GetJob(sUniqueId)
 				Dim sResult As String
 				' Force takes the lock even if the job is already locked. Without force, a locked
 				' job gets 400 and the lock is unchanged.
-				If bForce OrElse Not jm.GetJobState(sUniqueId).HasFlag(BackupJobManager.JobStateEnum.Locked) Then
-					jm.LockJob(job)
+				If bForce OrElse Not JobManager.GetJobState(sUniqueId).HasFlag(JobManager.JobStateEnum.Locked) Then
+					JobManager.LockJob(job.UniqueID, JobManager.LockReasonEnum.Editing)
 					result.StatusCode = Net.HttpStatusCode.OK
 					sResult = "You have aquired a Lock on Job : " & job.UniqueID
 				Else
@@ -287,7 +298,7 @@ Namespace Obmeno.API
 			Try
 				' On failure this returns an empty list rather than propagating the error as
 				' GetBackupJobs does.
-				result = Obmeno.API.Helpers.CreateJobManager.GetJobs(ObmenoJob.JobTypeEnum.Backup).Select(Function(j) j.UniqueID).ToList
+				result = JobManager.GetJobs(ObmenoJob.JobTypeEnum.Backup).Select(Function(j) j.UniqueID).ToList
 				Trace("Found : " & result.Count.ToString & " Job Ids")
 			Catch ex As Exception
 				Trace(ex.ToString)
@@ -301,7 +312,7 @@ Namespace Obmeno.API
 		''' <returns><![CDATA[List(Of Obmeno.Core.Jobs.ObmenoJob)]]></returns>
 		<HttpGet, Route("getmigrationjobs")>
 		Public Function GetMigrationJobs() As List(Of ObmenoJob)
-			Return GetJobs(ObmenoJob.JobTypeEnum.MigrateFromXenServer)
+			Return GetJobs(ObmenoJob.JobTypeEnum.Migration)
 		End Function
 
 		''' <summary>
@@ -316,7 +327,7 @@ Namespace Obmeno.API
 			Trace()
 			Dim result As New HttpResponseMessage
 			Try
-				Dim j As Obmeno.Core.Jobs.ObmenoJob = Obmeno.API.Helpers.CreateJobManager.ImportJSONJob(sJSONData, sDisplayName)
+				Dim j As Obmeno.Core.Jobs.ObmenoJob = JobManager.ImportJSONJob(sJSONData, sDisplayName)
 				Dim sResult As String
 				If Not j Is Nothing Then
 					sResult = "Job with id : " & j.UniqueID & " has been imported and saved."
@@ -346,12 +357,11 @@ Namespace Obmeno.API
 			Trace()
 			Dim result As New HttpResponseMessage
 			Try
-				Dim jm As Obmeno.Core.BackupJobManager = Obmeno.API.Helpers.CreateJobManager
 				Dim sResult As String
 				' Force saves over an existing lock. Without force, a locked job is refused with
 				' 417 and nothing is written.
-				If bForce OrElse Not jm.GetJobState(job.UniqueID).HasFlag(Obmeno.Core.BackupJobManager.JobStateEnum.Locked) Then
-					jm.SaveJob(job)
+				If bForce OrElse Not JobManager.GetJobState(job.UniqueID).HasFlag(JobManager.JobStateEnum.Locked) Then
+					JobManager.SaveJob(job)
 					sResult = "Job with id : " & job.UniqueID & " has been saved."
 					result.StatusCode = Net.HttpStatusCode.OK
 				Else
@@ -409,7 +419,7 @@ Namespace Obmeno.API
 		End Function
 
 		<HttpGet, Route("basictaskinfo")>
-		Public Function GetBasicTaskInfo(<FromUri(Name:="id")> ByVal sUniqueId As String) As Core.BasicTaskInfo
+		Public Function GetBasicTaskInfo(<FromUri(Name:="id")> ByVal sUniqueId As String) As Core.Models.BasicTaskInfo
 			Trace()
 			Return Core.ScheduleTaskManager.GetBasicTaskInfo(sUniqueId)
 		End Function
@@ -420,16 +430,16 @@ Namespace Obmeno.API
 		''' <param name="sUniqueId">Job identifier</param>
 		''' <returns>Returns an enumeration of job states</returns>
 		<HttpGet, Route("getjobstate")>
-		Public Function GetJobState(<FromUri(Name:="id")> ByVal sUniqueId As String) As BackupJobManager.JobStateEnum
+		Public Function GetJobState(<FromUri(Name:="id")> ByVal sUniqueId As String) As JobManager.JobStateEnum
 			Trace()
-			Dim sResult As BackupJobManager.JobStateEnum = BackupJobManager.JobStateEnum.None
-			sResult = Obmeno.API.Helpers.CreateJobManager.GetJobState(sUniqueId)
+			Dim sResult As JobManager.JobStateEnum = JobManager.JobStateEnum.NotFound
+			sResult = JobManager.GetJobState(sUniqueId)
 			' The Running flag is taken from the in-process RunningJobs list and ORed onto the
 			' state from the job manager, so a locked job that is executing reports as Locked,
 			' Running.
 			If Not (From p In Obmeno.API.Helpers.RunningJobs Where p.Job.UniqueID = sUniqueId
 					Select p).FirstOrDefault Is Nothing Then
-				sResult = sResult Or BackupJobManager.JobStateEnum.Running
+				sResult = sResult Or JobManager.JobStateEnum.Running
 			End If
 			Trace("Job with id :  " & sUniqueId & " , State = " & sResult.ToString)
 			Return sResult
@@ -442,7 +452,7 @@ Namespace Obmeno.API
 		End Function
 
 		<HttpGet, Route("getjobstatus")>
-		Public Function GetJobStatus(<FromUri(Name:="id")> ByVal sUniqueId As String) As Core.ProcessorStatus
+		Public Function GetJobStatus(<FromUri(Name:="id")> ByVal sUniqueId As String) As Core.JobProcessors.JobStatus
 			Trace()
 			Dim rj = (From p In Obmeno.API.Helpers.RunningJobs Where p.Job.UniqueID = sUniqueId
 						Select p).FirstOrDefault
@@ -473,7 +483,7 @@ Namespace Obmeno.API
 				Trace("Aborting " & rj.Job.DisplayName)
 				' This only raises the abort flag on the running entry. True means the request was
 				' recorded, not that the job has already stopped.
-				rj.Abort = True
+				rj.Aborted = True
 				Return True
 			End If
 		End Function

@@ -2,6 +2,7 @@ Imports Melvevan.Libraries.VelviTia.General
 Imports System.Web.Http
 Imports Obmeno.Core
 Imports Obmeno.Core.Jobs
+Imports Obmeno.Core.Models
 
 Namespace Obmeno.API
 <RoutePrefix("xen")>
@@ -115,7 +116,10 @@ Public Class XenServerController
                                     End Select
 
                                     Dim oSRItem As New SRItem
-                                    oSRItem.DisplayName = oSR.name_label & " on " & oHost.name_label & ", " & ReduceBytes(oSR.physical_size - oSR.physical_utilisation) & " available"
+                                    oSRItem.Name = oSR.name_label
+                                    oSRItem.Host = oHost.name_label
+                                    oSRItem.PhysicalSize = oSR.physical_size
+                                    oSRItem.PhysicalUtilisation = oSR.physical_utilisation
                                     oSRItem.Type = oSR.type
                                     oSRItem.UUID = oSR.uuid
 
@@ -325,7 +329,7 @@ Public Class XenServerController
                             <FromUri(Name:="username")> sUsername As String,
                             <FromUri(Name:="password")> sPassword As String,
                             <FromUri(Name:="vmref")> sRestoredVMRef As String,
-                            <FromBody> lstMapping As List(Of NetworkMapping)) As Boolean
+                            <FromBody> lstMapping As List(Of Jobs.NetworkMapping)) As Boolean
         Trace()
         Return PerformOnSession(sServer, iPort, sUsername, sPassword,
                         Function(s As XenAPI.Session) As Boolean
@@ -335,7 +339,7 @@ Public Class XenServerController
                                     Dim oVIF As XenAPI.VIF = XenAPI.VIF.get_record(s, oVIFRef)
                                     Dim oNetwork As XenAPI.Network = XenAPI.Network.get_record(s, oVIF.network)
 
-                                    Dim oMapping As NetworkMapping = lstMapping.FirstOrDefault(Function(n) n.SrcNetworkUUID = oNetwork.uuid)
+                                    Dim oMapping As Jobs.NetworkMapping = lstMapping.FirstOrDefault(Function(n) n.SrcNetworkUUID = oNetwork.uuid)
                                     If IsNothing(oMapping) = False Then
                                         If oNetwork.uuid <> oMapping.DestNetworkUUID Then
                                             XenAPI.VIF.destroy(s, oVIFRef)

@@ -2,7 +2,7 @@ Imports Topshelf
 Imports Microsoft.Owin.Hosting
 
 Module Main
-    Public ExecutingJobs As New Generic.Dictionary(Of String, Obmeno.Core.JobProcessors.BaseJobProcessor)
+    Public ExecutingJobs As Generic.Dictionary(Of String, Obmeno.Core.JobProcessors.BaseJobProcessor) = Obmeno.API.Services.JobProcessingManager.Instance.Processors
 
     Function Main(args As String()) As Integer
         InitLogger()

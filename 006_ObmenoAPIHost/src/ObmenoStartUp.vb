@@ -6,9 +6,8 @@ Public Class ObmenoStartUp
 
     Public Sub Configuration(app As IAppBuilder)
         app.UseCors(CorsOptions.AllowAll)
-        Dim oConfig = New HubConfiguration
-        oConfig.EnableDetailedErrors = True
-        app.MapSignalR(oConfig)
+        ' 005's StartUp maps the Web API 2 routes and SignalR (this project's hub).
+        Call New Obmeno.API.StartUp().Configuration(app)
 
     End Sub
 

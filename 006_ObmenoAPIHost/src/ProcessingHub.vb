@@ -31,14 +31,14 @@ Public Class ProcessingHub
         AddHandler oActiveJob.VMStarted, AddressOf VMStarted
         AddHandler oActiveJob.VMComplete, AddressOf VMComplete
         AddHandler oActiveJob.VMProgress, AddressOf VMProgress
-        oActiveJob.ProcessJobAsync(oJob.UniqueID, resumeFailedVMs)
         Main.ExecutingJobs.Add(oJob.UniqueID, oActiveJob)
+        oActiveJob.ProcessJobAsync(oJob, resumeFailedVMs)
         Return True
     End Function
 
     Public Function StartJobById(sUniqueId As String, resumeFailedVMs As Boolean) As Boolean
         Try
-            Dim oJob = Obmeno.Core.BackupJobManager.GetJob(sUniqueId)
+            Dim oJob = Obmeno.Core.JobManager.GetJob(sUniqueId)
 
             Return StartJob(oJob, resumeFailedVMs)
         Catch ex As Exception

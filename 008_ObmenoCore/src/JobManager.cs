@@ -527,5 +527,28 @@ namespace Obmeno.Core
             Editing,
             Processing
         }
+
+        /// <summary>
+        /// The state of a job in the store, as the API server reports it: flags, so a job can be
+        /// locked and running at once. NotFound (0) is the empty set; Running is added by the
+        /// server from its running processors, never by GetJobState.
+        /// </summary>
+        [Flags]
+        public enum JobStateEnum
+        {
+            NotFound = 0,
+            Normal = 1,
+            Locked = 2,
+            Running = 4
+        }
+
+        /// <summary>
+        /// NotFound when no job loads for the id, else Locked or Normal.
+        /// </summary>
+        public static JobStateEnum GetJobState(string uniqueId)
+        {
+            if (GetJob(uniqueId) is null) return JobStateEnum.NotFound;
+            return IsJobLocked(uniqueId) ? JobStateEnum.Locked : JobStateEnum.Normal;
+        }
     }
 }

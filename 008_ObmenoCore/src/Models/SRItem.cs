@@ -8,13 +8,13 @@ namespace Obmeno.Core.Models
         public string Type { get; set; }
         public string UUID { get; set; }
 
-        public string Name { get; internal set; }
+        public string Name { get; set; }
 
-        public string Host { get; internal set; }
+        public string Host { get; set; }
 
-        public long PhysicalSize { get; internal set; }
+        public long PhysicalSize { get; set; }
 
-        public long PhysicalUtilisation { get; internal set; }
+        public long PhysicalUtilisation { get; set; }
 
         /// <summary>
         /// Free space is physical size minus utilisation, e.g. 500 GB size with 320 GB used shows
