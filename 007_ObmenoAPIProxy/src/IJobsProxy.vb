@@ -1,5 +1,6 @@
 Imports Obmeno.Core
 Imports Obmeno.Core.Jobs
+Imports Obmeno.Core.Models
 
 ''' <summary>
 ''' Implemented by LocalJobsProxy and RemoteJobsProxy (see ProxyFactory), so callers can run
@@ -50,7 +51,7 @@ Public Interface IJobsProxy
     Function GetMigrationJobsAsync() As Task(Of List(Of ObmenoJob))
 
     Function GetReplicationJobsAsync() As Task(Of List(Of ObmenoJob))
-    Function GetJobStatusAsync(sUniqueID As String) As Task(Of ProcessorStatus)
+    Function GetJobStatusAsync(sUniqueID As String) As Task(Of JobProcessors.JobStatus)
     Function AbortJobAsync(sUniqueID As String) As Task(Of Boolean)
     Function ResolveServerDetailsAsync(oObmenoServerConfig As ObmenoServerConfig) As Task
 

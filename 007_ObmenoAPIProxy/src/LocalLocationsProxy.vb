@@ -1,4 +1,5 @@
 Imports Obmeno.Core
+Imports Obmeno.Core.LocationBrowsing
 
 ''' <summary>
 ''' These Async methods contain no Await, so they run to completion on the caller's thread

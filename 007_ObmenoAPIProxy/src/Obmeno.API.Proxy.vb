@@ -1,4 +1,5 @@
 Imports Obmeno.Core
+Imports Obmeno.Core.Models
 Imports Melvevan.Libraries.VelviTia
 
 ''' <summary>
@@ -7,20 +8,6 @@ Imports Melvevan.Libraries.VelviTia
 ''' </summary>
 Public Class LocalJobsProxy
     Implements IJobsProxy
-    ''' <summary>
-    ''' One manager per proxy instance. JobManager returns this same object, so callers share its
-    ''' state.
-    ''' </summary>
-    Private m_oJobManager As New Obmeno.Core.BackupJobManager
-    ''' <summary>
-    ''' Gets a reference to the active job manager.
-    ''' </summary>
-    Public ReadOnly Property JobManager As Core.BackupJobManager
-        Get
-            Return Me.m_oJobManager
-        End Get
-    End Property
-
     ''' <summary>
     ''' Completes at once without touching oObmenoServerConfig.
     ''' </summary>
@@ -35,45 +22,45 @@ Public Class LocalJobsProxy
     End Function
 
     Public Async Function GetJobAsync(sUniqueID As String) As Threading.Tasks.Task(Of Obmeno.Core.Jobs.ObmenoJob) Implements IJobsProxy.GetJobAsync
-        Return Me.JobManager.GetJob(sUniqueID)
+        Return JobManager.GetJob(sUniqueID)
     End Function
 
     Public Async Function ImportJSONJobAsync(sJSONData As String, Optional sDisplayName As String = Nothing) As Threading.Tasks.Task(Of Obmeno.Core.Jobs.ObmenoJob) Implements IJobsProxy.ImportJSONJobAsync
-        Return Me.JobManager.ImportJSONJob(sJSONData, sDisplayName)
+        Return JobManager.ImportJSONJob(sJSONData, sDisplayName)
     End Function
 
     Public Async Function CloneJobAsync(oJob As Obmeno.Core.Jobs.ObmenoJob) As Threading.Tasks.Task(Of Obmeno.Core.Jobs.ObmenoJob) Implements IJobsProxy.CloneJobAsync
-        Return Me.JobManager.CloneJob(oJob)
+        Return JobManager.CloneJob(oJob)
     End Function
 
     Public Async Function SaveJobAsync(oJob As Obmeno.Core.Jobs.ObmenoJob, Optional bForce As Boolean = False) As Threading.Tasks.Task(Of Boolean) Implements IJobsProxy.SaveJobAsync
-        Return Me.JobManager.SaveJob(oJob)
+        Return JobManager.SaveJob(oJob)
     End Function
 
     Public Async Function DeleteJobAsync(sUniqueID As String) As Threading.Tasks.Task(Of Boolean) Implements IJobsProxy.DeleteJobAsync
-        Return Me.JobManager.DeleteJob(sUniqueID)
+        Return JobManager.DeleteJob(sUniqueID)
     End Function
 
-    Public Async Function GetServerDetailsAsync() As Threading.Tasks.Task(Of Core.ServerVersionInfo) Implements IJobsProxy.GetServerDetailsAsync
+    Public Async Function GetServerDetailsAsync() As Threading.Tasks.Task(Of Core.Models.ServerVersionInfo) Implements IJobsProxy.GetServerDetailsAsync
         ' Because the function is Async, the exception faults the returned task and surfaces where
         ' the task is awaited, not at the call.
         Throw New NotImplementedException
     End Function
 
     Public Async Function GetBackupJobsAsync() As Threading.Tasks.Task(Of System.Collections.Generic.List(Of Obmeno.Core.Jobs.ObmenoJob)) Implements IJobsProxy.GetBackupJobsAsync
-        Return Me.JobManager.GetJobs(Obmeno.Core.Jobs.ObmenoJob.JobTypeEnum.Backup)
+        Return JobManager.GetJobs(Obmeno.Core.Jobs.ObmenoJob.JobTypeEnum.Backup)
     End Function
 
     Public Async Function GetMigrationJobsAsync() As Threading.Tasks.Task(Of System.Collections.Generic.List(Of Obmeno.Core.Jobs.ObmenoJob)) Implements IJobsProxy.GetMigrationJobsAsync
-        Return Me.JobManager.GetJobs(Obmeno.Core.Jobs.ObmenoJob.JobTypeEnum.Migration)
+        Return JobManager.GetJobs(Obmeno.Core.Jobs.ObmenoJob.JobTypeEnum.Migration)
     End Function
 
     Public Async Function GetReplicationJobsAsync() As Threading.Tasks.Task(Of System.Collections.Generic.List(Of Obmeno.Core.Jobs.ObmenoJob)) Implements IJobsProxy.GetReplicationJobsAsync
-        ' Replication jobs are the ones of type Sync.
-        Return Me.JobManager.GetJobs(Obmeno.Core.Jobs.ObmenoJob.JobTypeEnum.Sync)
+        ' Replication jobs are the ones of type Replication.
+        Return JobManager.GetJobs(Obmeno.Core.Jobs.ObmenoJob.JobTypeEnum.Replication)
     End Function
 
-    Public Async Function GetJobStatusAsync(sUniqueID As String) As Threading.Tasks.Task(Of ProcessorStatus) Implements IJobsProxy.GetJobStatusAsync
+    Public Async Function GetJobStatusAsync(sUniqueID As String) As Threading.Tasks.Task(Of JobProcessors.JobStatus) Implements IJobsProxy.GetJobStatusAsync
         Throw New NotImplementedException
     End Function
 
@@ -117,8 +104,9 @@ Public Class LocalJobsProxy
     ''' Checks to see if scheduling is available.
     ''' </summary>
     Public Async Function IsSchedulingAvailableAsync() As Threading.Tasks.Task(Of Boolean) Implements IJobsProxy.IsSchedulingAvailableAsync
-        ' The result depends only on General.IsLinux, not on any task or setting.
-        Return General.IsLinux
+        ' The result depends only on General.IsLinux, not on any task or setting: no scheduling on
+        ' Linux, as the server answers.
+        Return Not General.IsLinux
     End Function
 
     Public Async Function IsNewTSAsync() As Threading.Tasks.Task(Of Boolean) Implements IJobsProxy.IsNewTSAsync

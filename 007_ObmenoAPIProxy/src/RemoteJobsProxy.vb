@@ -2,6 +2,7 @@ Imports Newtonsoft.Json
 Imports System.Net.Http
 Imports System.Timers
 Imports Obmeno.Core
+Imports Obmeno.Core.Models
 
 ''' <summary>
 ''' Jobs proxy to access server jobs through the server API
@@ -162,10 +163,10 @@ Public Class RemoteJobsProxy
     ''' <param name="sUniqueID">Job UID to be deleted</param>
     ''' <returns>True if the jobs was deleted successfully</returns>
     Public Async Function DeleteJobAsync(ByVal sUniqueID As String) As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.DeleteJobAsync
-        Dim apiResult = Await GetAPIResultAsync(Of String)("deletejob/?id=" & sUniqueID)
-        ' A False result covers any unsuccessful request, and the caller gets no reason for
-        ' it.
-        Return apiResult.Success
+        Dim apiResult = Await GetAPIResultAsync(Of Boolean)("deletejob/?id=" & sUniqueID)
+        ' A False result covers a locked job and any unsuccessful request, and the caller gets no
+        ' reason for it.
+        Return apiResult.Content
     End Function
 
     ''' <summary>
@@ -227,10 +228,10 @@ Public Class RemoteJobsProxy
     ''' </summary>
     ''' <param name="sUniqueID">Job ID for which to return the status</param>
     ''' <returns>a status instance</returns>
-    Public Async Function GetJobStatusAsync(ByVal sUniqueID As String) As Threading.Tasks.Task(Of ProcessorStatus) Implements Proxy.IJobsProxy.GetJobStatusAsync
-        Dim oRes As ProcessorStatus
+    Public Async Function GetJobStatusAsync(ByVal sUniqueID As String) As Threading.Tasks.Task(Of JobProcessors.JobStatus) Implements Proxy.IJobsProxy.GetJobStatusAsync
+        Dim oRes As JobProcessors.JobStatus
 
-        Dim apiResult = Await GetAPIResultAsync(Of ProcessorStatus)("getjobstatus/?id=" & sUniqueID)
+        Dim apiResult = Await GetAPIResultAsync(Of JobProcessors.JobStatus)("getjobstatus/?id=" & sUniqueID)
         oRes = apiResult.Content
 
         Return oRes
@@ -242,10 +243,9 @@ Public Class RemoteJobsProxy
     ''' <param name="sUniqueID">Job ID to cancel</param>
     ''' <returns>True if the job was canceled successfully</returns>
     Public Async Function AbortJobAsync(ByVal sUniqueID As String) As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.AbortJobAsync
-        ' Only whether the stop request succeeded is returned. The ProcessorStatus content of
-        ' the response is not read here.
-        Dim apiResult = Await GetAPIResultAsync(Of ProcessorStatus)("stopjob/?id=" & sUniqueID)
-        Return apiResult.Success
+        ' True when the server found the job running and raised its abort flag.
+        Dim apiResult = Await GetAPIResultAsync(Of Boolean)("stopjob/?id=" & sUniqueID)
+        Return apiResult.Content
     End Function
 
     ''' <summary>
@@ -276,8 +276,8 @@ Public Class RemoteJobsProxy
     ''' <param name="sDescription">An optional description</param>
     ''' <returns>True if the schedule was applied successfully</returns>
     Public Async Function CommitScheduleAsync(ByVal oSettings As Jobs.ScheduleSettings, ByVal sJobUniqueId As String, ByVal sDescription As String) As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.CommitScheduleAsync
-        Dim apiResult = Await PostAPIResultAsync(Of Jobs.ScheduleSettings, String)("commitschedule/?id=" & sJobUniqueId & "&descr=" & sDescription, oSettings)
-        Return apiResult.Success
+        Dim apiResult = Await PostAPIResultAsync(Of Jobs.ScheduleSettings, Boolean)("commitschedule/?id=" & sJobUniqueId & "&descr=" & sDescription, oSettings)
+        Return apiResult.Content
     End Function
 
     ''' <summary>
@@ -288,8 +288,8 @@ Public Class RemoteJobsProxy
     Public Async Function RemoveScheduleAsync(ByVal sJobUniqueId As String) As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.RemoveScheduleAsync
         ' Success here means the server accepted the removal. The schedule settings are not
         ' returned.
-        Dim apiResult = Await GetAPIResultAsync(Of String)("removeschedule/?id=" & sJobUniqueId)
-        Return apiResult.Success
+        Dim apiResult = Await GetAPIResultAsync(Of Boolean)("removeschedule/?id=" & sJobUniqueId)
+        Return apiResult.Content
     End Function
 
     ''' <summary>
@@ -298,7 +298,7 @@ Public Class RemoteJobsProxy
     ''' <returns>True if the Scheduler is available for use</returns>
     Public Async Function IsSchedulingAvailableAsync() As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.IsSchedulingAvailableAsync
         Dim apiResult = Await GetAPIResultAsync(Of Boolean)("isschedulingavailable")
-        Return apiResult.Success
+        Return apiResult.Content
     End Function
 
     ''' <summary>
@@ -307,7 +307,7 @@ Public Class RemoteJobsProxy
     ''' <returns>True if the TS is available on the local machine</returns>
     Public Async Function IsNewTSAsync() As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.IsNewTSAsync
         Dim apiResult = Await GetAPIResultAsync(Of Boolean)("isnewts")
-        Return apiResult.Success
+        Return apiResult.Content
     End Function
 
     ''' <summary>
@@ -316,7 +316,7 @@ Public Class RemoteJobsProxy
     ''' <param name="sSerialNumber">the serial number to be activated on the server</param>
     ''' <returns>An error message if the activation failed, nothing if activated successfully</returns>
     Public Async Function ActivateLicenseAsync(ByVal sSerialNumber As String) As Threading.Tasks.Task(Of String) Implements Proxy.IJobsProxy.ActivateLicenseAsync
-        Dim apiResult = Await GetAPIResultAsync(Of Boolean)("activatelicense/?serial=" & sSerialNumber)
+        Dim apiResult = Await GetAPIResultAsync(Of String)("activatelicense/?serial=" & sSerialNumber)
         Return apiResult.Content
     End Function
 

@@ -1,4 +1,5 @@
 Imports Obmeno.Core
+Imports Obmeno.Core.LocationBrowsing
 
 ''' <summary>
 ''' Forwards each call to the server's "locations" route and hands back only the response

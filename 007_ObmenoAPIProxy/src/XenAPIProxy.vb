@@ -1,5 +1,6 @@
 Imports Obmeno.Core
 Imports Obmeno.Core.Jobs
+Imports Obmeno.Core.Models
 Public Class XenAPIProxy
     Inherits BaseAPIProxy
 
@@ -47,7 +48,7 @@ Public Class XenAPIProxy
     End Function
 
 
-    Public Function ListSRs(sServer As String, iPort As Integer, sUsername As String, sPassword As String, sForHostUUID As String) As List(Of Obmeno.Core.SRItem)
+    Public Function ListSRs(sServer As String, iPort As Integer, sUsername As String, sPassword As String, sForHostUUID As String) As List(Of Obmeno.Core.Models.SRItem)
         If (UseRemoteAPI) Then
             Dim sURI As String = "listsrs/?server={0}&port={1}&username={2}&password={3}&forhostuuid={4}"
             Return GetAPIObject(Of List(Of SRItem))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword), EncodeQueryValue(sForHostUUID)))
@@ -56,7 +57,7 @@ Public Class XenAPIProxy
         End If
     End Function
 
-    Public Function ListVMs(sServer As String, iPort As Integer, sUsername As String, sPassword As String) As List(Of Obmeno.Core.VMItem)
+    Public Function ListVMs(sServer As String, iPort As Integer, sUsername As String, sPassword As String) As List(Of Obmeno.Core.Models.VMItem)
         If (UseRemoteAPI) Then
             Dim sURI As String = "listvms/?server={0}&port={1}&username={2}&password={3}"
             Return GetAPIObject(Of List(Of VMItem))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword)))
@@ -65,7 +66,7 @@ Public Class XenAPIProxy
         End If
     End Function
 
-    Public Function ListNetworks(sServer As String, iPort As Integer, sUsername As String, sPassword As String) As List(Of Obmeno.Core.NetworkItem)
+    Public Function ListNetworks(sServer As String, iPort As Integer, sUsername As String, sPassword As String) As List(Of Obmeno.Core.Models.NetworkItem)
         If (UseRemoteAPI) Then
             Dim sURI As String = "listnetworks/?server={0}&port={1}&username={2}&password={3}"
             Return GetAPIObject(Of List(Of NetworkItem))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword)))
@@ -74,7 +75,7 @@ Public Class XenAPIProxy
         End If
     End Function
 
-    Public Function ListNetworks(sServer As String, iPort As Integer, sUsername As String, sPassword As String, sVMRef As String) As List(Of Obmeno.Core.NetworkItem)
+    Public Function ListNetworks(sServer As String, iPort As Integer, sUsername As String, sPassword As String, sVMRef As String) As List(Of Obmeno.Core.Models.NetworkItem)
         If (UseRemoteAPI) Then
             Dim sURI As String = "listvmnetworks/?server={0}&port={1}&username={2}&password={3}&vmref={4}"
             Return GetAPIObject(Of List(Of NetworkItem))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword), EncodeQueryValue(sVMRef)))
@@ -84,21 +85,21 @@ Public Class XenAPIProxy
     End Function
 
 
-    Public Function GetVBDItems(oVMItem As Obmeno.Core.VMItem, sServer As String, iPort As Integer, sUsername As String, sPassword As String) As List(Of Obmeno.Core.VBDItem)
+    Public Function GetVBDItems(oVMItem As Obmeno.Core.Models.VMItem, sServer As String, iPort As Integer, sUsername As String, sPassword As String) As List(Of Obmeno.Core.Models.VBDItem)
         If (UseRemoteAPI) Then
             Dim sURI As String = "getvbditems/?server={0}&port={1}&username={2}&password={3}"
-            Dim lstVBDs As List(Of Obmeno.Core.VBDItem)
-            lstVBDs = PostAPIObject(Of VMItem, List(Of Obmeno.Core.VBDItem))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword)), oVMItem)
+            Dim lstVBDs As List(Of Obmeno.Core.Models.VBDItem)
+            lstVBDs = PostAPIObject(Of VMItem, List(Of Obmeno.Core.Models.VBDItem))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword)), oVMItem)
             Return lstVBDs
         Else
             Return m_oServer.GetVBDItems(oVMItem, sServer, iPort, sUsername, sPassword)
         End If
     End Function
 
-    Public Function GetMountPointPaths(sServer As String, iPort As Integer, sUsername As String, sPassword As String, iSSHPort As Integer, sSSHUsername As String, sSSHPassword As String) As List(Of Core.MountPointInfo)
+    Public Function GetMountPointPaths(sServer As String, iPort As Integer, sUsername As String, sPassword As String, iSSHPort As Integer, sSSHUsername As String, sSSHPassword As String) As List(Of Core.Models.MountPointInfo)
         If (UseRemoteAPI) Then
             Dim sURI As String = "getmountpointpaths/?server={0}&port={1}&username={2}&password={3}&sshport={4}&sshusername={5}&sshpassword={6}"
-            Dim lstMPPs As List(Of Obmeno.Core.MountPointInfo)
+            Dim lstMPPs As List(Of Obmeno.Core.Models.MountPointInfo)
 
             lstMPPs = GetAPIObject(Of List(Of MountPointInfo))(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword), iSSHPort, EncodeQueryValue(sSSHUsername), EncodeQueryValue(sSSHPassword)))
             Return lstMPPs
@@ -118,10 +119,10 @@ Public Class XenAPIProxy
         End If
     End Function
 
-    Public Function SetVIFs(sServer As String, iPort As Integer, sUsername As String, sPassword As String, sRestoredVMRef As String, lstMapping As List(Of NetworkMapping)) As Boolean
+    Public Function SetVIFs(sServer As String, iPort As Integer, sUsername As String, sPassword As String, sRestoredVMRef As String, lstMapping As List(Of Jobs.NetworkMapping)) As Boolean
         If (UseRemoteAPI) Then
             Dim sURI As String = "setvifs/?server={0}&port={1}&username={2}&password={3}&vmref={4}"
-            Return PostAPIObject(Of List(Of NetworkMapping), Boolean)(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword), EncodeQueryValue(sRestoredVMRef)), lstMapping)
+            Return PostAPIObject(Of List(Of Jobs.NetworkMapping), Boolean)(String.Format(sURI, EncodeQueryValue(sServer), iPort, EncodeQueryValue(sUsername), EncodeQueryValue(sPassword), EncodeQueryValue(sRestoredVMRef)), lstMapping)
         Else
             Return m_oServer.SetVIFs(sServer, iPort, sUsername, sPassword, sRestoredVMRef, lstMapping)
         End If

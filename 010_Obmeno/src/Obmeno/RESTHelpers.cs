@@ -14,7 +14,7 @@ namespace Obmeno
         internal static HttpClient GetHTTPClient(string uri, string apiKey = null)
         {
             HttpClient httpClient = new HttpClient { BaseAddress = new Uri(uri) };
-            httpClient.DefaultRequestHeaders.Add("API_KEY", FungusLic2.Lib.Settings.API_KEY);
+            httpClient.DefaultRequestHeaders.Add("API_KEY", CommonLicensing.Lib.Settings.API_KEY);
             return httpClient;
         }
 
