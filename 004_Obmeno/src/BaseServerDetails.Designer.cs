@@ -327,7 +327,7 @@ namespace Obmeno
             // 
             // btnBrowseForFile
             // 
-            _btnBrowseForFile.Image = My.Resources.Resources.folder_explore;
+            _btnBrowseForFile.Image = Resources.folder_explore;
             _btnBrowseForFile.Text = "Browse";
             _btnBrowseForFile.UniqueName = "D199FCF3B0A0421AF29EE08966AF4429";
             // 
@@ -396,7 +396,7 @@ namespace Obmeno
             _cmdAddServer.ToolTipValues.Description = "Save thes settings as a Saved Server";
             _cmdAddServer.ToolTipValues.EnableToolTips = true;
             _cmdAddServer.ToolTipValues.Heading = "Create Saved Server";
-            _cmdAddServer.ToolTipValues.Image = My.Resources.Resources.information_icon;
+            _cmdAddServer.ToolTipValues.Image = Resources.information_icon;
             _cmdAddServer.Values.Image = (System.Drawing.Image)resources.GetObject("_cmdAddServer.Values.Image");
             _cmdAddServer.Values.Text = " ";
             _cmdAddServer.Click += new EventHandler(cmdAddServer_Click);

@@ -1,4 +1,4 @@
-Imports Obmeno.Core.BackupJobManager
+Imports Obmeno.Core.JobManager
 Imports Obmeno.Core.Jobs
 
 Namespace Obmeno
@@ -6,7 +6,7 @@ Namespace Obmeno
 ''' Wraps an ObmenoJob for list display and adds scheduling and runtime fields that the job itself
 ''' does not hold.
 ''' </summary>
-Friend Class BoundJob
+Public Class BoundJob
     Private m_ObmenoJob As ObmenoJob
     Private m_eState As JobStateEnum
     Public Sub New(ByVal oBaseJob As ObmenoJob)
@@ -79,7 +79,7 @@ Friend Class BoundJob
     Public ReadOnly Property LastRunStatus As String
         Get
             ' Requires LastRun to be set on the job.
-            Return Me.m_ObmenoJob.LastRun.Status
+            Return Me.m_ObmenoJob.LastRun.StatusString
         End Get
     End Property
     Public ReadOnly Property LastRun As DateTime
@@ -103,7 +103,7 @@ Friend Class BoundJob
             If Me.LastStatusImageIndex = 5 Then
                 Return "Running"
             Else
-                Return Me.m_ObmenoJob.LastRun.Status
+                Return Me.m_ObmenoJob.LastRun.StatusString
             End If
         End Get
     End Property
@@ -135,12 +135,12 @@ Friend Class BoundJob
                 If Me.m_ObmenoJob.Backup.PerformDifferentialBackup Then
                     lst.Add(6)
                 Else
-                    If Me.m_ObmenoJob.VMs.CompressBeforeTransmit Then
+                    If Me.m_ObmenoJob.VMs.ServerCompression Then
                         lst.Add(8)
                     Else
                         lst.Add(7)
                     End If
-                    If Me.m_ObmenoJob.Backup.CompressAtClient Then
+                    If Me.m_ObmenoJob.Backup.ClientCompression Then
                         lst.Add(10)
                     Else
                         lst.Add(9)
@@ -187,13 +187,13 @@ Friend Class BoundJob
                     sb.AppendLine(CStr(Me.m_ObmenoJob.Backup.MaximumNoOfDifferentials.Value))
                 Else
                     sb.Append("Server Compression : ")
-                    If Me.m_ObmenoJob.VMs.CompressBeforeTransmit Then
+                    If Me.m_ObmenoJob.VMs.ServerCompression Then
                         sb.AppendLine("Yes")
                     Else
                         sb.AppendLine("No")
                     End If
                     sb.Append("Client Compression : ")
-                    If Me.m_ObmenoJob.Backup.CompressAtClient Then
+                    If Me.m_ObmenoJob.Backup.ClientCompression Then
                         sb.AppendLine("Yes")
                     Else
                         sb.AppendLine("No")
@@ -230,6 +230,6 @@ Friend Class BoundJob
     End Property
     Public Property ImageIndex As Integer
     Public Property LastStatusImageIndex As Integer
-    Public Property ProcForm As frmProcessing
+    Public Property ProcForm As Form
 End Class
 End Namespace

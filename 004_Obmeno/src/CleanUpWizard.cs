@@ -443,7 +443,7 @@ namespace Obmeno
 
                 Melvevan.Libraries.VelviTia.ApplicationFeedback.Logging.LogInfo($"Removing VM {vm.name_label} [{vm.uuid}]");
                 
-                XenAPITools.KillVMAndStorage(s, r);
+                XenAPITools.KillVMAndStorage(s, r, true);
             });
         }
 

@@ -96,6 +96,60 @@ Public Class DialogProxy
         Return ShowDialog(sTitle, sCaption, sBody, TaskDialogButton.Yes Or TaskDialogButton.No, eIcon)
     End Function
 
+    Public Shared Function ShowDialogOK(sTitle As String, sCaption As String, sBody As String, eIcon As CommonIcon) As CommonButtonResult
+        Return WindowsFormsAero.TaskDialog.TaskDialog.Show(sTitle, sCaption, sBody, CommonButton.OK, eIcon)
+    End Function
+
+    Public Shared Function ShowDialogYesNo(sTitle As String, sCaption As String, sBody As String, eIcon As CommonIcon) As CommonButtonResult
+        Return WindowsFormsAero.TaskDialog.TaskDialog.Show(sTitle, sCaption, sBody, CommonButton.Yes Or CommonButton.No, eIcon)
+    End Function
+
+    ''' <summary>
+    ''' The message box form of ShowDialogOK: the icon of a message box, the answer as a DialogResult.
+    ''' </summary>
+    Public Shared Function ShowOK(sTitle As String, sCaption As String, sBody As String, eIcon As MessageBoxIcon) As DialogResult
+        Return AsDialogResult(WindowsFormsAero.TaskDialog.TaskDialog.Show(sTitle, sCaption, sBody, CommonButton.OK, AsCommonIcon(eIcon)))
+    End Function
+
+    Public Shared Function ShowYesNo(sTitle As String, sCaption As String, sBody As String, eIcon As MessageBoxIcon) As DialogResult
+        Return AsDialogResult(WindowsFormsAero.TaskDialog.TaskDialog.Show(sTitle, sCaption, sBody, CommonButton.Yes Or CommonButton.No, AsCommonIcon(eIcon)))
+    End Function
+
+    ''' <summary>
+    ''' Reports an unexpected error (the program's error handler).
+    ''' </summary>
+    Public Shared Sub ShowError(ex As Exception)
+        ShowOK("An Unexpected Error occurred.", "Error", ex.Message, MessageBoxIcon.Error)
+    End Sub
+
+    Private Shared Function AsCommonIcon(eIcon As MessageBoxIcon) As CommonIcon
+        Select Case eIcon
+            Case MessageBoxIcon.Error
+                Return CommonIcon.Error
+            Case MessageBoxIcon.Warning
+                Return CommonIcon.Warning
+            Case MessageBoxIcon.Information, MessageBoxIcon.Question
+                Return CommonIcon.Information
+            Case Else
+                Return CommonIcon.None
+        End Select
+    End Function
+
+    Private Shared Function AsDialogResult(eResult As CommonButtonResult) As DialogResult
+        Select Case eResult
+            Case CommonButtonResult.OK
+                Return DialogResult.OK
+            Case CommonButtonResult.Yes
+                Return DialogResult.Yes
+            Case CommonButtonResult.No
+                Return DialogResult.No
+            Case CommonButtonResult.Cancel
+                Return DialogResult.Cancel
+            Case Else
+                Return DialogResult.None
+        End Select
+    End Function
+
 
 End Class
 End Namespace

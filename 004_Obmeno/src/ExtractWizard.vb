@@ -4,6 +4,7 @@ Imports Obmeno.Extraction
 Imports Obmeno.Core
 Imports DiscUtils.Xva
 Imports DiscUtils
+Imports DiscUtils.Streams
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Threading
@@ -829,7 +830,7 @@ Public Class ExtractWizard
         Try
 
             ' Get the Full Master file path
-            Dim bk As New Core.ObmenoFileInfo(sDiffFile)
+            Dim bk As New Core.ObmenoFiles.ObmenoFileInfo(sDiffFile)
             Dim sMasterLocation As String = bk.GetObmenoMaster(bk.ObmenoFile)
 
             ' Set Destination Paths
@@ -899,7 +900,7 @@ Public Class ExtractWizard
         Dim sOutput As String = ""
         Try
 
-            Dim bk As New Core.ObmenoFileInfo(sDiffFile)
+            Dim bk As New Core.ObmenoFiles.ObmenoFileInfo(sDiffFile)
 
             Dim sMasterLocation As String = bk.GetObmenoMaster(bk.ObmenoFile)
 

@@ -31,6 +31,13 @@ Public Class JobSchedule
         Return True
     End Function
 
+    ''' <summary>
+    ''' Loads the job's schedule from this machine's scheduler.
+    ''' </summary>
+    Public Sub LoadUI(oJob As ObmenoJob)
+        LoadUI(oJob, Nothing)
+    End Sub
+
     Public Sub LoadUI(oJob As ObmenoJob, oObmenoServerConfig As ObmenoServerConfig)
         Me.m_oJob = oJob
         Me.m_oJobAPI = New JobAPIProxy(oObmenoServerConfig)
@@ -58,6 +65,13 @@ Public Class JobSchedule
             DialogProxy.ShowDialog("Task Creation Error", "Error", "The following error occurred while creating the Task:" & ControlChars.NewLine & ControlChars.NewLine & ex.Message,
                        TaskDialogButton.OK, TaskDialogIcon.Stop)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' CommitSchedule for callers that await it.
+    ''' </summary>
+    Public Function CommitScheduleAsync(sJobUniqueId As String, sDescription As String) As Task(Of Boolean)
+        Return Task.FromResult(CommitSchedule(sJobUniqueId, sDescription))
     End Function
 
     Private Sub SyncUIToSettings()

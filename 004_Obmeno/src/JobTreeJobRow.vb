@@ -124,7 +124,7 @@ Public Class JobTreeJobRow
     Protected Overrides Sub UpdateParentDetails()
     End Sub
 
-    Private Function GetJobState(oBoundJob As BoundJob) As Core.BackupJobManager.JobStateEnum
+    Private Function GetJobState(oBoundJob As BoundJob) As JobManager.JobStateEnum
         Dim oProxy As New API.Proxy.JobAPIProxy(m_oCurrentServer)
 
         Return oProxy.GetJobState(oBoundJob.UniqueId)
@@ -167,9 +167,9 @@ Public Class JobTreeJobRow
             Dim strNextRunTime As String = BasicInfo.NextRunTime.ToString
             oBoundJob.NextRun = BasicInfo.NextRunTime
             oBoundJob.TaskId = BasicInfo.Id
-            oBoundJob.TaskEnabled = BasicInfo.Enabled
+            oBoundJob.TaskEnabled = Not BasicInfo.Paused
 
-            If BasicInfo.Enabled = True Then
+            If Not BasicInfo.Paused Then
                 oBoundJob.ImageIndex = 1
             Else
                 oBoundJob.ImageIndex = 3

@@ -105,12 +105,12 @@ Public Class JobWizard
     End Sub
 
     Private Sub wpObmenoBackupOptions_Commit(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs) Handles wpObmenoBackupOptions.Commit
-        Dim oAppLicenseProxy As API.Proxy.LocationsAPIPRoxy = New API.Proxy.LocationsAPIPRoxy(m_oObmenoServerConfig)
+        Dim oAppLicenseProxy As API.Proxy.ILocationsProxy = API.Proxy.ProxyFactory.CreateLocatonProxy(m_oObmenoServerConfig, Nothing)
 
         ' AndAlso shows the prompt only for the Obmeno file output when the path check fails.
         ' Answering No keeps the user on the page; Yes moves on with the path still missing. The
         ' check goes through the locations API proxy built from the server config.
-        If Me.ucBackupLocationType.ObmenoExportedFile AndAlso Not oAppLicenseProxy.PathExists(Me.cboBackupLocation.Text) AndAlso DialogProxy.ShowDialogYesNo("Location Check", "Warning", "The Location you selected does not exist, it will attempt to be created when the backup runs. If it cannot be created the Backup will fail." & vbCrLf & vbCrLf & "Are you sure you wish to continue", Global.WindowsFormsAero.TaskDialog.TaskDialogIcon.Warning) = Global.WindowsFormsAero.TaskDialog.Result.No Then
+        If Me.ucBackupLocationType.ObmenoExportedFile AndAlso Not Task.Run(Function() oAppLicenseProxy.PathExistsAsync(Me.cboBackupLocation.Text)).Result AndAlso DialogProxy.ShowDialogYesNo("Location Check", "Warning", "The Location you selected does not exist, it will attempt to be created when the backup runs. If it cannot be created the Backup will fail." & vbCrLf & vbCrLf & "Are you sure you wish to continue", Global.WindowsFormsAero.TaskDialog.TaskDialogIcon.Warning) = Global.WindowsFormsAero.TaskDialog.Result.No Then
             e.Cancel = True
         End If
     End Sub
@@ -119,7 +119,7 @@ Public Class JobWizard
         ' Rebuilt on each entry so the summary matches the current selection.
         lstMachines.Items.Clear()
 
-        For Each VMInfo As Core.VMItem In ucVMList.CheckedVMs
+        For Each VMInfo As VMItem In ucVMList.CheckedVMs
             lstMachines.Items.Add(VMInfo.DisplayName)
         Next
 
@@ -178,7 +178,7 @@ Public Class JobWizard
             Me.m_oJob.VMs.UseDynamicFilter = Me.ucVMList.UseDynamicFilter
             Me.m_oJob.VMs.DynamicFilter = Me.ucVMList.DynamicFilter
             If Not Me.m_oJob.VMs.UseDynamicFilter Then
-                For Each oVM As Core.VMItem In ucVMList.CheckedVMs
+                For Each oVM As VMItem In ucVMList.CheckedVMs
                     Me.m_oJob.VMs.IncludedVMs.Add(New Core.Jobs.VMInfo() With {.DisplayName = oVM.DisplayName, .UUID = oVM.UUID, .ExcludedVDIs = oVM.ExcludedVDIs, .ExcludeBeforeSnapshot = oVM.ExcludeBeforeSnapshot})
                 Next
             End If
@@ -214,8 +214,8 @@ Public Class JobWizard
                 Me.m_oJob.Backup.SnapshotOnly = True
             End If
 
-            Me.m_oJob.Backup.LocationPassword = Me.txtLocationPassword.Text
-            Me.m_oJob.Backup.LocationUserName = Me.txtLocationUserName.Text
+            Me.m_oJob.Backup.UNCPassword = Me.txtLocationPassword.Text
+            Me.m_oJob.Backup.UNCUserName = Me.txtLocationUserName.Text
             Me.m_oJob.Backup.RetentionCount = Convert.ToInt32(Me.nudRetentionCount.Value)
             Me.m_oJob.Backup.ApplyRetentionFirst = Me.chkPreRetention.Checked
             ' Always True; no page offers this option.
@@ -294,7 +294,7 @@ Public Class JobWizard
         Me.ucServerDetails.SSHUsername = Me.m_oJob.SourceServer.SSHUserName
         Me.ucServerDetails.SSHPassword = Me.m_oJob.SourceServer.SSHPassword
 
-        Me.ucServerDetails.Initialize(Me.m_oObmenoServerConfig, My.Application.SavedServers)
+        Me.ucServerDetails.Initialize(Me.m_oObmenoServerConfig, ObmenoCoreSettings.Instance.SavedServers)
         Me.ucVMList.DynamicFilter = Me.m_oJob.VMs.DynamicFilter
 
         If Me.m_oJob.Backup.SnapshotOnly Then
@@ -329,28 +329,28 @@ Public Class JobWizard
             End Select
         End If
         Me.txtServerSubDir.Text = Me.m_oJob.Backup.BackupSubLocation
-        Me.txtLocationPassword.Text = Me.m_oJob.Backup.LocationPassword
-        Me.txtLocationUserName.Text = Me.m_oJob.Backup.LocationUserName
+        Me.txtLocationPassword.Text = Me.m_oJob.Backup.UNCPassword
+        Me.txtLocationUserName.Text = Me.m_oJob.Backup.UNCUserName
 
 #Disable Warning BC42016
-        Me.nudRetentionCount.Value = Math.Max(1, Me.m_oJob.Backup.RetentionCount)
+        Me.nudRetentionCount.Value = Math.Max(1, CInt(Me.m_oJob.Backup.RetentionCount))
 #Enable Warning BC42016
         Me.chkPreRetention.Checked = Me.m_oJob.Backup.ApplyRetentionFirst
 
         ' Each combination of the two flags selects exactly one radio button.
-        If Not Me.m_oJob.VMs.CompressBeforeTransmit AndAlso Not Me.m_oJob.Backup.CompressAtClient Then
+        If Not Me.m_oJob.VMs.ServerCompression AndAlso Not Me.m_oJob.Backup.ClientCompression Then
             Me.optNoPreCompNoPostComp.Checked = True
-        ElseIf Not Me.m_oJob.VMs.CompressBeforeTransmit AndAlso Me.m_oJob.Backup.CompressAtClient Then
+        ElseIf Not Me.m_oJob.VMs.ServerCompression AndAlso Me.m_oJob.Backup.ClientCompression Then
             Me.optNoPreCompPostComp.Checked = True
-        ElseIf Me.m_oJob.VMs.CompressBeforeTransmit AndAlso Not Me.m_oJob.Backup.CompressAtClient Then
+        ElseIf Me.m_oJob.VMs.ServerCompression AndAlso Not Me.m_oJob.Backup.ClientCompression Then
             Me.optPreCompNoPostComp.Checked = True
-        ElseIf Me.m_oJob.VMs.CompressBeforeTransmit AndAlso Me.m_oJob.Backup.CompressAtClient Then
+        ElseIf Me.m_oJob.VMs.ServerCompression AndAlso Me.m_oJob.Backup.ClientCompression Then
             Me.optPreCompPostComp.Checked = True
         End If
 
 #Disable Warning BC42016
         ' The same lower bound of 1 applies to the differential file count.
-        Me.nudMaxDiffFiles.Value = Math.Max(1, Me.m_oJob.Backup.MaximumNoOfDifferentials)
+        Me.nudMaxDiffFiles.Value = Math.Max(1, CInt(Me.m_oJob.Backup.MaximumNoOfDifferentials))
 #Enable Warning BC42016
         ' A saved differential setting is dropped when the current licence, or an attached
         ' debugger, does not allow it. Re-saving the job then turns differentials off.
@@ -396,23 +396,23 @@ Public Class JobWizard
     End Sub
 
     ''' <summary>
-    ''' Maps the four radio buttons onto two flags. "Pre" is VMs.CompressBeforeTransmit (server
-    ''' side) and "Post" is Backup.CompressAtClient. JobWizard_Load applies the reverse mapping, so
+    ''' Maps the four radio buttons onto two flags. "Pre" is VMs.ServerCompression (server
+    ''' side) and "Post" is Backup.ClientCompression. JobWizard_Load applies the reverse mapping, so
     ''' both must change together.
     ''' </summary>
     Private Sub GetCompressionScenario()
         If Me.optNoPreCompNoPostComp.Checked Then
-            Me.m_oJob.VMs.CompressBeforeTransmit = False
-            Me.m_oJob.Backup.CompressAtClient = False
+            Me.m_oJob.VMs.ServerCompression = False
+            Me.m_oJob.Backup.ClientCompression = False
         ElseIf Me.optNoPreCompPostComp.Checked Then
-            Me.m_oJob.VMs.CompressBeforeTransmit = False
-            Me.m_oJob.Backup.CompressAtClient = True
+            Me.m_oJob.VMs.ServerCompression = False
+            Me.m_oJob.Backup.ClientCompression = True
         ElseIf Me.optPreCompNoPostComp.Checked Then
-            Me.m_oJob.VMs.CompressBeforeTransmit = True
-            Me.m_oJob.Backup.CompressAtClient = False
+            Me.m_oJob.VMs.ServerCompression = True
+            Me.m_oJob.Backup.ClientCompression = False
         ElseIf Me.optPreCompPostComp.Checked Then
-            Me.m_oJob.VMs.CompressBeforeTransmit = True
-            Me.m_oJob.Backup.CompressAtClient = True
+            Me.m_oJob.VMs.ServerCompression = True
+            Me.m_oJob.Backup.ClientCompression = True
         End If
     End Sub
     Private Sub cmdLocationBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLocationBrowse.Click
@@ -580,7 +580,7 @@ Public Class JobWizard
     End Sub
 
     Private Sub cmdServerBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdServerBrowse.Click
-        Dim oMount As Core.MountPointInfo
+        Dim oMount As MountPointInfo
 
         ' The menu is rebuilt on each click so it reflects the current type and server.
         Me.cmsLocations.Items.Clear()
@@ -592,7 +592,7 @@ Public Class JobWizard
                                             ' Each item carries its MountPointInfo in Tag. Picking
                                             ' one copies its RemotePath and enables the test
                                             ' button only when that path is not empty.
-                                            Dim item As Core.MountPointInfo = DirectCast(DirectCast(s, ToolStripMenuItem).Tag, Core.MountPointInfo)
+                                            Dim item As MountPointInfo = DirectCast(DirectCast(s, ToolStripMenuItem).Tag, MountPointInfo)
                                             Me.cboServerLocation.Text = item.RemotePath
                                             Me.cmdMountTest.Enabled = Me.cboServerLocation.Text <> ""
                                         End Sub
@@ -655,8 +655,8 @@ Public Class JobWizard
     ''' Only index 2 queries the server, using the connection and SSH details from the first page;
     ''' any other type returns an empty list.
     ''' </summary>
-    Private Function GetMounts() As List(Of Core.MountPointInfo)
-        Dim lstMounts As List(Of Core.MountPointInfo) = New List(Of Core.MountPointInfo)
+    Private Function GetMounts() As List(Of MountPointInfo)
+        Dim lstMounts As List(Of MountPointInfo) = New List(Of MountPointInfo)
         Dim oProxy As API.Proxy.XenAPIProxy = New API.Proxy.XenAPIProxy(m_oObmenoServerConfig)
 
 
@@ -710,7 +710,7 @@ Public Class JobWizard
 
     Private Sub cmdMountTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMountTest.Click
         Dim oProxy As API.Proxy.XenAPIProxy = New API.Proxy.XenAPIProxy(m_oObmenoServerConfig)
-        Dim oMountResult As Core.XenServerTestResult
+        Dim oMountResult As XenServerTestResult
         Dim eLocationType As eLocationType
 
         Try

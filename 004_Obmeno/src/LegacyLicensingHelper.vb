@@ -11,6 +11,7 @@ Public Class LegacyLicensingHelper
         None = -1
         Free = 0
         Basic = 1
+        HomeEdition = Basic
         Professional = 2
         Elite = 3
     End Enum

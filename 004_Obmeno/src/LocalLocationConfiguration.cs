@@ -155,7 +155,7 @@ namespace Obmeno
                   {
                       testResult = o;
                       return;
-                  }
+                  }, e => throw new ApplicationException(e)
                   );
                 // Silent callers still get the result back but see no window; failures still raise
                 // the error box either way.

@@ -101,7 +101,7 @@ Public Class MigrationWizard
         ucSrcServerDetails.SSHPort = m_oJob.SourceServer.SSHPort
         ucSrcServerDetails.Username = m_oJob.SourceServer.UserName
         ucSrcServerDetails.Password = m_oJob.SourceServer.Password
-        ucSrcServerDetails.Initialize(m_oObmenoServerConfig, My.Application.SavedServers)
+        ucSrcServerDetails.Initialize(m_oObmenoServerConfig, ObmenoCoreSettings.Instance.SavedServers)
 
         ucDestServerDetails.Server = m_oJob.Migrate.DestinationServer.ServerAddress
         ucDestServerDetails.Port = m_oJob.Migrate.DestinationServer.Port
@@ -112,7 +112,7 @@ Public Class MigrationWizard
         ucDestServerDetails.SSHPassword = m_oJob.Migrate.DestinationServer.SSHPassword
         ' The destination control gets a new list built from the saved servers, not the collection
         ' itself.
-        ucDestServerDetails.Initialize(m_oObmenoServerConfig, (From o As SavedServer In My.Application.SavedServers Select o).ToList())
+        ucDestServerDetails.Initialize(m_oObmenoServerConfig, (From o As SavedServer In ObmenoCoreSettings.Instance.SavedServers Select o).ToList())
 
         ucVMList.DynamicFilter = m_oJob.VMs.DynamicFilter
 
@@ -124,7 +124,7 @@ Public Class MigrationWizard
         chkShutdown.Checked = m_oJob.Migrate.ShutdownSourceMachine
         chkDeleteMachine.Checked = m_oJob.Migrate.DeleteSourceMachine
 
-        chkPreserveMAC.Checked = m_oJob.Migrate.WithRestore
+        chkPreserveMAC.Checked = m_oJob.Migrate.Preserve
         If m_oJob.Transfer.MaximumBytesPerSecond.HasValue Then
             chkLimitBandwidth.Checked = True
             ' This reverses the conversion used on commit. For example, a stored 52,428,800 bytes
@@ -195,10 +195,10 @@ Public Class MigrationWizard
             m_oJob.SourceServer.SSHPassword = ucSrcServerDetails.SSHPassword
             m_oJob.Migrate.ShutdownSourceMachine = chkShutdown.Checked
             m_oJob.Migrate.DeleteSourceMachine = chkDeleteMachine.Checked
-            m_oJob.Migrate.WithRestore = chkPreserveMAC.Checked
+            m_oJob.Migrate.Preserve = chkPreserveMAC.Checked
 
             ''Snapshot options
-            m_oJob.VMs.CompressBeforeTransmit = False
+            m_oJob.VMs.ServerCompression = False
             m_oJob.VMs.SnapshotType = ucPreBackupOptions.SnapshotType
             m_oJob.VMs.DoNotSnapShotHalted = ucPreBackupOptions.DoNotSnapshotHalted
             m_oJob.VMs.VMActionBeforeSnapshotting = ucPreBackupOptions.ActionBeforeSnapshot

@@ -89,7 +89,7 @@ public partial class MonthlySchedule : UserControl
                             
                             // Takes the first three letters of the enum name, for example
                             // "January" becomes "Jan".
-                            sText += Enum.GetName(typeof(MonthsOfYearEnum), monthEnum)[0..3];
+                            sText += Enum.GetName(typeof(MonthsOfYearEnum), monthEnum).Substring(0, 3);
                         }
                     }
                 }

@@ -29,9 +29,9 @@ Public Class NetworkMappingList
         Dim lviNet As ListViewItem
         Me.lvNets.Items.Clear()
 
-        Dim lstDestNetworks As List(Of Core.NetworkItem) = oAPIProxy.ListNetworks(oDestXenServerDetails.Server, oDestXenServerDetails.Port, oDestXenServerDetails.Username, oDestXenServerDetails.Password)
-        Dim lstVMNetworks As List(Of Core.NetworkItem) = oAPIProxy.ListNetworks(oDestXenServerDetails.Server, oDestXenServerDetails.Port, oDestXenServerDetails.Username, oDestXenServerDetails.Password, sVMRef)
-        For Each oSourceNetwork As Core.NetworkItem In lstVMNetworks
+        Dim lstDestNetworks As List(Of NetworkItem) = oAPIProxy.ListNetworks(oDestXenServerDetails.Server, oDestXenServerDetails.Port, oDestXenServerDetails.Username, oDestXenServerDetails.Password)
+        Dim lstVMNetworks As List(Of NetworkItem) = oAPIProxy.ListNetworks(oDestXenServerDetails.Server, oDestXenServerDetails.Port, oDestXenServerDetails.Username, oDestXenServerDetails.Password, sVMRef)
+        For Each oSourceNetwork As NetworkItem In lstVMNetworks
             ' Matches by name ignoring case; if several destination networks share the name, the
             ' first in the list wins.
             Dim res = lstDestNetworks.FirstOrDefault(Function(n) n.DisplayName.ToLower = oSourceNetwork.DisplayName.ToLower)
@@ -67,6 +67,19 @@ Public Class NetworkMappingList
 
     End Sub
 
+    ''' <summary>
+    ''' BuildDefaultMapping for this machine's XenAPI proxy, for callers that await it.
+    ''' </summary>
+    Public Function BuildDefaultMappingAsync(ByVal oDestServer As Core.Jobs.ServerDetails, ByVal sVMRef As String) As Task
+        BuildDefaultMapping(Nothing, New SavedServer(oDestServer), sVMRef)
+        Return Task.CompletedTask
+    End Function
+
+    Public Function BuildDefaultMappingAsync(ByVal oSrcServer As Core.Jobs.ServerDetails, ByVal oDestServer As Core.Jobs.ServerDetails, ByVal bReset As Boolean, ByVal lstSelection As List(Of Core.Jobs.NetworkMapping)) As Task
+        BuildDefaultMapping(Nothing, New SavedServer(oSrcServer), New SavedServer(oDestServer), bReset, lstSelection)
+        Return Task.CompletedTask
+    End Function
+
     Public Sub BuildDefaultMapping(ByVal oObmenoServerConfig As ObmenoServerConfig, ByVal oSrcXenServerDetails As SavedServer, ByVal oDestXenServerDetails As SavedServer, ByVal bReset As Boolean, ByVal lstSelection As List(Of Core.Jobs.NetworkMapping))
         Dim oAPIProxy As New API.Proxy.XenAPIProxy(oObmenoServerConfig)
         Dim lviNet As ListViewItem
@@ -76,10 +89,10 @@ Public Class NetworkMappingList
         If Me.lvNets.Items.Count = 0 OrElse bReset Then
             Me.lvNets.Items.Clear()
 
-            Dim lstDestNetworks As List(Of Core.NetworkItem) = oAPIProxy.ListNetworks(oDestXenServerDetails.Server, oDestXenServerDetails.Port, oDestXenServerDetails.Username, oDestXenServerDetails.Password)
-            Dim lstSrcNetworks As List(Of Core.NetworkItem) = oAPIProxy.ListNetworks(oSrcXenServerDetails.Server, oSrcXenServerDetails.Port, oSrcXenServerDetails.Username, oSrcXenServerDetails.Password)
+            Dim lstDestNetworks As List(Of NetworkItem) = oAPIProxy.ListNetworks(oDestXenServerDetails.Server, oDestXenServerDetails.Port, oDestXenServerDetails.Username, oDestXenServerDetails.Password)
+            Dim lstSrcNetworks As List(Of NetworkItem) = oAPIProxy.ListNetworks(oSrcXenServerDetails.Server, oSrcXenServerDetails.Port, oSrcXenServerDetails.Username, oSrcXenServerDetails.Password)
 
-            For Each oSourceNetwork As Core.NetworkItem In lstSrcNetworks
+            For Each oSourceNetwork As NetworkItem In lstSrcNetworks
                 ' A saved mapping takes precedence over a name match. If its destination UUID no
                 ' longer exists, the row shows <<None>> and does not fall back to the name.
                 Dim mapping = lstSelection.FirstOrDefault(Function(kvp) kvp.SrcNetworkUUID = oSourceNetwork.UUID)

@@ -1,6 +1,7 @@
 Namespace Obmeno
-Module ObjectListViewExtensions
+Public Module ObjectListViewExtensions
 
+    <Runtime.CompilerServices.Extension()>
     Sub ConfigureStandardOptions(oCtrl As BrightIdeasSoftware.ObjectListView, fCustomOptions As Action(Of BrightIdeasSoftware.ObjectListView), _
      Optional RightClickContextMenu As ContextMenuStrip = Nothing)
 
@@ -26,6 +27,7 @@ Module ObjectListViewExtensions
 
     End Sub
 
+    <Runtime.CompilerServices.Extension()>
     Sub SetMinimumColumnWidths(oCtrl As BrightIdeasSoftware.ObjectListView)
 
         For ik = 0 To oCtrl.Columns.Count - 1
@@ -37,6 +39,7 @@ Module ObjectListViewExtensions
 
     End Sub
 
+    <Runtime.CompilerServices.Extension()>
     Sub SetMinimumColumnWidths(oCtrl As BrightIdeasSoftware.ObjectListView, ByVal iBufferPercentage As Integer)
 
         For ik = 0 To oCtrl.Columns.Count - 1
@@ -50,6 +53,7 @@ Module ObjectListViewExtensions
 
     End Sub
 
+    <Runtime.CompilerServices.Extension()>
     Sub SetMinimumColumnWidth(oCtrl As BrightIdeasSoftware.OLVColumn, ByVal sExpectedContent As String, _
      Optional ByVal iBufferPercentage As Integer = 1)
 
@@ -61,6 +65,7 @@ Module ObjectListViewExtensions
 
     End Sub
 
+    <Runtime.CompilerServices.Extension()>
     Sub SetExpectedColumnWidth(oCtrl As BrightIdeasSoftware.OLVColumn, ByVal sExpectedContent As String, _
      Optional ByVal iBufferPercentage As Integer = 1, Optional ByVal iOffset As Integer = 0)
 
@@ -72,9 +77,10 @@ Module ObjectListViewExtensions
 
     End Sub
 
+    <Runtime.CompilerServices.Extension()>
     Sub PopulateObjects(oCtrl As BrightIdeasSoftware.ObjectListView, objects As IEnumerable, _
-     olvcSortColumn As BrightIdeasSoftware.OLVColumn, eSortOrder As SortOrder, _
-      eColumnAutoSize As ColumnHeaderAutoResizeStyle)
+     olvcSortColumn As BrightIdeasSoftware.OLVColumn, Optional eSortOrder As SortOrder = SortOrder.Ascending, _
+      Optional eColumnAutoSize As ColumnHeaderAutoResizeStyle = ColumnHeaderAutoResizeStyle.ColumnContent)
 
         ' Sort settings, data and column sizing are applied inside one update.
         oCtrl.BeginUpdate()

@@ -3,10 +3,10 @@ using System.Collections.Generic;
 using System.Configuration;
 using System.Linq;
 using System.Windows.Forms;
-using DiscUtils.Complete;
+using DiscUtils.Setup;
 using Melvevan.Libraries.VelviTia.ApplicationFeedback;
 using Melvevan.Libraries.VelviTia.UI;
-using FungusLic2.Lib;
+using CommonLicensing.Lib;
 using Obmeno.APIInteraction;
 using Obmeno.Core;
 using Obmeno.Core.Settings;
@@ -33,7 +33,7 @@ namespace Obmeno
             PerformStartupActions();
 
             Application.EnableVisualStyles();
-            Application.SetHighDpiMode(HighDpiMode.PerMonitorV2);
+
             Application.SetCompatibleTextRenderingDefault(false);
             Application.Run(new frmObmeno());
         }
@@ -80,7 +80,8 @@ namespace Obmeno
             {
                 Obmeno.Core.Globals.ConfigureLogging("logging.config", string.Equals(ConfigurationManager.AppSettings["SeqLogging"], "true", StringComparison.OrdinalIgnoreCase));
 
-                SetupHelper.SetupComplete();
+                // Registers the disk formats of the DiscUtils modules at hand.
+                SetupHelper.RegisterAssembly(typeof(DiscUtils.VirtualDisk).Assembly);
 
                 LicensingManager.GetDeviceGUIDMethod = Melvevan.Libraries.VelviTia.UI.Globals.GetWindowsGUIDMethod;  
 

@@ -332,7 +332,7 @@ namespace Obmeno
                 return;
 
             // Re-checks VM, storage and schedule even if those tabs were never visited.
-            if (!CheckVMSelection(ucVMList, true) || !CheckSRSelection(ucSRList, true) || !CheckSchedule(ucSchedule))
+            if (!CheckVMSelection(ucVMList, true) || !CheckSRSelection(ucSRList, true) || !CheckSchedule(ucSchedule, true))
                 return;
 
             // A new job is created here so that UniqueID exists before the schedule is committed

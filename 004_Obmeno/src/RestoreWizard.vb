@@ -6,6 +6,9 @@ Imports Melvevan.Libraries.VelviTia.ErrorHandling
 Imports Obmeno.API.Proxy
 Imports Obmeno.Core
 Imports Obmeno.Core.Jobs
+Imports Obmeno.Core.JobProcessors
+Imports Obmeno.Core.VMProcessors
+Imports Obmeno.Core.Models.MultiFSBrowser
 Imports ComponentFactory.Krypton.Toolkit
 Imports WindowsFormsAero.TaskDialog
 Imports Microsoft.AspNet.SignalR.Client
@@ -14,10 +17,10 @@ Namespace Obmeno
 Public Class RestoreWizard
 
     Private m_oJob As ObmenoJob
-    Private m_oProcessor As BaseProcessor
+    Private m_oProcessor As BaseJobProcessor
     Private m_oProcessingHub As HubConnection
 
-    Private m_eLocationType As RestoreSettings.eRestoreLocationType
+    Private m_eLocationType As AccessibilityTypeEnum
     Private m_eLicMode As LegacyLicensingHelper.LicenseMode = LegacyLicensingHelper.LicenseMode.None
     Private m_oObmenoServerConfig As ObmenoServerConfig
 
@@ -98,7 +101,7 @@ Public Class RestoreWizard
 
         chkStartAfter.Checked = False
 
-        ucServerDetails.Initialize(m_oObmenoServerConfig, My.Application.SavedServers)
+        ucServerDetails.Initialize(m_oObmenoServerConfig, ObmenoCoreSettings.Instance.SavedServers)
 
         PerfChartHelper.ConfigureChart(spcChart)
 
@@ -119,7 +122,7 @@ Public Class RestoreWizard
     Private Sub cmdStart_Click(sender As Object, e As EventArgs) Handles cmdStart.Click
 
         If IsNothing(m_oJob) Then
-            m_oJob = New ObmenoJob(ObmenoJob.JobTypeEnum.RestoreJob)
+            m_oJob = New ObmenoJob(ObmenoJob.JobTypeEnum.Restore)
         End If
 
         m_oJob.SourceServer.ServerAddress = ucServerDetails.Server
@@ -133,8 +136,9 @@ Public Class RestoreWizard
         m_oJob.Restore.StartMachine = chkStartAfter.Checked
         m_oJob.Restore.WithRestore = False
         m_oJob.Restore.StorageId = ucSRList.SelectedItems(0).Tag
-        m_oJob.Restore.ObmenoFile = ktxtLocation.Text
-        m_oJob.Restore.LocationType = m_eLocationType
+        ' The location type follows from the folder (RestoreSettings.BasePath).
+        m_oJob.Restore.BasePath = Path.GetDirectoryName(ktxtLocation.Text)
+        m_oJob.Restore.ObmenoFileName = Path.GetFileName(ktxtLocation.Text)
         m_oJob.Restore.WithRestore = chkWithRestore.Checked
         m_oJob.Restore.TempFolder = ktxtWorkFolder.Text
         m_oJob.Transfer.MaximumBytesPerSecond = Nothing
@@ -152,24 +156,24 @@ Public Class RestoreWizard
     Private Sub ExecuteJob()
 
         If m_oObmenoServerConfig Is Nothing Then
-            m_oProcessor = BaseProcessor.CreateProcessor(m_oJob)
+            m_oProcessor = BaseJobProcessor.CreateProcessor(m_oJob)
             AddHandler m_oProcessor.Started, AddressOf Started
             AddHandler m_oProcessor.Complete, AddressOf Complete
             AddHandler m_oProcessor.Update, AddressOf UpdateStatus
-            AddHandler m_oProcessor.Progress, AddressOf Progress
+            AddHandler m_oProcessor.Update, AddressOf Progress
             AddHandler m_oProcessor.VMProgress, AddressOf VMProgress
 
-            m_oProcessor.ProcessJobAsync(m_oJob, Nothing)
+            m_oProcessor.ProcessJobAsync(m_oJob)
 
         Else
             m_oProcessingHub = New HubConnection(BaseURI(m_oObmenoServerConfig.Host, m_oObmenoServerConfig.Port))
             Dim oProxy = m_oProcessingHub.CreateHubProxy("ProcessingHub")
 
-            oProxy.On(Of ProcessorStatus)("Started", Sub(s) Started(Nothing, s))
-            oProxy.On(Of ProcessorStatus)("Complete", Sub(s) Complete(Nothing, s))
-            oProxy.On(Of ProcessorStatus)("UpdateStatus", Sub(s) UpdateStatus(Nothing, s))
-            oProxy.On(Of ProcessorStatus)("Progress", Sub(s) Progress(Nothing, s))
-            oProxy.On(Of ProcessorStatus)("VMProgress", Sub(s) VMProgress(Nothing, s))
+            oProxy.On(Of JobStatus)("Started", Sub(s) Started(Nothing, s))
+            oProxy.On(Of JobStatus)("Complete", Sub(s) Complete(Nothing, s))
+            oProxy.On(Of JobStatus)("UpdateStatus", Sub(s) UpdateStatus(Nothing, s))
+            oProxy.On(Of JobStatus)("Progress", Sub(s) Progress(Nothing, s))
+            oProxy.On(Of VMStatus)("VMProgress", Sub(s) VMProgress(Nothing, s))
 
             m_oProcessingHub.Start().Wait()
 
@@ -239,7 +243,7 @@ Public Class RestoreWizard
 
     Private Sub wpRestoreLocation_Initialize(sender As Object, e As AeroWizard.WizardPageInitEventArgs) Handles wpRestoreLocation.Initialize
         If Debugger.IsAttached OrElse LegacyLicensingHelper.GetLicensedMode = LegacyLicensingHelper.LicenseMode.Professional Then
-            kcboObmeNoServers.DataSource = My.Application.SavedObmenoServers
+            kcboObmeNoServers.DataSource = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of ObmenoServerConfig))(My.Settings.SavedObmenoServerConfig)
             kcboObmeNoServers.DisplayMember = "DisplayName"
 
             If m_oObmenoServerConfig IsNot Nothing Then
@@ -268,12 +272,12 @@ Public Class RestoreWizard
 #End Region
 
 #Region "Processing"
-    Private Delegate Sub Started_Delegate(sender As BaseProcessor,
-                                          oStatus As ProcessorStatus)
+    Private Delegate Sub Started_Delegate(sender As Object,
+                                          oStatus As JobStatus)
 
 
-    Private Sub Started(sender As BaseProcessor,
-                        oStatus As ProcessorStatus)
+    Private Sub Started(sender As Object,
+                        oStatus As JobStatus)
 
         If Me.InvokeRequired = True Then
             Dim d As New Started_Delegate(AddressOf Started)
@@ -296,12 +300,12 @@ Public Class RestoreWizard
 
     End Sub
 
-    Private Delegate Sub Complete_Delegate(sender As BaseProcessor,
-                                              oStatus As ProcessorStatus)
+    Private Delegate Sub Complete_Delegate(sender As Object,
+                                              oStatus As JobStatus)
 
 
-    Private Sub Complete(sender As BaseProcessor,
-                         oStatus As ProcessorStatus)
+    Private Sub Complete(sender As Object,
+                         oStatus As JobStatus)
 
         If Me.InvokeRequired = True Then
             Dim d As New Complete_Delegate(AddressOf Complete)
@@ -313,14 +317,14 @@ Public Class RestoreWizard
 
         spcChart.Progress = 0
         lblStatus.Text = "Complete."
-        Dim sLog = oStatus.ProcessingLog.ToString()
+        Dim sLog = If(File.Exists(oStatus.LogFile), File.ReadAllText(oStatus.LogFile), oStatus.LastMessage)
         sLog = sLog.Replace(vbLf, Environment.NewLine)
         txtResults.Text = sLog
         cmdStart.Enabled = True
         wpProcessing.AllowBack = True
         wiz.CancelButtonText = "Close"
 
-        If oStatus.Success.Value Then
+        If oStatus.OverallStatus < LastRun.RunStatusEnum.CompleteWithErrors Then
             m_sRestoredVMRef = oStatus.RestoredVMRef
 
             wiz.NextPage(wpNetwork)
@@ -336,11 +340,11 @@ Public Class RestoreWizard
 
     End Sub
 
-    Private Delegate Sub UpdateStatus_Delegate(sender As BaseProcessor,
-                                          oStatus As ProcessorStatus)
+    Private Delegate Sub UpdateStatus_Delegate(sender As Object,
+                                          oStatus As JobStatus)
 
-    Private Sub UpdateStatus(sender As BaseProcessor,
-                       oStatus As ProcessorStatus)
+    Private Sub UpdateStatus(sender As Object,
+                       oStatus As JobStatus)
 
         If Me.InvokeRequired = True Then
             Dim d As New UpdateStatus_Delegate(AddressOf UpdateStatus)
@@ -350,18 +354,18 @@ Public Class RestoreWizard
 
         End If
 
-        lblFileName.Text = oStatus.RestoringFrom
+        lblFileName.Text = m_oJob.Restore.ObmenoFileName
 
         lblStatus.Text = oStatus.LastMessage
 
     End Sub
 
-    Private Delegate Sub Progress_Delegate(sender As BaseProcessor,
-                                              oStatus As ProcessorStatus)
+    Private Delegate Sub Progress_Delegate(sender As Object,
+                                              oStatus As JobStatus)
 
 
-    Private Sub Progress(sender As BaseProcessor,
-                         oStatus As ProcessorStatus)
+    Private Sub Progress(sender As Object,
+                         oStatus As JobStatus)
 
         If Me.InvokeRequired = True Then
             Dim d As New Progress_Delegate(AddressOf Progress)
@@ -371,16 +375,16 @@ Public Class RestoreWizard
 
         End If
 
-        pbOverall.Value = (oStatus.Progress * 100)
+        If oStatus.OverallProgress.HasValue Then pbOverall.Value = CInt(oStatus.OverallProgress)
 
     End Sub
 
 
-    Private Delegate Sub VMProgress_Delegate(sender As BaseProcessor,
-                                              oStatus As ProcessorStatus)
+    Private Delegate Sub VMProgress_Delegate(sender As Object,
+                                              oStatus As VMStatus)
 
-    Public Sub VMProgress(sender As BaseProcessor,
-                          oStatus As ProcessorStatus)
+    Public Sub VMProgress(sender As Object,
+                          oStatus As VMStatus)
 
         If Me.InvokeRequired = True Then
             Dim d As New VMProgress_Delegate(AddressOf VMProgress)
@@ -391,22 +395,22 @@ Public Class RestoreWizard
         End If
 
 
-        If Not oStatus.VM.Progress Is Nothing Then
-            spcChart.Progress = oStatus.VM.Progress * 100
-            pbOverall.Value = oStatus.VM.Progress * 100
+        If Not oStatus.Percentage Is Nothing Then
+            spcChart.Progress = oStatus.Percentage
+            pbOverall.Value = oStatus.Percentage
         End If
 
-        lblDuration.Text = General.ReduceTime(oStatus.VM.Duration)
-        lblETA.Text = General.ReduceTime(oStatus.VM.EstimatedDuration)
-        lblTransfered.Text = General.ReduceBytes(oStatus.VM.BytesRead)
+        lblDuration.Text = General.ReduceTime(oStatus.Duration)
+        lblETA.Text = General.ReduceTime(oStatus.EstimatedDuration)
+        lblTransfered.Text = General.ReduceBytes(oStatus.BytesProcessed)
 
-        lblRate.Text = General.ReduceBytes(oStatus.VM.Rate) & "/s"
-        lblAvgRate.Text = General.ReduceBytes(oStatus.VM.AverageRate) & "/s"
+        lblRate.Text = General.ReduceBytes(oStatus.Rate) & "/s"
+        lblAvgRate.Text = General.ReduceBytes(oStatus.AverageRate) & "/s"
 
 
         'Update Chart
-        If Double.IsInfinity(oStatus.VM.Rate) = False Then
-            spcChart.AddValue("Rate", oStatus.VM.Rate)
+        If Double.IsInfinity(oStatus.Rate) = False Then
+            spcChart.AddValue("Rate", oStatus.Rate)
         End If
         If m_bPerfCountersReady = True Then spcChart.AddValue("CPU", m_pcCPU.NextValue)
 
@@ -416,7 +420,7 @@ Public Class RestoreWizard
         If Not m_oProcessor Is Nothing Then
             If DialogProxy.ShowDialogYesNo("Are you sure you wish to abort the Restore Job?", "Abort Restore", "Choosing 'Yes' will abort the Restoration Job.  It may take a few moments to complete the Abort request.", TaskDialogIcon.Information) = Result.Yes Then
 
-                m_oProcessor.Abort = True
+                m_oProcessor.Aborted = True
                 cmdAbort.Enabled = False
 
             End If

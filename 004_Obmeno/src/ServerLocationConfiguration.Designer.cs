@@ -438,14 +438,14 @@ namespace Obmeno
             // 
             // _btnRemoteBrowse
             // 
-            this._btnRemoteBrowse.Image = global::Obmeno.My.Resources.Resources.folder_explore;
+            this._btnRemoteBrowse.Image = global::Obmeno.Resources.folder_explore;
             this._btnRemoteBrowse.Text = "Browse";
             this._btnRemoteBrowse.UniqueName = "D199FCF3B0A0421AF29EE08966AF4429";
             this._btnRemoteBrowse.Click += this.btnRemoteBrowse_Click;
             // 
             // _btnPresets
             // 
-            this._btnPresets.Image = global::Obmeno.My.Resources.Resources.light_bulb;
+            this._btnPresets.Image = global::Obmeno.Resources.light_bulb;
             this._btnPresets.Text = "Presets";
             this._btnPresets.UniqueName = "7351CCFBED30435B6C9D6313E753B58E";
             this._btnPresets.Click += this.btnRemoreBrowse_ClickAsync;

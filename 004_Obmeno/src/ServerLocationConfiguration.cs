@@ -12,6 +12,7 @@ using System.Windows.Forms;
 using System.Threading.Tasks;
 using Obmeno.Core.Models;
 using DiscUtils.Xva;
+using Obmeno.Core.Models.MultiFSBrowser;
 
 namespace Obmeno
 {
@@ -112,13 +113,13 @@ namespace Obmeno
             {
                 foreach (var savedLocation in _savedPaths)
                 {
-                    var tsi = new ToolStripMenuItem($"{savedLocation.RootPath}  {savedLocation.SubPath}");
+                    var tsi = new ToolStripMenuItem($"{savedLocation.RootPath}");
                     tsi.Tag = savedLocation;
                     tsi.Click += new EventHandler((s, a) =>
                     {
                         var h = (SavedLocation)((ToolStripMenuItem)s).Tag;
                         txtRootPath.Text = h.RootPath;
-                        txtLocationSubDir.Text = h.SubPath;
+
                         txtLocationDomain.Text = h.Domain;
                         txtLocationUserName.Text = h.Username;
                         txtLocationPassword.Text = h.Password;
@@ -228,13 +229,13 @@ namespace Obmeno
         }
 
         // Property to return location type based on the Root Path entered
-        public BaseLocationBrowser.LocationTypeEnum LocationType
+        public AccessibilityTypeEnum LocationType
         {
             get
             {
                 // The location type is derived from the root path text each time it is read, so it
                 // always reflects the current entry.
-                return BaseLocationBrowser.GetLocationType(RootPath);
+                return PathInfo.GetAccessibilityType(RootPath);
             }
         }
 
@@ -329,7 +330,7 @@ namespace Obmeno
             {
                 Cursor.Current = Cursors.AppStarting;
                 var result = await CheckPathAsync();
-                using (var f = new frmLocalLocationTest(result))
+                using (var f = new frmLocalLocationTest(new PathTestResult { Tests = result.Tests.Select(t => new TestResult(t.TestName) { Message = t.Message, Status = t.Status }).ToList() }))
                 {
                     f.ShowDialog(this);
                 }

@@ -37,19 +37,19 @@ Public Class VMList
                                    ' stopped icon, and any unlisted state keeps 3.
                                    Dim returnvalue As Int32 = 3 ' VM icon - Virtual Machine
                                    Dim oVMItem As VMItem = CType(o, VMItem)
-                                   If oVMItem.IsTemplate Then
+                                   If oVMItem.VMType = VMItem.VMTypeEnum.Template Then
                                        returnvalue = 4 'User Template icon
                                    Else
                                        Select Case oVMItem.StateEnum
-                                           Case VMItem.PowerState.Halted
+                                           Case XenAPI.vm_power_state.Halted
                                                returnvalue = 0
-                                           Case VMItem.PowerState.Suspended
+                                           Case XenAPI.vm_power_state.Suspended
                                                returnvalue = 1
-                                           Case VMItem.PowerState.Running
+                                           Case XenAPI.vm_power_state.Running
                                                returnvalue = 2
-                                           Case VMItem.PowerState.Paused
+                                           Case XenAPI.vm_power_state.Paused
                                                returnvalue = 0
-                                           Case VMItem.PowerState.Unknown
+                                           Case XenAPI.vm_power_state.unknown
                                                returnvalue = 3
                                        End Select
                                    End If
@@ -92,9 +92,19 @@ Public Class VMList
 
     End Sub
 
-    Public ReadOnly Property CheckedVMs() As IList
+    ''' <summary>
+    ''' ListVMs for this machine's XenAPI proxy, with the job's dynamic filter, for callers that
+    ''' await it.
+    ''' </summary>
+    Public Function ListVMsAsync(ByVal oServer As Core.Jobs.ServerDetails, ByVal lstSavedSelection As List(Of VMInfo), ByVal sDynamicFilter As String, ByVal bFailOnNoVMs As Boolean) As Task
+        Me.DynamicFilter = sDynamicFilter
+        ListVMs(Nothing, New SavedServer(oServer), lstSavedSelection)
+        Return Task.CompletedTask
+    End Function
+
+    Public ReadOnly Property CheckedVMs() As List(Of VMItem)
         Get
-            Return Me.tlvVMs.CheckedObjects
+            Return Me.tlvVMs.CheckedObjects.Cast(Of VMItem).ToList()
         End Get
     End Property
 
@@ -193,7 +203,7 @@ Public Class VMList
 
             ' A filter match decides inclusion on its own, ignoring the saved selection, and can
             ' set Included to False.
-            oVMItem.Included = BaseExportProcessor.IsFilterMatch(Me.txtDynamicFilter.Text, oVMItem.DisplayName, oVMItem.DisplayName, oVMItem.Tags.ToArray)
+            oVMItem.Included = JobProcessors.BaseExportJobProcessor.IsFilterMatch(Me.txtDynamicFilter.Text, oVMItem)
 
         Else
 
@@ -253,7 +263,7 @@ Public Class VMList
 
             ' Objects that are not VMItem always pass, here and in MachineFilter.
             If (TypeOf modelObject Is VMItem) Then
-                Return (CType(modelObject, VMItem)).IsTemplate
+                Return (CType(modelObject, VMItem)).VMType = VMItem.VMTypeEnum.Template
 
             Else
                 Return True
@@ -268,7 +278,7 @@ Public Class VMList
           Implements IModelFilter.Filter
 
             If (TypeOf modelObject Is VMItem) Then
-                Return Not (CType(modelObject, VMItem)).IsTemplate
+                Return (CType(modelObject, VMItem)).VMType <> VMItem.VMTypeEnum.Template
 
             Else
                 Return True

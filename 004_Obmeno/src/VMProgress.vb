@@ -2,6 +2,7 @@ Imports SuperPerformanceChart
 Imports System.Threading
 Imports Melvevan.Libraries.VelviTia
 Imports Obmeno.Core
+Imports Obmeno.Core.VMProcessors
 
 Namespace Obmeno
 ''' <summary>
@@ -40,12 +41,12 @@ Public Class VMProgress
 #Region "Progress Updates"
 
     'Need a delegate because progress comes in from a different thread
-    Private Delegate Sub Progress_Delegate(ByVal sender As BaseProcessor, ByVal oStatus As ProcessorStatus)
-    Public Sub Progress(ByVal sender As BaseProcessor, ByVal oStatus As ProcessorStatus)
+    Private Delegate Sub Progress_Delegate(ByVal sender As Object, ByVal oStatus As VMStatus)
+    Public Sub Progress(ByVal sender As Object, ByVal oStatus As VMStatus)
 
         ' Statuses for any other job are dropped here, before marshalling, so they never cost a
         ' UI-thread call.
-        If Me.m_oJob.UniqueID <> oStatus.JobUniqueId Then
+        If Me.m_oJob.UniqueID <> oStatus.JobUUID Then
             Return
         End If
 
@@ -59,19 +60,19 @@ Public Class VMProgress
 
             Me.tlpStats.SuspendLayout() 'For performance
 
-            ' Progress is a fraction, so 0.4257 becomes 42.57 and rounds to 43. The bar only
-            ' accepts 0 to 100; outside that the setter throws.
-            If oStatus.VM.Progress.HasValue Then nPercent = CInt(oStatus.VM.Progress * 100)
+            ' Percentage is 0 to 100, so 42.57 rounds to 43. The bar only accepts 0 to 100; outside
+            ' that the setter throws.
+            If oStatus.Percentage.HasValue Then nPercent = CInt(oStatus.Percentage)
 
             ' With no progress value the bar keeps its last position.
             If nPercent.HasValue Then Me.pbProgress.Value = CInt(nPercent)
 
-            Me.lblDownloaded.Text = General.ReduceBytes(oStatus.VM.BytesRead)
-            Me.lblBackupSize.Text = General.ReduceBytes(oStatus.VM.BytesWritten)
-            Me.lblRunTime.Text = General.ReduceTime(oStatus.VM.Duration)
-            Me.lblETA.Text = General.ReduceTime(oStatus.VM.EstimatedDuration)
-            Me.lblRate.Text = General.ReduceBytes(oStatus.VM.Rate) & "/s"
-            Me.lblAvgRate.Text = General.ReduceBytes(oStatus.VM.AverageRate) & "/s"
+            Me.lblDownloaded.Text = General.ReduceBytes(oStatus.BytesProcessed)
+            Me.lblBackupSize.Text = General.ReduceBytes(oStatus.BytesProcessed)
+            Me.lblRunTime.Text = General.ReduceTime(oStatus.Duration)
+            Me.lblETA.Text = General.ReduceTime(oStatus.EstimatedDuration)
+            Me.lblRate.Text = General.ReduceBytes(oStatus.Rate) & "/s"
+            Me.lblAvgRate.Text = General.ReduceBytes(oStatus.AverageRate) & "/s"
 
             If m_oJob.Transfer.MaximumBytesPerSecond IsNot Nothing Then
                 Me.lblAvgRate.Text &= " Limit: " & General.ReduceBytes(m_oJob.Transfer.MaximumBytesPerSecond.Value) & "/s"
@@ -79,7 +80,7 @@ Public Class VMProgress
 
             ' A chart error is caught so ResumeLayout below still runs.
             Try
-                spcChart.AddValue("Rate", oStatus.VM.Rate)
+                spcChart.AddValue("Rate", oStatus.Rate)
             Catch ex As Exception
 
             End Try

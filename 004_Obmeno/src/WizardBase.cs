@@ -47,7 +47,7 @@ namespace Obmeno
             string message = string.Empty;
             // A successful test gives an empty message, so no warning is shown and the result is
             // true.
-            if (result.Status != TestStatus.Success)
+            if (result.Status != XenServerTestResult.ResultStatus.Success)
                 message = result.Message;
 
             return WarnWithMessageAndRespond(caption, message, allowOverride);

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 using Krypton.Toolkit;
-using VelviTia;
+using Melvevan.Libraries.VelviTia;
 using Obmeno.Core;
 using Obmeno.Core.Models;
 

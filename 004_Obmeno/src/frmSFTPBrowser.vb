@@ -1,5 +1,7 @@
 Imports Obmeno.Core
 Imports Obmeno.Core.Jobs.RestoreSettings
+Imports Obmeno.Core.Models.MultiFSBrowser
+Imports Obmeno.Core.Jobs
 Imports Obmeno.API.Proxy
 
 Namespace Obmeno
@@ -19,7 +21,7 @@ Public Class frmSFTPBrowser
     Private m_sPath As String
     Private m_bPathIsFixed As Boolean
     Private m_bFoldersOnly As Boolean
-    Private m_eLocationType As eRestoreLocationType
+    Private m_eLocationType As AccessibilityTypeEnum
     Private m_oXenAPIProxy As XenAPIProxy
     Private m_oXenDetails As SavedServer
     Private m_oObmenoServerConfig As ObmenoServerConfig
@@ -43,6 +45,61 @@ Public Class frmSFTPBrowser
         m_bFoldersOnly = bFoldersOnly
     End Sub
 
+    ''' <summary>
+    ''' Browses the host of oServer through this machine's proxy, starting at sRootPath joined with
+    ''' sSubPath; with hostOnly, only the host's own file system is offered.
+    ''' </summary>
+    Public Sub Initialize(ByVal oServer As ServerDetails, ByVal sRootPath As String, ByVal sDomain As String, ByVal sUserName As String, ByVal sPassword As String, ByVal hostOnly As Boolean, ByVal bFoldersOnly As Boolean)
+        Initialize(oServer, sRootPath, "", sDomain, sUserName, sPassword, hostOnly, bFoldersOnly)
+    End Sub
+
+    Public Sub Initialize(ByVal oServer As ServerDetails, ByVal sRootPath As String, ByVal sSubPath As String, ByVal sDomain As String, ByVal sUserName As String, ByVal sPassword As String, ByVal hostOnly As Boolean, ByVal bFoldersOnly As Boolean)
+        Initialize(Nothing, If(oServer Is Nothing, New SavedServer(), New SavedServer(oServer)), If(String.IsNullOrEmpty(sRootPath), "/", sRootPath & sSubPath), False, bFoldersOnly)
+        m_sDomain = sDomain
+        txtLocationUserName.Text = sUserName
+        txtLocationPassword.Text = sPassword
+        cboLocationType.Enabled = Not hostOnly
+    End Sub
+
+    Private m_sDomain As String
+
+    ''' <summary>
+    ''' The root of the chosen location: the share for CIFS and NFS, else the browsed root.
+    ''' </summary>
+    Public ReadOnly Property SelectedBasePath() As String
+        Get
+            Return If(cboLocationType.SelectedIndex = 1 OrElse cboLocationType.SelectedIndex = 2, cboLocation.Text, m_sPath)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The chosen folder below the browsed root.
+    ''' </summary>
+    Public ReadOnly Property SelectedSubPath() As String
+        Get
+            Dim sPath As String = If(SelectedPath, "")
+            Return If(Not String.IsNullOrEmpty(m_sPath) AndAlso sPath.StartsWith(m_sPath), sPath.Substring(m_sPath.Length), "")
+        End Get
+    End Property
+
+    Public ReadOnly Property SelectedDomain() As String
+        Get
+            Return m_sDomain
+        End Get
+    End Property
+
+    Public ReadOnly Property SelectedUserName() As String
+        Get
+            Return txtLocationUserName.Text
+        End Get
+    End Property
+
+    Public ReadOnly Property SelectedPassword() As String
+        Get
+            Return txtLocationPassword.Text
+        End Get
+    End Property
+
     Public ReadOnly Property SelectedPath() As String
         Get
             Return ucSSHBrowser.SelectedPath
@@ -56,9 +113,9 @@ Public Class frmSFTPBrowser
     End Property
 
     ''' <summary>
-    ''' FILE_SYSTEM only for the File System type. Every other type reports NETWORK_SHARE.
+    ''' Local only for the File System type. Every other type reports Remote.
     ''' </summary>
-    Public ReadOnly Property LocationType() As eRestoreLocationType
+    Public ReadOnly Property LocationType() As AccessibilityTypeEnum
         Get
             Return m_eLocationType
         End Get
@@ -133,7 +190,7 @@ Public Class frmSFTPBrowser
     Private Sub cboLocationType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cboLocationType.SelectedIndexChanged
         Select Case cboLocationType.SelectedIndex
             Case 0
-                m_eLocationType = eRestoreLocationType.FILE_SYSTEM
+                m_eLocationType = AccessibilityTypeEnum.Local
                 txtLocationUserName.Enabled = False
                 txtLocationPassword.Enabled = False
                 cboLocation.Enabled = False
@@ -142,7 +199,7 @@ Public Class frmSFTPBrowser
                 cmdGo.PerformClick()
 
             Case 1
-                m_eLocationType = eRestoreLocationType.NETWORK_SHARE
+                m_eLocationType = AccessibilityTypeEnum.Remote
                 txtLocationUserName.Enabled = True
                 txtLocationPassword.Enabled = True
                 cboLocation.Enabled = True
@@ -153,7 +210,7 @@ Public Class frmSFTPBrowser
                 cboLocation.Text = ""
                 cmdGo.PerformClick()
             Case 2
-                m_eLocationType = eRestoreLocationType.NETWORK_SHARE
+                m_eLocationType = AccessibilityTypeEnum.Remote
                 txtLocationUserName.Enabled = False
                 txtLocationPassword.Enabled = False
                 cboLocation.Enabled = True
@@ -162,7 +219,7 @@ Public Class frmSFTPBrowser
                 cboLocation.Text = ""
                 cmdGo.PerformClick()
             Case 3
-                m_eLocationType = eRestoreLocationType.NETWORK_SHARE
+                m_eLocationType = AccessibilityTypeEnum.Remote
                 txtLocationUserName.Enabled = False
                 txtLocationPassword.Enabled = False
                 cboLocation.Enabled = True

@@ -25,7 +25,7 @@ Public Class frmServerUtils
 
         ' Each root node starts with image 9 and a SavedServer tag. The status worker later
         ' replaces that tag with a Session.
-        For Each sServer As SavedServer In My.Application.SavedServers
+        For Each sServer As SavedServer In ObmenoCoreSettings.Instance.SavedServers
             Dim ndItem As TreeNode
             ndItem = tvServers.Nodes.Add(sServer.Description + " [" + sServer.Server + "]")
             ndItem.ImageIndex = 9

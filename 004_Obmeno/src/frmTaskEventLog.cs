@@ -1,4 +1,4 @@
-using ScheduleTaskManager;
+using static Obmeno.Core.ScheduleTaskManager;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -29,7 +29,7 @@ public partial class frmXenExplore : frmBaseWorkForm
     {
         Obmeno.Core.Models.XenServerTestResult result = await ucXenServerDetails.PerformTestAsync(true);
 
-        if (result.Success)
+        if (result.Status == Obmeno.Core.Models.XenServerTestResult.ResultStatus.Success)
         {
             await PopulateAsync(ucXenServerDetails.Server, ucXenServerDetails.Port, ucXenServerDetails.Username,
                 ucXenServerDetails.Password);
@@ -160,7 +160,7 @@ public partial class frmXenExplore : frmBaseWorkForm
 
     private async void tsbTest_Click(object sender, EventArgs e)
     {
-        _ = await ucXenServerDetails.PerformTestAsync();
+        _ = await ucXenServerDetails.PerformTestAsync(false);
     }
 
     private void tsbPopulate_Click(object sender, EventArgs e)

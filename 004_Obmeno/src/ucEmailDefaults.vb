@@ -7,6 +7,8 @@ Public Class ucEmailDefaults
     ''' the properties.
     ''' </summary>
     Public Event ReloadDefaults()
+    Public Event SendingEmail()
+    Public Event SendingComplete(bStatus As Boolean, sMessage As String)
 
     Public Property ShowDefaultsButton() As Boolean
         Get
@@ -95,14 +97,17 @@ Public Class ucEmailDefaults
             Dim tomail As String = InputBox("Enter Email address to receive Test Email", "Test Email")
             ' InputBox returns an empty string on Cancel, so cancelling sends nothing.
             If tomail <> "" Then
+                RaiseEvent SendingEmail()
                 ' The test uses the unsaved values on screen, with the plain password, not the
                 ' stored settings.
                 Melvevan.Libraries.VelviTia.General.SendEmail("Obmeno has sent a Test Email to : " & tomail, "", tomail, "", txtFromAddress.Text, _
                                                                         "Obmeno Test Email", txtSMTPServer.Text, CType(knudEmailPort.Value, Integer), _
                                                                         txtEmailUserName.Text, txtEmailPassword.Text, chkSSL.Checked, System.Net.Mail.MailPriority.Normal)
+                RaiseEvent SendingComplete(True, "")
                 DialogProxy.ShowDialogOK("Email Sent", "Success", "Your email settings have been validated.", WindowsFormsAero.TaskDialog.TaskDialogIcon.SecuritySuccess)
             End If
         Catch ex As Exception
+            RaiseEvent SendingComplete(False, ex.Message)
             DialogProxy.ShowDialogOK("Email Error", "Error", "There was error while sending the email" & vbCrLf & vbCrLf & "Details :" & vbCrLf & ex.Message, WindowsFormsAero.TaskDialog.TaskDialogIcon.SecurityError)
 
         End Try

@@ -189,6 +189,16 @@ namespace Obmeno
             await InternalInitializeAsync(path, foldersOnly);
         }
 
+        /// <summary>
+        /// Browses this machine's file system (when AllowBrowseLocal) from path joined with subPath.
+        /// </summary>
+        public Task InitializeAsync(string path, string subPath, bool foldersOnly)
+        {
+            return InitializeAsync(string.IsNullOrEmpty(subPath) ? path : Path.Combine(path ?? "", subPath), foldersOnly);
+        }
+
+        public bool AllowBrowseLocal { get; set; }
+
         public async Task InitializeAsync(string host, int port, string userName, string password, string path, bool foldersOnly)
         {
             _host = host;

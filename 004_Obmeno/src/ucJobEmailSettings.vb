@@ -4,6 +4,20 @@ Namespace Obmeno
 Public Class ucJobEmailSettings
 
     ''' <summary>
+    ''' Raised around the test e-mail of the server settings.
+    ''' </summary>
+    Public Event SendingEmail()
+    Public Event SendingComplete(bStatus As Boolean, sMessage As String)
+
+    Private Sub ucEmailDefaults_SendingEmail() Handles ucEmailDefaults.SendingEmail
+        RaiseEvent SendingEmail()
+    End Sub
+
+    Private Sub ucEmailDefaults_SendingComplete(bStatus As Boolean, sMessage As String) Handles ucEmailDefaults.SendingComplete
+        RaiseEvent SendingComplete(bStatus, sMessage)
+    End Sub
+
+    ''' <summary>
     ''' Returns True when sending is off, when the primary address, server and from address are all
     ''' filled in, or when the user answers Yes to the warning. The primary address is checked
     ''' first, so only one problem is reported at a time. The secondary address is never required.

@@ -34,6 +34,11 @@ Public Class ucPreProcessingOptions
             End Select
         End Set
     End Property
+    ''' <summary>
+    ''' How often a quiesced snapshot is retried (the job's QuiesceSnapshotRetryCount).
+    ''' </summary>
+    Public Property SnapshotRetryCount As Integer = 2
+
     Public WriteOnly Property SnapshotOnly As Boolean
         Set(value As Boolean)
             ' Only disables the checkbox; its Checked value is kept.

@@ -23,7 +23,7 @@ Public Class ucRemoteBrowser
     ''' </summary>
     Private m_bPopulating As Boolean = True
 
-    Private m_oLocationAPIProxy As LocationsAPIPRoxy
+    Private m_oLocationAPIProxy As ILocationsProxy
     Private m_oXenDetails As SavedServer
     Private m_bUseSSH As Boolean
 
@@ -41,11 +41,11 @@ Public Class ucRemoteBrowser
 
     Public Sub Initialize(ByVal oObmenoServerConfig As ObmenoServerConfig, ByVal sPath As String, ByVal sPathLimit As String, ByVal bPathIsFixed As Boolean, ByVal bFoldersOnly As Boolean)
 
-        m_oLocationAPIProxy = New LocationsAPIPRoxy(oObmenoServerConfig)
+        m_oLocationAPIProxy = ProxyFactory.CreateLocatonProxy(oObmenoServerConfig, Nothing)
         m_oXenDetails = Nothing
         m_bUseSSH = False
 
-        m_sDirectorySeparatorChar = m_oLocationAPIProxy.DirectorySeparatorChar()
+        m_sDirectorySeparatorChar = Task.Run(Function() m_oLocationAPIProxy.DirectorySeparatorCharAsync()).Result
 
         m_sPath = sPath
         m_sPathLimit = sPathLimit
@@ -55,11 +55,11 @@ Public Class ucRemoteBrowser
 
     Public Sub Initialize(ByVal oObmenoServerConfig As ObmenoServerConfig, ByVal oXenServerDetails As SavedServer, ByVal sPath As String, ByVal sPathLimit As String, ByVal bPathIsFixed As Boolean, ByVal bFoldersOnly As Boolean)
 
-        m_oLocationAPIProxy = New LocationsAPIPRoxy(oObmenoServerConfig)
+        m_oLocationAPIProxy = ProxyFactory.CreateLocatonProxy(oObmenoServerConfig, Nothing)
         m_oXenDetails = oXenServerDetails
         m_bUseSSH = True
 
-        m_sDirectorySeparatorChar = m_oLocationAPIProxy.DirectorySeparatorChar()
+        m_sDirectorySeparatorChar = Task.Run(Function() m_oLocationAPIProxy.DirectorySeparatorCharAsync()).Result
 
         m_sPath = sPath
         m_sPathLimit = sPathLimit
@@ -86,14 +86,14 @@ Public Class ucRemoteBrowser
                                lvBrowse.Items.Clear()
                            End Sub)
 
-            Dim lDirStuff As List(Of BasicRemoteFileInfo)
+            Dim lDirStuff As List(Of LocationBrowsing.BasicFileInfo)
             If m_bUseSSH Then
-                lDirStuff = m_oLocationAPIProxy.BrowseSSH(m_oXenDetails.Server, m_oXenDetails.SSHPort, m_oXenDetails.SSHUsername, m_oXenDetails.SSHPassword, sPath)
+                lDirStuff = m_oLocationAPIProxy.BrowseSSHAsync(m_oXenDetails.Server, m_oXenDetails.SSHPort, m_oXenDetails.SSHUsername, m_oXenDetails.SSHPassword, sPath).Result
             Else
-                lDirStuff = m_oLocationAPIProxy.BrowseLocal(sPath)
+                lDirStuff = m_oLocationAPIProxy.BrowseLocalAsync(sPath).Result
             End If
 
-            Dim lDirs As IEnumerable(Of BasicRemoteFileInfo)
+            Dim lDirs As IEnumerable(Of LocationBrowsing.BasicFileInfo)
             If (m_bFoldersOnly) Then
                 lDirs = lDirStuff.Where(Function(f) f.IsDirectory)
             Else
@@ -102,7 +102,7 @@ Public Class ucRemoteBrowser
                 lDirs = lDirStuff.OrderBy(Function(f) f.IsRegularFile).ThenBy(Function(f) f.Name)
             End If
 
-            For Each di As BasicRemoteFileInfo In lDirs
+            For Each di As LocationBrowsing.BasicFileInfo In lDirs
                 ' "." is dropped. ".." stays and is routed to the parent button on double-click.
                 If di.Name = "." Then Continue For
 
@@ -240,7 +240,7 @@ Public Class ucRemoteBrowser
     Private Sub lvBrowse_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvBrowse.MouseDoubleClick
         If lvBrowse.SelectedItems.Count = 1 Then
             ' Every listed item gets a tag, so the cast always has an item to read.
-            Dim oFiz As BasicRemoteFileInfo = lvBrowse.SelectedItems(0).Tag
+            Dim oFiz As LocationBrowsing.BasicFileInfo = lvBrowse.SelectedItems(0).Tag
 
             If oFiz.IsDirectory Then
                 Dim sTarget As String = oFiz.Name
@@ -249,7 +249,7 @@ Public Class ucRemoteBrowser
                     Case ".."
                         btnParent_Click(sender, EventArgs.Empty)
                     Case Else
-                        NavigateToPath(CType(oFiz, BasicRemoteFileInfo).FullName)
+                        NavigateToPath(CType(oFiz, LocationBrowsing.BasicFileInfo).FullName)
                 End Select
             End If
         End If
@@ -257,7 +257,7 @@ Public Class ucRemoteBrowser
 
     Private Sub lvBrowse_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvBrowse.SelectedIndexChanged
         If lvBrowse.SelectedItems.Count = 1 Then
-            Dim oFiz As BasicRemoteFileInfo = lvBrowse.SelectedItems(0).Tag
+            Dim oFiz As LocationBrowsing.BasicFileInfo = lvBrowse.SelectedItems(0).Tag
 
             If oFiz.IsRegularFile Then
 
@@ -278,7 +278,7 @@ Public Class ucRemoteBrowser
 
         ' Going up stops at the path limit. At the limit the same folder is just listed again.
         If m_sPath <> m_sPathLimit Then
-            sParentPath = m_oLocationAPIProxy.GetDirectoryName(m_sPath)
+            sParentPath = Task.Run(Function() m_oLocationAPIProxy.GetDirectoryNameAsync(m_sPath)).Result
         End If
 
         NavigateToPath(sParentPath)

@@ -4,7 +4,7 @@ Imports WindowsFormsAero
 
 Namespace Obmeno
 ''' <summary>
-''' Lists the saved servers from My.Application.SavedServers and tests each one in the background to
+''' Lists the saved servers from ObmenoCoreSettings.Instance.SavedServers and tests each one in the background to
 ''' fill in its version or error.
 ''' </summary>
 Public Class ucSavedServers
@@ -39,9 +39,9 @@ Public Class ucSavedServers
 		' SelectionChanged turns Remove back on once a single row is selected again.
 		kbtnRemove.Enabled = False
 
-		olvSavedServers.PopulateObjects(My.Application.SavedServers, olvcDisplayName, Windows.Forms.SortOrder.Descending, ColumnHeaderAutoResizeStyle.None)
+		olvSavedServers.PopulateObjects(ObmenoCoreSettings.Instance.SavedServers, olvcDisplayName, Windows.Forms.SortOrder.Descending, ColumnHeaderAutoResizeStyle.None)
 		' Starts one background test per server, so every rebuild retests all of them.
-		For Each ss As SavedServer In My.Application.SavedServers
+		For Each ss As SavedServer In ObmenoCoreSettings.Instance.SavedServers
 			' Populate Server details
 			ResolveServerDetails(ss)
 		Next
@@ -55,7 +55,7 @@ Public Class ucSavedServers
 		' here, so this must be called from the UI thread.
 		Task.Factory.StartNew(
 			Sub()
-				Dim oResult As Core.XenServerTestResult
+				Dim oResult As XenServerTestResult
 
 				oResult = ServerTools.TestServer(oSavedServer.Server, oSavedServer.Port, oSavedServer.Username, oSavedServer.Password, oSavedServer.SSHPort, oSavedServer.SSHUsername, oSavedServer.SSHPassword)
 				If oResult.Status Then
@@ -137,7 +137,7 @@ Public Class ucSavedServers
 				' Update display
 				olvSavedServers.UpdateObject(oServerEditor.SelectedServer)
 				olvSavedServers.SelectedObject = oServerEditor.SelectedServer
-				My.Settings.Save()
+				ObmenoCoreSettings.Instance.Save()
 			End If
 
 		End Using
@@ -156,8 +156,8 @@ Public Class ucSavedServers
 			If oServerEditor.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
 				' Add New Server
-				My.Application.SavedServers.Add(oServerEditor.SelectedServer)
-				My.Settings.Save()
+				ObmenoCoreSettings.Instance.SavedServers.Add(oServerEditor.SelectedServer)
+				ObmenoCoreSettings.Instance.Save()
 				' This retests every saved server, not just the one added.
 				BuildList()
 				olvSavedServers.SelectedObject = oServerEditor.SelectedServer
@@ -189,7 +189,7 @@ Public Class ucSavedServers
 					"Are you sure you wish to remove the selected Obmeno Server.", TaskDialog.TaskDialogIcon.Warning) = TaskDialog.Result.Yes Then
 
 				' Remove Server
-				My.Application.SavedServers.Remove(oSelectedServer)
+				ObmenoCoreSettings.Instance.SavedServers.Remove(oSelectedServer)
 				BuildList()
 
 			End If

@@ -26,7 +26,7 @@ Partial Class frmProcessing
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmProcessing))
         Me.wiz = New AeroWizard.WizardControl()
         Me.wpProc = New AeroWizard.WizardPage()
-        Me.ucVMProgress = New ObmenoJobRunner.VMProgress()
+        Me.ucVMProgress = New Global.Obmeno.VMProgress()
         Me.lblCurrent = New WindowsFormsAero.LabeledDivider()
         Me.pnlSep = New System.Windows.Forms.Panel()
         Me.pbOverallProgress = New System.Windows.Forms.ProgressBar()
@@ -307,7 +307,7 @@ Partial Class frmProcessing
     Friend WithEvents pcCPU As System.Diagnostics.PerformanceCounter
     Friend WithEvents txtResults As System.Windows.Forms.TextBox
     Friend WithEvents lnkToLog As System.Windows.Forms.LinkLabel
-    Friend WithEvents ucVMProgress As ObmenoJobRunner.VMProgress
+    Friend WithEvents ucVMProgress As Global.Obmeno.VMProgress
     Friend WithEvents spcChart As SuperPerformanceChart.SuperPerfChart
     Friend WithEvents pnlTop As System.Windows.Forms.Panel
     Friend WithEvents pnlSep As System.Windows.Forms.Panel

@@ -1,6 +1,10 @@
 #Region " Imports "
 
-Imports ObmenoCore
+Imports Obmeno
+Imports Obmeno.Core
+Imports Obmeno.Core.Jobs
+Imports Obmeno.Core.JobProcessors
+Imports Obmeno.Core.VMProcessors
 Imports WindowsFormsAero
 Imports Melvevan.Libraries.VelviTia
 Imports Melvevan.Libraries.VelviTia.ErrorHandling
@@ -15,15 +19,13 @@ Public Class frmProcessing
 
 #Region " Member Variables "
 
-    Private m_oJob As BaseJob
-
-    Private m_oJobMan As BackupJobManager
+    Private m_oJob As ObmenoJob
 
     ''' <summary>
     ''' While this is not Nothing the job counts as running. Cancelling and FormClosing check it
     ''' before they allow the window to go.
     ''' </summary>
-    Private m_oProcessor As JobProcessor
+    Private m_oProcessor As BaseJobProcessor
 
     ''' <summary>
     ''' Written by Progress and read by the timer. It holds a fraction, not a percentage.
@@ -116,7 +118,7 @@ Public Class frmProcessing
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property ExecutedJob() As BaseJob
+    Public ReadOnly Property ExecutedJob() As ObmenoJob
         Get
             ' Nothing when no argument was given or the job ID was not found.
             Return m_oJob
@@ -137,10 +139,8 @@ Public Class frmProcessing
         ' the run mode.
         DebugHelper.Silent = m_bUnattended
 
-        m_oJobMan = New BackupJobManager
-
         'Retrieve the Job to run
-        m_oJob = m_oJobMan.GetJob(m_sUUID)
+        m_oJob = JobManager.GetJob(m_sUUID)
 
         ' When the job is not found, m_oJob stays Nothing and the title keeps its designer
         ' text.
@@ -160,6 +160,32 @@ Public Class frmProcessing
 
     End Sub
 
+    ''' <summary>
+    ''' Starts the job on the engine when the progress page opens; the job store locks, saves and
+    ''' unlocks the job, and the engine sends the completion e-mail.
+    ''' </summary>
+    Private Sub wpProc_Initialize(ByVal sender As Object, ByVal e As AeroWizard.WizardPageInitEventArgs)
+
+        If IsNothing(m_oJob) OrElse Not IsNothing(m_oProcessor) Then Return
+
+        lblJobName.Text = m_oJob.DisplayName
+        lblDescription.Text = m_oJob.Description
+        lblRunMode.Text = If(m_bUnattended, "Unattended", "Attended")
+        ucVMProgress.Job = m_oJob
+
+        m_oProcessor = BaseJobProcessor.CreateProcessor(m_oJob)
+        AddHandler m_oProcessor.Started, AddressOf Started
+        AddHandler m_oProcessor.Complete, AddressOf Complete
+        AddHandler m_oProcessor.Update, AddressOf UpdateStatus
+        AddHandler m_oProcessor.Update, AddressOf Progress
+        AddHandler m_oProcessor.VMStarted, AddressOf VMStarted
+        AddHandler m_oProcessor.VMComplete, AddressOf VMComplete
+        AddHandler m_oProcessor.VMProgress, AddressOf ucVMProgress.Progress
+
+        m_oProcessor.ProcessJobAsync(m_oJob)
+
+    End Sub
+
 #End Region
 
     ''' <summary>
@@ -171,7 +197,7 @@ Public Class frmProcessing
         ' An infinite fraction is skipped. With the bar's default range of 0 to 100, a
         ' fraction of 0.42 shows as 42.
         If Not Double.IsInfinity(m_dLastKnownPerc) Then
-            pbOverallProgress.Value = m_dLastKnownPerc * 100
+            pbOverallProgress.Value = Math.Min(100, m_dLastKnownPerc * 100)
         End If
 
         Try
@@ -193,7 +219,7 @@ Public Class frmProcessing
     ''' </summary>
     ''' <param name="sender">JobProcessor object that initiated the event</param>
     ''' <remarks></remarks>
-    Private Sub Started(ByVal sender As JobProcessor)
+    Private Sub Started(ByVal sender As Object, ByVal oStatus As JobStatus)
 
         'Handles the event on the main thread
         If Me.InvokeRequired Then
@@ -202,12 +228,9 @@ Public Class frmProcessing
 
             ' Invoke is synchronous, so the worker thread waits until the UI thread has
             ' handled the event.
-            Me.Invoke(CMD, New Object() {sender})
+            Me.Invoke(CMD, New Object() {sender, oStatus})
 
         Else
-
-            'Lock the Job
-            m_oJobMan.LockJob(m_oJob)
 
             'Reset the local perf vars
             m_dLastKnownPerc = 0
@@ -231,19 +254,19 @@ Public Class frmProcessing
     ''' <param name="sender">JobProcessor object that initiated the event</param>
     ''' <param name="bSuccess">True if the Backup completed successfully</param>
     ''' <remarks></remarks>
-    Private Sub Complete(ByVal sender As JobProcessor, ByVal bSuccess As Boolean)
+    Private Sub Complete(ByVal sender As Object, ByVal oStatus As JobStatus)
 
         'Handles the event on the main thread
         If Me.InvokeRequired Then
 
             Dim CMD As Complete_Delegate = AddressOf Complete
 
-            Me.Invoke(CMD, New Object() {sender, bSuccess})
+            Me.Invoke(CMD, New Object() {sender, oStatus})
 
         Else
 
             'Stop the Timer
-            m_oTmr.Enabled = False
+            If m_oTmr IsNot Nothing Then m_oTmr.Enabled = False
 
             'Mark VM as complete - even if it failed
             ucVMProgress.VMComplete()
@@ -254,31 +277,18 @@ Public Class frmProcessing
             ' "job still running".
             m_oProcessor = Nothing
 
-            'Save Job State
-            m_oJobMan.SaveJob(m_oJob)
-
-            'Unlock the Job
-            m_oJobMan.UnlockJob(m_oJob)
-
-            'Send email
-            If m_oJob.SendEmail Then
-                ' SendEmail catches its own errors, so a mail failure never stops the close or
-                ' the results page.
-                SendEmail(bSuccess)
-            End If
-
             If m_bUnattended Then
                 Me.Close()
             Else
 
-                txtResults.Text = m_oJob.LastRunMessage
-                txtResults.Text &= vbNewLine & vbNewLine & "A application Log file can be found at : " & Logger.LogFile
+                txtResults.Text = m_oJob.LastRun.StatusString & " : " & oStatus.LastMessage
+                txtResults.Text &= vbNewLine & vbNewLine & "A application Log file can be found at : " & oStatus.LogFile
 
-                lnkToLog.Text = "Log File : " & Logger.LogFile
-                lnkToLog.Tag = Logger.LogFile
+                lnkToLog.Text = "Log File : " & oStatus.LogFile
+                lnkToLog.Tag = oStatus.LogFile
                 ' The link starts at 11, the length of "Log File : ", so only the path is
                 ' clickable.
-                lnkToLog.LinkArea = New LinkArea(11, Logger.LogFile.Length)
+                lnkToLog.LinkArea = New LinkArea(11, oStatus.LogFile.Length)
 
                 ' With m_oProcessor now Nothing, this button closes the form instead of asking
                 ' to abort.
@@ -298,18 +308,18 @@ Public Class frmProcessing
     ''' <param name="sMachine">The machine being processed</param>
     ''' <param name="sMsg">Status message</param>
     ''' <remarks></remarks>
-    Private Sub UpdateStatus(ByVal sender As JobProcessor, ByVal sMachine As String, ByVal sMsg As String)
+    Private Sub UpdateStatus(ByVal sender As Object, ByVal oStatus As JobStatus)
 
         'Handles the event on the main thread
         If Me.InvokeRequired Then
 
             Dim CMD As UpdateStatus_Delegate = AddressOf UpdateStatus
 
-            Me.Invoke(CMD, New Object() {sender, sMachine, sMsg})
+            Me.Invoke(CMD, New Object() {sender, oStatus})
 
         Else
 
-            ucVMProgress.VMStatus(sMsg)
+            ucVMProgress.VMStatus(oStatus.LastMessage)
 
         End If
 
@@ -321,19 +331,19 @@ Public Class frmProcessing
     ''' <param name="sender">JobProcessor object that initiated the event</param>
     ''' <param name="dPerc">Current Percentage completed</param>
     ''' <remarks></remarks>
-    Private Sub Progress(ByVal sender As JobProcessor, ByVal dPerc As Double)
+    Private Sub Progress(ByVal sender As Object, ByVal oStatus As JobStatus)
 
         'Handles the event on the main thread
         If Me.InvokeRequired Then
 
             Dim CMD As Progress_Delegate = AddressOf Progress
 
-            Me.Invoke(CMD, New Object() {sender, dPerc})
+            Me.Invoke(CMD, New Object() {sender, oStatus})
 
         Else
 
-            ' Only stored here. The timer pushes it to the bar.
-            m_dLastKnownPerc = dPerc
+            ' Only stored here. The timer pushes it to the bar. The engine reports 0 to 100.
+            m_dLastKnownPerc = oStatus.OverallProgress.GetValueOrDefault() / 100
 
         End If
 
@@ -346,18 +356,19 @@ Public Class frmProcessing
     ''' <param name="sUUID">UUID of the Virtual Machine</param>
     ''' <param name="sName">Virtual Machine name</param>
     ''' <remarks></remarks>
-    Private Sub VMStarted(ByVal sender As JobProcessor, ByVal sUUID As String, ByVal sName As String)
+    Private Sub VMStarted(ByVal sender As Object, ByVal oStatus As VMStatus)
 
         'Handles the event on the main thread
         If Me.InvokeRequired Then
 
             Dim CMD As VMStarted_Delegate = AddressOf VMStarted
 
-            Me.Invoke(CMD, New Object() {sender, sUUID, sName})
+            Me.Invoke(CMD, New Object() {sender, oStatus})
 
         Else
 
-            lblCurrent.Text = String.Format("Current Virtual Machine [{0}]", sName)
+            ucVMProgress.VMStarted()
+            lblCurrent.Text = String.Format("Current Virtual Machine [{0}]", oStatus.MachineName)
 
         End If
 
@@ -371,14 +382,18 @@ Public Class frmProcessing
     ''' <param name="sName">Virtual Machine name</param>
     ''' <param name="bSuccess">True if the VM backup completed successfully</param>
     ''' <remarks></remarks>
-    Private Sub VMComplete(ByVal sender As JobProcessor, ByVal sUUID As String, ByVal sName As String, ByVal bSuccess As Boolean)
+    Private Sub VMComplete(ByVal sender As Object, ByVal oStatus As VMStatus)
 
         'Handles the event on the main thread
         If Me.InvokeRequired Then
 
             Dim CMD As VMComplete_Delegate = AddressOf VMComplete
 
-            Me.Invoke(CMD, New Object() {sender, sUUID, sName, bSuccess})
+            Me.Invoke(CMD, New Object() {sender, oStatus})
+
+        Else
+
+            ucVMProgress.VMComplete()
 
         End If
 
@@ -399,7 +414,7 @@ Public Class frmProcessing
             If eResult = TaskDialog.Result.Yes Then
 
                 ' The caller checks that m_oProcessor is not Nothing before this is reached.
-                m_oProcessor.Abort = True 'In theory should instantly flow back - stopping at earliest possible time. We will show ABORT msg on the main thread.
+                m_oProcessor.Aborted = True 'In theory should instantly flow back - stopping at earliest possible time. We will show ABORT msg on the main thread.
 
                 ' Turns off cancelling on the page so a second abort cannot be requested while
                 ' the first completes.
@@ -507,38 +522,6 @@ Public Class frmProcessing
 
     End Sub
 
-    Private Sub SendEmail(ByVal bSuccess As Boolean)
-
-        Try
-
-            Dim ePrior As Net.Mail.MailPriority
-
-            If bSuccess Then
-                ePrior = Net.Mail.MailPriority.High
-            Else
-                ePrior = Net.Mail.MailPriority.Normal
-            End If
-
-            Dim sValue As String = m_oJob.LastRunMessage
-            Dim sRestoredTo As String = ""
-            Dim sToAddress As String = m_oJob.PrimaryEmailAddress
-            Dim sCCAddress As String = m_oJob.SecondaryEmailAddress
-            Dim sFromAddress As String = m_oJob.EmailFromAddress
-
-            ' The password is decrypted only here, at send time. Any failure, including the
-            ' decrypt, is caught below and only logged.
-            General.SendEmail(sValue, sRestoredTo, sToAddress, sCCAddress, sFromAddress, "Obmeno: The job [" & m_oJob.DisplayName & "] has completed with status [" & m_oJob.LastRunStatus & "]", m_oJob.SMTPServer, m_oJob.EmailPort, m_oJob.EmailUserName, Encryption.Utils.Decrypt(m_oJob.EmailPassword), m_oJob.UseSSL, ePrior)
-
-            'Success, no issues
-            DebugHelper.LogMessage("The completion email was sent")
-
-        Catch ex As Exception
-            'Log the error message
-            DebugHelper.LogMessage("FAILED: The completion email could not be sent: " & ex.Message)
-        End Try
-
-    End Sub
-
     Private Sub lnkToLog_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkToLog.LinkClicked
 
         ' Tag holds the log path, so the file opens in whatever program is associated with it.
@@ -554,37 +537,37 @@ Public Class frmProcessing
     ''' Allows for the "Complete" event to be called on the main thread
     ''' </summary>
     ''' <remarks></remarks>
-    Private Delegate Sub Complete_Delegate(ByVal sender As JobProcessor, ByVal bSuccess As Boolean)
+    Private Delegate Sub Complete_Delegate(ByVal sender As Object, ByVal oStatus As JobStatus)
 
     ''' <summary>
     ''' Allows for the "Progress" event to be called on the main thread
     ''' </summary>
     ''' <remarks></remarks>
-    Private Delegate Sub Progress_Delegate(ByVal sender As JobProcessor, ByVal dPerc As Double)
+    Private Delegate Sub Progress_Delegate(ByVal sender As Object, ByVal oStatus As JobStatus)
 
     ''' <summary>
     ''' Allows for the "Started" event to be called on the main thread
     ''' </summary>
     ''' <remarks></remarks>
-    Private Delegate Sub Started_Delegate(ByVal sender As JobProcessor)
+    Private Delegate Sub Started_Delegate(ByVal sender As Object, ByVal oStatus As JobStatus)
 
     ''' <summary>
     ''' Allows for the "UpdateStatus" event to be called on the main thread
     ''' </summary>
     ''' <remarks></remarks>
-    Private Delegate Sub UpdateStatus_Delegate(ByVal sender As JobProcessor, ByVal sMachine As String, ByVal sMsg As String)
+    Private Delegate Sub UpdateStatus_Delegate(ByVal sender As Object, ByVal oStatus As JobStatus)
 
     ''' <summary>
     ''' Allows for the "VMComplete" event to be called on the main thread
     ''' </summary>
     ''' <remarks></remarks>
-    Private Delegate Sub VMComplete_Delegate(ByVal sender As JobProcessor, ByVal sUUID As String, ByVal sName As String, ByVal bSuccess As Boolean)
+    Private Delegate Sub VMComplete_Delegate(ByVal sender As Object, ByVal oStatus As VMStatus)
 
     ''' <summary>
     ''' Allows for the "VMStarted" event to be called on the main thread
     ''' </summary>
     ''' <remarks></remarks>
-    Private Delegate Sub VMStarted_Delegate(ByVal sender As JobProcessor, ByVal sUUID As String, ByVal sName As String)
+    Private Delegate Sub VMStarted_Delegate(ByVal sender As Object, ByVal oStatus As VMStatus)
 
 #End Region
 

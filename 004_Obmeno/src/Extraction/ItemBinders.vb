@@ -215,7 +215,7 @@ Namespace Obmeno.Extraction
 
                 ' When no known file system is found, the array is empty and the volume shows no
                 ' children.
-                arBuffer = FileSystemManager.DetectDefaultFileSystems(m_oLV)
+                arBuffer = FileSystemManager.DetectFileSystems(m_oLV)
 
                 For Each oFSI In arBuffer
                     m_lstChildren.Add(New FileSystemItemBinder(oFSI, m_oLV))
@@ -271,7 +271,7 @@ Namespace Obmeno.Extraction
 
                 m_lstChildren = New List(Of ItemBinder)
 
-                arBuffer = FileSystemManager.DetectDefaultFileSystems(m_oPV)
+                arBuffer = FileSystemManager.DetectFileSystems(m_oPV)
 
                 For Each oFSI In arBuffer
                     m_lstChildren.Add(New FileSystemItemBinder(oFSI, m_oPV))

@@ -53,7 +53,8 @@ namespace Obmeno.Core.Artifacts
             GenericObmeno,
             TrueDifferential,
             LegacyDifferential,
-            SnapshotOnly
+            SnapshotOnly,
+            UserBackup = GenericObmeno, DifferentialMaster = TrueDifferential, LegacyDeDupeMaster = LegacyDifferential, SnapshotBackup = SnapshotOnly
         }
     }
 }

@@ -22,6 +22,14 @@ namespace Obmeno.Core.Jobs
         [Obsolete("Location details should come from Saved Locations now")]
         public string EncryptedUNCPassword { get; set; }
 
+        /// <summary>
+        /// The older wizards' kind of location (numbered as ProtocolTypeEnum): Obmeno's own file, or
+        /// a CIFS, NFS or mount point path that the host writes to.
+        /// </summary>
+        public enum eLocationType { CIFS = 1, NFS, Mount, Standard = 6, ObmenoLocalOrUNC = Standard, XenServerCIFS = CIFS, XenServerNFS = NFS, Mounts = Mount }
+        [Obsolete("Location details should come from Saved Locations now")]
+        public eLocationType LocationType { get; set; } = eLocationType.Standard;
+
         public string SavedLocationId { get; set; }
 
         public string BackupSubLocation { get; set; }

@@ -16,7 +16,7 @@ namespace Obmeno.Core.Jobs
             Migration,
             Restore,
             Replicate,
-            Replication = Replicate
+            Replication = Replicate, Migrate = Migration
         }
 
         public string Group { get; set; } = "Default";

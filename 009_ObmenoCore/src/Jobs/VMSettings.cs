@@ -13,6 +13,7 @@ namespace Obmeno.Core.Jobs
         {
             // The engine's names, declared first so that Enum.GetName keeps the names below.
             DoNothing = None, Shutdown = ShutDown, Shutdown_With_One_Attempt_Of_Force = ShutDownWithForce,
+            IgnoreStatus = None, ShutdownForced = ShutDownWithForce,
             [Description("None")]
             None = 0,
             [Description("Halted")]
@@ -32,7 +33,8 @@ namespace Obmeno.Core.Jobs
             Disks = 1,
             DisksWithQuiesce = 2,
             DiskAndMemory = 3,
-            Snapshot = Disks, Quiesced_Snapshot = DisksWithQuiesce, Checkpoint = DiskAndMemory
+            Snapshot = Disks, Quiesced_Snapshot = DisksWithQuiesce, Checkpoint = DiskAndMemory,
+            ERROR_Blank = 0, Disk = Disks, Normal = Disks, DiskOnly = Disks, DiskOnly_Quiesced = DisksWithQuiesce, VSS = DisksWithQuiesce
         }
 
         

@@ -11,6 +11,6 @@ namespace Obmeno.Core.Models.MultiFSBrowser
         Local,
         [System.ComponentModel.Description("Remotely Accessible via Mount")]
         Remote,
-        LocalFileSystem = Local
+        LocalFileSystem = Local, RemoteServerTransfer = Remote
     }
 }
