@@ -16,13 +16,13 @@ Public Module Helpers
     Public ReadOnly ServerGUID As String = Guid.NewGuid().ToString()
 
     ''' <summary>
-    ''' A copy of the list of the processors running now, so it can be read while jobs start and
-    ''' complete.
+    ''' A copy of the list of the processors running now (those that have taken their job), so it
+    ''' can be read while jobs start and complete.
     ''' </summary>
     Public ReadOnly Property RunningJobs As List(Of BaseJobProcessor)
         Get
             SyncLock JobProcessingManager.Instance.Processors
-                Return JobProcessingManager.Instance.Processors.Values.ToList()
+                Return JobProcessingManager.Instance.Processors.Values.Where(Function(p) p.Job IsNot Nothing).ToList()
             End SyncLock
         End Get
     End Property
