@@ -3,12 +3,16 @@
 // call under /licensing/, /usage/, /activation/ or /transaction/ is answered HTTP 200 with JSON, [] for the
 // calls that return a list and {"Success":false,"Message":...,"Value":null} for every other one (a
 // GenericResult). So an activation gives no licence data, and no licence is ever made. It listens on
-// loopback; the program's appSettings "LicensingURL" (default http://localhost:58526/) points at it.
+// loopback; the program's appSettings "LicensingURL" (default http://localhost:58526/) points at it. It
+// reads HTTP/1.1 itself over a socket (HttpListener under Mono fails in a process whose encodings come from
+// the CodePages provider, as the engine's do).
 //   LicenceServerStandIn.exe [--port 58526]     runs until it is stopped; each request is logged on stdout
 using System;
 using System.Collections.Concurrent;
 using System.Linq;
+using System.IO;
 using System.Net;
+using System.Net.Sockets;
 using System.Text;
 using System.Threading;
 
@@ -20,7 +24,7 @@ namespace LicenceServerStandIn
         private static readonly string[] ListCalls =
             { "findlicenseinfo", "mostrecent", "expiring", "getversioncounts", "usageinfo", "activationinfo", "gettransactions" };
 
-        private readonly HttpListener _listener = new HttpListener();
+        private readonly TcpListener _listener;
 
         public int Port { get; }
 
@@ -30,7 +34,7 @@ namespace LicenceServerStandIn
         private RefusingLicenceServer(int port)
         {
             Port = port;
-            _listener.Prefixes.Add($"http://localhost:{port}/");
+            _listener = new TcpListener(IPAddress.Loopback, port);
             _listener.Start();
             new Thread(Serve) { IsBackground = true, Name = "Licence server stand-in" }.Start();
         }
@@ -39,26 +43,41 @@ namespace LicenceServerStandIn
 
         private void Serve()
         {
-            while (_listener.IsListening)
+            while (true)
             {
-                HttpListenerContext context;
-                try { context = _listener.GetContext(); }
+                TcpClient client;
+                try { client = _listener.AcceptTcpClient(); }
                 catch (Exception) { return; }
-                string call = context.Request.Url.AbsolutePath.TrimEnd('/').Split('/').Last().ToLowerInvariant();
-                Requests.Enqueue(context.Request.Url.PathAndQuery);
-                string json = ListCalls.Contains(call)
-                    ? "[]"
-                    : "{\"Success\":false,\"Message\":\"The licence server refuses every request: " + call + " is not granted.\",\"Value\":null}";
-                var body = Encoding.UTF8.GetBytes(json);
-                context.Response.StatusCode = 200;
-                context.Response.ContentType = "application/json";
-                context.Response.ContentLength64 = body.Length;
-                context.Response.OutputStream.Write(body, 0, body.Length);
-                context.Response.Close();
+                new Thread(() => Answer(client)) { IsBackground = true }.Start();
             }
         }
 
-        public void Dispose() => _listener.Close();
+        /// <summary>Answers one request and closes the connection (the body of a POST is ignored).</summary>
+        private void Answer(TcpClient client)
+        {
+            using (client)
+            using (var net = client.GetStream())
+            using (var reader = new StreamReader(net, Encoding.ASCII))
+                try
+                {
+                    string line = reader.ReadLine();
+                    if (string.IsNullOrEmpty(line)) return;
+                    string target = line.Split(' ')[1];
+                    while (!string.IsNullOrEmpty(reader.ReadLine())) { }
+                    Requests.Enqueue(target);
+                    string call = target.Split('?')[0].TrimEnd('/').Split('/').Last().ToLowerInvariant();
+                    string json = ListCalls.Contains(call)
+                        ? "[]"
+                        : "{\"Success\":false,\"Message\":\"The licence server refuses every request: " + call + " is not granted.\",\"Value\":null}";
+                    var body = Encoding.UTF8.GetBytes(json);
+                    var head = Encoding.ASCII.GetBytes("HTTP/1.1 200 OK\r\nConnection: close\r\nContent-Type: application/json; charset=utf-8\r\nContent-Length: " + body.Length + "\r\n\r\n");
+                    net.Write(head, 0, head.Length);
+                    net.Write(body, 0, body.Length);
+                }
+                catch (IOException) { }
+        }
+
+        public void Dispose() => _listener.Stop();
 
         private static void Main(string[] args)
         {

@@ -1,0 +1,162 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using CommonLicensing.Lib;
+using Melvevan.Libraries.VelviTia.ApplicationFeedback;
+using Obmeno.Core.Jobs;
+using XenAPI;
+using Task = System.Threading.Tasks.Task;
+using Xunit;
+using static Obmeno.Core.Jobs.LastRun;
+
+namespace Obmeno.Core.Tests
+{
+    /// <summary>
+    /// What every job does around its VMs: the before and after tasks, the completion e-mail, the
+    /// licence, retries of a VM that failed and an abort.
+    /// </summary>
+    public class JobRulesTests : JobTest
+    {
+        public JobRulesTests(CoreEnvironment env) : base(env) { }
+
+        private ObmenoJob SnapshotJob()
+        {
+            var session = Login();
+            var vm = VM.get_record(session, VM.get_by_name_label(session, "Build Agent").Single());
+            session.logout();
+            var job = NewJob(ObmenoJob.JobTypeEnum.Backup, vm);
+            job.Backup.SnapshotOnly = true;
+            job.Backup.RetentionCount = 1;
+            return job;
+        }
+
+        private string Script(string folder, string name, string body)
+        {
+            string file = Path.Combine(folder, name);
+            File.WriteAllText(file, "#!/bin/sh\n" + body + "\n");
+            new System.Diagnostics.Process { StartInfo = { FileName = "chmod", Arguments = "+x \"" + file + "\"", UseShellExecute = false } }.Start();
+            System.Threading.Thread.Sleep(100);
+            return new ObmenoTask { Process = file, WorkingFolder = folder, WaitForCompletion = true }.Serialize();
+        }
+
+        [Fact]
+        public async Task TasksRunInOrderAroundTheJobAndTheEmailIsSentOnlyOnErrorsWhenTheJobSaysSo()
+        {
+            string folder = Path.Combine(_env.Root, "tasks-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            string order = Path.Combine(folder, "order.txt");
+            var job = SnapshotJob();
+            job.SetTasks(new List<string>
+            {
+                Script(folder, "first.sh", "echo first >> order.txt"),
+                Script(folder, "failing.sh", "echo failing >> order.txt; exit 3"),
+                new ObmenoTask { Process = Path.Combine(folder, "missing.sh"), WaitForCompletion = true }.Serialize(),
+            }, true);
+            job.SetTasks(new List<string> { Script(folder, "after.sh", "echo after >> order.txt") }, false);
+            job.Email = new EmailDetails
+            {
+                SendEmail = true, SMTPServer = "localhost", UseSSL = false,
+                EmailFromAddress = "obmeno@example.com", PrimaryEmailAddress = "admin@example.com"
+            };
+            using (var mail = SmtpStandIn.MailDrop.Start(0, Path.Combine(folder, "mail")))
+            {
+                job.Email.EmailPort = mail.Port;
+
+                var processor = await RunAsync(job);
+
+                Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, Log(processor));
+                Assert.Equal(new[] { "first", "failing", "after" }, File.ReadAllLines(order));
+                Assert.Contains("failing.sh Exited with code = 3", Log(processor));
+                Assert.Contains("Launching [" + Path.Combine(folder, "missing.sh") + "] caused", File.ReadAllText(Logging.LogFile));
+                string message = File.ReadAllText(Directory.GetFiles(mail.Folder).Single());
+                Assert.Contains("Subject: Obmeno SUCCESS. The job [" + job.DisplayName + "] has completed with status [Success]", message);
+                Assert.Contains("To: admin@example.com", message);
+                Assert.Contains("Executing 'Before' Processes", message);
+
+                job.Email.EmailOnlyOnErrors = true;
+                processor = await RunAsync(job);
+                Assert.Single(Directory.GetFiles(mail.Folder));
+
+                job.SourceServer.Port = CoreEnvironment.FreePort();
+                processor = await RunAsync(job);
+                Assert.Equal(RunStatusEnum.Fatal, processor.Status.OverallStatus);
+                message = File.ReadAllText(Directory.GetFiles(mail.Folder).OrderBy(f => f).Last());
+                Assert.Contains("Subject: Obmeno FATAL.", message);
+                Assert.Contains("Priority: urgent", message);
+            }
+        }
+
+        [Fact]
+        public async Task AJobRunsUnlicensedAsTheEngineDecidesAndTheRefusingLicenceServerGrantsNothing()
+        {
+            LicensingManager.GetDeviceGUIDMethod = LicensingManager.GetDeviceGUIDMethod ?? (() => Environment.MachineName);
+            int port = CoreEnvironment.FreePort();
+            using (var server = LicenceServerStandIn.RefusingLicenceServer.Start(port))
+            {
+                var processor = await RunAsync(SnapshotJob());
+
+                Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, Log(processor));
+                Assert.Empty(server.Requests);
+
+                var manager = new LicensingManager("localhost", port);
+                var activation = manager.ActivateLicense("SERIAL-1", "Obmeno");
+                Assert.False(activation.Success);
+                Assert.Null(activation.Value);
+                Assert.Empty(manager.FindMostRecentLicenseInfo(5));
+                Assert.False(LicensingManager.GetLicenseInformation("Obmeno").IsValid);
+                Assert.False(File.Exists(LicensingManager.GetFullLicenseFileName("Obmeno")));
+            }
+        }
+
+        [Fact]
+        public async Task AVMThatFailsIsReportedWithItsErrorAndRetried()
+        {
+            var location = NewLocation();
+            var job = SnapshotJob();
+            job.Backup.SnapshotOnly = false;
+            job.Backup.SavedLocationId = location.Id;
+            job.Backup.BackupSubLocation = "#VM#";
+            string blocker = Path.Combine(location.RootPath, "Build Agent");
+            File.WriteAllText(blocker, "a file where the VM's folder goes");
+
+            var processor = await RunAsync(job, p => p.VMComplete += (s, status) => { if (File.Exists(blocker)) File.Delete(blocker); });
+
+            Assert.Equal(1, processor.Status.Retries);
+            Assert.Equal(RunStatusEnum.Warning, processor.Status.OverallStatus);
+            Assert.Contains("A Virtual Machine [Build Agent] failed to backup correctly, it will be added to the Retry list.", Log(processor));
+            Assert.Contains("System.IO.IOException", Log(processor));
+            Assert.Single(Directory.GetFiles(blocker, "*.xva"));
+            var stored = JobManager.GetJob(job.UniqueID);
+            Assert.Empty(stored.LastRun.FailedVMs);
+            Assert.Equal(new[] { RunStatusEnum.Fatal, RunStatusEnum.Info }, stored.RunHistory.Select(h => (RunStatusEnum)h.OverallStatus).ToArray());
+        }
+
+        [Fact]
+        public async Task AnAbortedJobStopsRemovesItsSnapshotAndSaysAborted()
+        {
+            var session = Login();
+            var vm = SamplePool.CopyVM(session, "Debian Small", "Aborted Source");
+            var location = NewLocation();
+            var job = NewJob(ObmenoJob.JobTypeEnum.Backup, vm);
+            job.Backup.SavedLocationId = location.Id;
+            bool abortRaised = false;
+
+            var processor = await RunAsync(job, p =>
+            {
+                p.VMProgress += (s, status) => { if (status.LastMessage?.StartsWith("Generating Backup File") == true) p.Aborted = true; };
+                p.Abort += (s, status) => abortRaised = true;
+            });
+
+            Assert.True(abortRaised);
+            Assert.True(processor.Aborted);
+            Assert.Contains("USER REQUESTED ABORT", Log(processor));
+            Assert.Contains("Processes are not being launched because the Job was aborted by the user.", Log(processor));
+            Assert.Equal(0, processor.Status.Retries);
+            Assert.Empty(Directory.GetFiles(location.RootPath, "*", SearchOption.AllDirectories));
+            Assert.Empty(VM.get_snapshots(session, vm.opaque_ref));
+            Assert.False(JobManager.IsJobLocked(job.UniqueID));
+            session.logout();
+        }
+    }
+}
