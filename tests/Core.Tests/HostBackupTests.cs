@@ -29,7 +29,7 @@ namespace Obmeno.Core.Tests
         private static string[] Mounts() => Directory.GetDirectories("/mnt", "obmeno-*");
 
         [Fact]
-        public async Task ABackupThroughTheHostMountsTheLocationWritesTheExportThereAndLeavesExcludedDisksOut()
+        public async Task ABackupThroughTheHostMountsTheLocationWithTheSettingsTemplateLeavesExcludedDisksOutAndIsRestoredThroughTheHost()
         {
             var session = Login();
             var vm = SamplePool.CopyVM(session, "Web Server", "Host Backup Source");
@@ -41,15 +41,34 @@ namespace Obmeno.Core.Tests
             var disks = vm.VBDs.Select(r => VBD.get_record(session, r)).OrderBy(b => b.userdevice).Select(b => VDI.get_record(session, b.VDI).uuid).ToList();
             job.VMs.IncludedVMs[0].ExcludedVDIs.Add(disks[1]);
             var mounts = Mounts();
+            Settings.ObmenoCoreSettings.Instance.MountOther = "mount --bind \"%remotepath\" %mountpointpath";
+            Settings.ObmenoCoreSettings.Instance.Save();
 
             var processor = await RunAsync(job);
 
             Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, Log(processor));
-            byte[] backup = File.ReadAllBytes(Directory.GetFiles(share, vm.name_label + "#*.xva").Single());
+            Assert.Contains("Mounting Backup Location with mount --bind", Log(processor));
+            string file = Directory.GetFiles(share, vm.name_label + "#*.xva").Single();
+            byte[] backup = File.ReadAllBytes(file);
             Assert.True(SamplePool.Contains(backup, Encoding.ASCII.GetBytes("Sample disk 0 of Web Server")));
             Assert.False(SamplePool.Contains(backup, Encoding.ASCII.GetBytes("Sample disk 1 of Web Server")));
             Assert.Equal(mounts, Mounts());
             Assert.Contains("Removing VBD", Log(processor));
+
+            var restore = NewJob(ObmenoJob.JobTypeEnum.Restore);
+            restore.Restore.BasePath = location.RootPath;
+            restore.Restore.ObmenoFileName = Path.GetFileName(file);
+            restore.Restore.RestoredVMName = "Restored through the host";
+            processor = await RunAsync(restore);
+
+            Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, Log(processor));
+            Assert.Contains("curl -H 'Transfer-Encoding:' -k -T '/mnt/obmeno-", Log(processor));
+            var restored = VM.get_record(session, processor.Status.RestoredVMRef);
+            restored.opaque_ref = processor.Status.RestoredVMRef;
+            Assert.Equal("Restored through the host", restored.name_label);
+            Assert.Equal(SamplePool.DiskBytes(session, vm), SamplePool.DiskBytes(session, restored));
+            Assert.Single(restored.VBDs);
+            Assert.Equal(mounts, Mounts());
             session.logout();
         }
 

@@ -4,6 +4,7 @@ using System.Net.Sockets;
 using Obmeno.Core.Exceptions;
 using Obmeno.Core.Jobs;
 using Obmeno.Core.MultiFSBrowser;
+using Obmeno.Core.Settings;
 using Obmeno.Core.VMProcessors.Backup;
 using Obmeno.Core.VMProcessors.Base;
 
@@ -45,6 +46,10 @@ public class SSHBackupJobProcessor : BaseExportJobProcessor
         // A fresh GUID per job keeps concurrent jobs from sharing or unmounting each other's mount
         // point.
         _tmpMountPoint = "/mnt/obmeno-" + Guid.NewGuid().ToString();
+        // The mount templates of the settings, which the VM processors only copy in later.
+        MountPoint.MountNFS = ObmenoCoreSettings.Instance.MountNFS;
+        MountPoint.MountCIFS = ObmenoCoreSettings.Instance.MountCIFS;
+        MountPoint.MountOther = ObmenoCoreSettings.Instance.MountOther;
 
         var mountCommand = MountPoint.GetMountCommand(UNIXBackupLocation, _tmpMountPoint,
             _savedLocation.Domain, _savedLocation.Username, _savedLocation.Password, false);
