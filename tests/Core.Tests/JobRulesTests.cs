@@ -110,26 +110,40 @@ namespace Obmeno.Core.Tests
         }
 
         [Fact]
-        public async Task AVMThatFailsIsReportedWithItsErrorAndRetried()
+        public async Task AVMThatFailsIsTriedThreeTimesAndReportedWithItsErrorThenAResumeRunsItAlone()
         {
             var location = NewLocation();
             var job = SnapshotJob();
+            var session = Login();
+            var other = VM.get_record(session, VM.get_by_name_label(session, "Web Server").Single());
+            session.logout();
+            job.VMs.IncludedVMs.Add(new VMInfo { UUID = other.uuid, DisplayName = other.name_label });
             job.Backup.SnapshotOnly = false;
             job.Backup.SavedLocationId = location.Id;
             job.Backup.BackupSubLocation = "#VM#";
+            string failing = job.VMs.IncludedVMs[0].UUID;
             string blocker = Path.Combine(location.RootPath, "Build Agent");
             File.WriteAllText(blocker, "a file where the VM's folder goes");
 
-            var processor = await RunAsync(job, p => p.VMComplete += (s, status) => { if (File.Exists(blocker)) File.Delete(blocker); });
+            var processor = await RunAsync(job);
 
+            Assert.Equal(3, processor.Status.Retries);
+            Assert.Equal(RunStatusEnum.Fatal, processor.Status.OverallStatus);
+            Assert.Equal(3, Log(processor).Split('\n').Count(l => l.Contains("A Virtual Machine [Build Agent] failed to backup correctly, it will be added to the Retry list.")));
+            Assert.Contains("System.IO.IOException", Log(processor));
+            Assert.Single(Directory.GetFiles(Path.Combine(location.RootPath, "Web Server"), "*.xva"));
+            Assert.Equal(new[] { failing }, JobManager.GetJob(job.UniqueID).LastRun.FailedVMs);
+
+            // A resumed run takes the failed VM alone; a success on its retry is reported as a warning.
+            processor = await RunAsync(job, p => p.VMComplete += (s, status) => { if (File.Exists(blocker)) File.Delete(blocker); }, true);
+
+            Assert.Equal(new[] { failing }, processor.Status.VMStatuses.Select(v => v.VMUUID));
             Assert.Equal(1, processor.Status.Retries);
             Assert.Equal(RunStatusEnum.Warning, processor.Status.OverallStatus);
-            Assert.Contains("A Virtual Machine [Build Agent] failed to backup correctly, it will be added to the Retry list.", Log(processor));
-            Assert.Contains("System.IO.IOException", Log(processor));
             Assert.Single(Directory.GetFiles(blocker, "*.xva"));
             var stored = JobManager.GetJob(job.UniqueID);
             Assert.Empty(stored.LastRun.FailedVMs);
-            Assert.Equal(new[] { RunStatusEnum.Fatal, RunStatusEnum.Info }, stored.RunHistory.Select(h => (RunStatusEnum)h.OverallStatus).ToArray());
+            Assert.Equal(RunStatusEnum.Warning, stored.LastRun.RunStatus);
         }
 
         [Fact]

@@ -57,11 +57,11 @@ namespace Obmeno.Core.Tests
             return job;
         }
 
-        protected static async Task<BaseJobProcessor> RunAsync(ObmenoJob job, Action<BaseJobProcessor> before = null)
+        protected static async Task<BaseJobProcessor> RunAsync(ObmenoJob job, Action<BaseJobProcessor> before = null, bool resumeFailedVMs = false)
         {
             var processor = BaseJobProcessor.CreateProcessor(job);
             before?.Invoke(processor);
-            await processor.ProcessJobAsync(job);
+            await processor.ProcessJobAsync(job, resumeFailedVMs);
             return processor;
         }
 
