@@ -26,9 +26,10 @@ namespace Obmeno
 
         private void frmXenExplore_Load(object sender, EventArgs e)
         {
-            // Both lists are only loaded here; "*" and "*" are passed as wildcard filters.
-            List<string> machines = LandscapeManager.GetLandscapeMachines();
+            // Both lists are only loaded here; "*" and "*" are passed as wildcard filters. The
+            // reports are loaded first: that creates the landscape folder the machine list reads.
             List<LandscapeReport> breports = LandscapeManager.LoadLandscapeData("*", "*");
+            List<string> machines = LandscapeManager.GetLandscapeMachines();
         }
     }
 }
