@@ -20,11 +20,14 @@ namespace Obmeno.Core.Tests
         public HostBackupTests(CoreEnvironment env) : base(env) { }
 
         /// <summary>
-        /// A folder of this machine as the host's shell names it from its home folder: a location
-        /// that the host mounts (a path without a leading '/' is a mount point on this system).
+        /// A folder of this machine as the host's shell names it from the login's home folder: a
+        /// location that the host mounts (a path without a leading '/' is a mount point on this system).
         /// </summary>
-        private static string AsMountPoint(string folder) =>
-            Uri.UnescapeDataString(new Uri(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile).TrimEnd('/') + "/").MakeRelativeUri(new Uri(folder)).ToString());
+        private static string AsMountPoint(string folder)
+        {
+            string home = File.ReadLines("/etc/passwd").Select(l => l.Split(':')).First(f => f[0] == Environment.UserName)[5];
+            return Uri.UnescapeDataString(new Uri(home.TrimEnd('/') + "/").MakeRelativeUri(new Uri(folder)).ToString());
+        }
 
         private static string[] Mounts() => Directory.GetDirectories("/mnt", "obmeno-*");
 
