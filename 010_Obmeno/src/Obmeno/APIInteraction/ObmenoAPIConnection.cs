@@ -1,9 +1,11 @@
 using Melvevan.Libraries.VelviTia.ApplicationFeedback;
 using Microsoft.AspNetCore.SignalR.Client;
+using Microsoft.Extensions.DependencyInjection;
 using System;
 using System.Diagnostics;
 using System.IO;
 using System.Net.Http;
+using System.Text.Json.Serialization;
 using System.Threading;
 using System.Threading.Tasks;
 using Obmeno.Core.JobProcessors;
@@ -63,8 +65,11 @@ namespace Obmeno.APIInteraction
                 {
                     // ConnectToHubAsync registers the message handlers before starting the
                     // connection, so messages sent right after connecting reach the events.
+                    // JobStatus.VMStatuses has a private setter: filled in place, so that a job's
+                    // OverallStatus is read from its machines' results.
                     _hubConnection = new HubConnectionBuilder()
                     .WithUrl(apiBaseUrl + "/processingHub")
+                    .AddJsonProtocol(o => o.PayloadSerializerOptions.PreferredObjectCreationHandling = JsonObjectCreationHandling.Populate)
                     .WithAutomaticReconnect()
                     .Build();
 

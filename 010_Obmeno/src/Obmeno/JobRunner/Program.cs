@@ -1,6 +1,6 @@
 using Fclp;
 using Melvevan.Libraries.VelviTia.Extensions;
-using FungusLic2.Lib;
+using CommonLicensing.Lib;
 using System;
 using System.Configuration;
 using System.Net.Http;
@@ -9,6 +9,7 @@ using System.Threading.Tasks;
 using Obmeno.APIInteraction;
 using Obmeno.Core.JobProcessors;
 using Obmeno.Core.VMProcessors;
+using static Obmeno.Core.Jobs.LastRun;
 using Application = System.Windows.Forms.Application;
 
 namespace Obmeno.JobRunner
@@ -23,8 +24,10 @@ namespace Obmeno.JobRunner
         static string _jobUUID;
         static bool _jobIsActive = false;
         static int _lastPerc = 0;
+        // The exit code: 0 when the job completed without errors, 1 on any failure.
+        static int _exitCode = 1;
 
-        public static async Task Main()
+        public static async Task<int> Main()
         {
             try
             {
@@ -55,7 +58,7 @@ namespace Obmeno.JobRunner
                         WriteMessage(commandLineResult.ErrorText, ConsoleColor.Red);
                         WriteMessage("Any key to continue...", ConsoleColor.Red);
                         Console.ReadKey();
-                        return;
+                        return _exitCode;
                     }
 
                     await RunMainCodeAsync();
@@ -63,7 +66,7 @@ namespace Obmeno.JobRunner
                 catch (Exception ex)
                 {
                     WriteMessage("Obmeno API failure", ConsoleColor.DarkRed);
-                    WriteMessage(ex.Message, ConsoleColor.DarkRed);
+                    WriteMessage((ex.InnerException ?? ex).Message, ConsoleColor.DarkRed);
                 }
             }
             catch (Exception e)
@@ -79,9 +82,11 @@ namespace Obmeno.JobRunner
             }
             finally
             {
-                // Runs on every path, including the early return on command-line errors.
-                Application.Exit();
+                // Runs on every path, including the early return on command-line errors. Under Mono
+                // without a display there is no windowing system, and so no window to close.
+                try { Application.Exit(); } catch (TypeInitializationException) { }
             }
+            return _exitCode;
         }
 
         private static async Task RunMainCodeAsync()
@@ -94,10 +99,14 @@ namespace Obmeno.JobRunner
             _jobIsActive = true;
 
             // The booleans print as "True"/"False", for example api/processing/abc/False/False.
-            // Both callbacks are null, so the response is ignored. The loop after it polls every 5
-            // seconds until Complete or Aborted clears _jobIsActive.
+            // A refusal (no such job, running already) is printed and ends the wait. The loop after
+            // it polls every 5 seconds until Complete or Aborted clears _jobIsActive.
             await RESTHelpers.ExecutePost<string>(ObmenoAPIConnection.Instance.HTTPClient,
-                    $"api/processing/{_jobUUID}/{_options.Force}/{false}", null, null);
+                    $"api/processing/{_jobUUID}/{_options.Force}/{_options.ResumeFailedJobs}", null, error =>
+                    {
+                        WriteMessage(error, ConsoleColor.Red);
+                        _jobIsActive = false;
+                    });
 
             // API has signalled this process to close down.
             while (_jobIsActive)
@@ -142,8 +151,10 @@ namespace Obmeno.JobRunner
         private static void JobAborted(object sender, JobStatus oStatus)
         {
             if (oStatus.JobUniqueId != _jobUUID) return;
-            // Besides Complete, this is the only place that ends the wait loop in
-            // RunMainCodeAsync.
+            // Besides Complete and a refused start, this is the only place that ends the wait loop
+            // in RunMainCodeAsync.
+            WriteMessage("Aborted @ " + DateTime.Now.ToString(), ConsoleColor.Red);
+            _exitCode = 1;
             _jobIsActive = false;
         }
 
@@ -159,6 +170,10 @@ namespace Obmeno.JobRunner
         {
             if (oStatus.JobUniqueId != _jobUUID) return;
             WriteMessage("Complete @ " + DateTime.Now.ToString(), ConsoleColor.DarkYellow);
+            WriteMessage("Result : " + oStatus.OverallStatusString, ConsoleColor.DarkYellow);
+            // Errors and fatal errors fail the run; success and warnings pass.
+            if (!_jobIsActive) return;
+            _exitCode = oStatus.OverallStatus < RunStatusEnum.Error ? 0 : 1;
             _jobIsActive = false;
         }
 
