@@ -93,8 +93,9 @@ namespace Obmeno.JobRunner
         {
             _jobUUID = _options.JobUniqueId;
 
-            // Ctrl+C sends a DELETE asking the service to abort this job.
-            Console.CancelKeyPress += async (s, e) => await StartAbortSequenceAsync();
+            // Ctrl+C sends a DELETE asking the service to abort this job. The runner goes on until
+            // the job's Aborted event ends the wait below.
+            Console.CancelKeyPress += async (s, e) => { e.Cancel = true; await StartAbortSequenceAsync(); };
             WriteMessage($"The Job {_jobUUID} is being executed.", ConsoleColor.DarkYellow);
             _jobIsActive = true;
 
