@@ -41,7 +41,9 @@ namespace Obmeno.Core.JobProcessors
             ObmenoCoreSettings.ReloadSettings();
             // Registers the code page encodings, which .NET Standard does not include by default,
             // so that encodings other than the built-in ones can be resolved later in the run.
-            Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
+            // Mono has them built in, and there the provider's default code page calls Windows.
+            if (Type.GetType("Mono.Runtime") == null)
+                Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
 
             // The status object is created here, before any event can fire, because the abort
             // callback below and every Raise method write to it.
