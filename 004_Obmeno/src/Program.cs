@@ -57,6 +57,9 @@ namespace Obmeno
             HandleBeforeSaveSettings();
 
             ObmenoCoreSettings.Instance.Save();
+            // The screens' own settings (My.Settings of the VB screens), saved on exit as the VB
+            // application framework did.
+            My.MySettings.Default.Save();
             Logging.LogInfo("Application Shutdown Complete");
         }
 
