@@ -116,10 +116,10 @@ Public Class DialogProxy
     End Function
 
     ''' <summary>
-    ''' Reports an unexpected error (the program's error handler).
+    ''' Reports an unexpected error (the program's error handler) in the library's error dialog.
     ''' </summary>
     Public Shared Sub ShowError(ex As Exception)
-        ShowOK("An Unexpected Error occurred.", "Error", ex.Message, MessageBoxIcon.Error)
+        Melvevan.Libraries.VelviTia.UI.frmError.DefaultVisualErrorHandler(New Melvevan.Libraries.VelviTia.ErrorHandling.ErrorHandlerEventArgs With {.E = ex, .ExceptionMessageText = ex.ToString()})
     End Sub
 
     Private Shared Function AsCommonIcon(eIcon As MessageBoxIcon) As CommonIcon

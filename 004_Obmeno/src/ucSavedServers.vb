@@ -150,8 +150,6 @@ Public Class ucSavedServers
 		' Initialize Server Editor
 		Using oServerEditor As New frmSavedServerEdit
 
-			oServerEditor.SelectedServer = SelectedServer
-
 			' Capture result of repository edit.
 			If oServerEditor.ShowDialog() = Windows.Forms.DialogResult.OK Then
 

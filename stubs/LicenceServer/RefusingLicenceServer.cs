@@ -66,7 +66,8 @@ namespace LicenceServerStandIn
                     while (!string.IsNullOrEmpty(reader.ReadLine())) { }
                     Requests.Enqueue(target);
                     string call = target.Split('?')[0].TrimEnd('/').Split('/').Last().ToLowerInvariant();
-                    string json = ListCalls.Contains(call)
+                    // licenseinfo without a product code (the VB client's GetLicenseInfo(ser)) is a list too.
+                    string json = ListCalls.Contains(call) || (call == "licenseinfo" && !target.Contains("pc="))
                         ? "[]"
                         : "{\"Success\":false,\"Message\":\"The licence server refuses every request: " + call + " is not granted.\",\"Value\":null}";
                     var body = Encoding.UTF8.GetBytes(json);
