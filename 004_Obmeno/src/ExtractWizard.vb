@@ -583,7 +583,7 @@ Public Class ExtractWizard
 
         Dim fiSource As DiscFileInfo = DirectCast(oItem.DiskUtilsObject, DiscFileInfo)
         If Not fiSource.Attributes.HasFlag(FileAttributes.ReparsePoint) Then
-            Dim sFolder As String = Path.Combine(sDestinationPath, fiSource.DirectoryName)
+            Dim sFolder As String = Path.Combine(sDestinationPath, fiSource.DirectoryName.TrimStart("\"c))
             Dim sFilePath As String = Path.Combine(sFolder, fiSource.Name)
 
             ' A name that leaves the destination is refused. For example, with destination
@@ -910,7 +910,7 @@ Public Class ExtractWizard
             If File.Exists(sTmpFile) Then File.Delete(sTmpFile)
 
             ' Generate Command Line
-            Dim sCMD As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xdelta3.exe")
+            Dim sCMD As String = Core.Globals.GetXDeltaEXE()
             Dim sArgs As String
 
             sArgs = " -vv -d -s """ & _

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Configuration;
 using System.Linq;
 using System.Windows.Forms;
-using DiscUtils.Setup;
+using DiscUtils.Complete;
 using Melvevan.Libraries.VelviTia.ApplicationFeedback;
 using Melvevan.Libraries.VelviTia.UI;
 using CommonLicensing.Lib;
@@ -83,8 +83,7 @@ namespace Obmeno
             {
                 Obmeno.Core.Globals.ConfigureLogging("logging.config", string.Equals(ConfigurationManager.AppSettings["SeqLogging"], "true", StringComparison.OrdinalIgnoreCase));
 
-                // Registers the disk formats of the DiscUtils modules at hand.
-                SetupHelper.RegisterAssembly(typeof(DiscUtils.VirtualDisk).Assembly);
+                SetupHelper.SetupComplete();
 
                 LicensingManager.GetDeviceGUIDMethod = Melvevan.Libraries.VelviTia.UI.Globals.GetWindowsGUIDMethod;  
 
