@@ -216,6 +216,12 @@ Public Class JobWizard
 
             Me.m_oJob.Backup.UNCPassword = Me.txtLocationPassword.Text
             Me.m_oJob.Backup.UNCUserName = Me.txtLocationUserName.Text
+            ' The engine takes the location from the saved location the job names: the one with
+            ' this path (made from it when there is none).
+            If Not Me.m_oJob.Backup.SnapshotOnly Then
+                Me.m_oJob.Backup.SavedLocationId = Nothing
+                Core.JobManager.ConvertJobLocationsToSaved(Me.m_oJob)
+            End If
             Me.m_oJob.Backup.RetentionCount = Convert.ToInt32(Me.nudRetentionCount.Value)
             Me.m_oJob.Backup.ApplyRetentionFirst = Me.chkPreRetention.Checked
             ' Always True; no page offers this option.

@@ -187,9 +187,10 @@ namespace Obmeno.Core
         /// <summary>
         /// Links the job's backup to a saved location. It matches by stored id first and falls back
         /// to matching the root path; if neither matches, it adds a new location built from the
-        /// job's UNC credentials. The settings change only in memory here.
+        /// job's UNC credentials and saves the settings, so that the engine, which reads them again
+        /// before each job, finds it.
         /// </summary>
-        private static void ConvertJobLocationsToSaved(ObmenoJob job)
+        public static void ConvertJobLocationsToSaved(ObmenoJob job)
         {
             var allLocations = ObmenoCoreSettings.Instance.SavedLocations;
             SavedLocation matchedLocation = null;
@@ -217,6 +218,7 @@ namespace Obmeno.Core
                 // source server.
                 matchedLocation.ValidFromServer = matchedLocation.IsLocalFileSystem ? null : new SavedServer(job.SourceServer);
                 ObmenoCoreSettings.Instance.SavedLocations.Add(matchedLocation);
+                ObmenoCoreSettings.Instance.Save();
             }
             job.Backup.SavedLocationId = matchedLocation.Id;
         }
