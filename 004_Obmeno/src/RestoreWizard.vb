@@ -177,7 +177,7 @@ Public Class RestoreWizard
 
             m_oProcessingHub.Start().Wait()
 
-            oProxy.Invoke("StartJob", m_oJob)
+            oProxy.Invoke("StartJob", m_oJob, False)
 
         End If
     End Sub
@@ -409,7 +409,7 @@ Public Class RestoreWizard
 
 
         'Update Chart
-        If Double.IsInfinity(oStatus.Rate) = False Then
+        If oStatus.Rate.HasValue AndAlso Double.IsInfinity(oStatus.Rate.Value) = False Then
             spcChart.AddValue("Rate", oStatus.Rate)
         End If
         If m_bPerfCountersReady = True Then spcChart.AddValue("CPU", m_pcCPU.NextValue)
