@@ -122,10 +122,9 @@ namespace Obmeno
                 // own text.
                 this.rtfLog.Text = logData.Replace(System.Environment.NewLine, "\n");
             }
-            IntPtr ptrLParam = IntPtr.Zero;
-            // Scrolls the box to its last page so the newest log lines show first; needs the
-            // window handle, which this call creates if absent.
-            SendMessage(this.rtfLog.Handle, WM_VSCROLL, SB_PAGEBOTTOM, ref ptrLParam);
+            // Scrolls the box to its last page so the newest log lines show first.
+            this.rtfLog.SelectionStart = this.rtfLog.TextLength;
+            this.rtfLog.ScrollToCaret();
             this.rtfLog.ResumeLayout();
             this.klnkOpenLogFile.Tag = logFile;
             this.pnlSearch.Enabled = true;
@@ -148,8 +147,6 @@ namespace Obmeno
             this.btnHistorySearch.PerformClick();
 
         }
-        [DllImport("user32.dll", CharSet = CharSet.Auto)]
-        private static extern IntPtr SendMessage(IntPtr hWnd, int Msg, int wParam, ref IntPtr lParam);
         #region Private methods
 
         /// <summary>

@@ -181,7 +181,9 @@ namespace Obmeno
             var viewer = new ObmenoLogViewer { Dock = DockStyle.Fill };
             var frm = new Form { Text = "Log Viewer", ClientSize = new Size(900, 600) };
             frm.Controls.Add(viewer);
-            frm.Shown += (s, e) => viewer.InitializeLog(Logging.LogFile, true);
+            // The selected job's last run log, else the program's own log.
+            string log = ucJobsTree.SelectedJob()?.BaseJob.LastRun?.LogFile;
+            frm.Shown += (s, e) => viewer.InitializeLog(File.Exists(log) ? log : Logging.LogFile, true);
             Open(frm);
         }
 

@@ -50,6 +50,8 @@ Public Class ucPatchManagment
     End Sub
     Private Sub SetupUI()
         lvPatches.Items.Clear()
+        ' Without the update list (not reached), no patch is listed.
+        If m_dsXenUpdates Is Nothing OrElse Not m_dsXenUpdates.Tables.Contains("patch") Then Return
 
         'Get a list of the critical versions
         Dim colVersions = From dr In m_dsXenUpdates.Tables("version") Where Not IsDBNull(dr("serverversions_id")) AndAlso dr("value") = m_oHost.software_version("product_version") AndAlso dr("serverversions_id") = "0"

@@ -103,7 +103,8 @@ namespace XenAPI
             string hostname, IWebProxy proxy, string path, string task_id, string session_id)
         {
             int port = Pools.PortOfSession(session_id);
-            var uri = new Uri("http://" + hostname + ":" + port + "/pool_patch_upload?session_id=" + session_id + "&task_id=" + task_id);
+            var uri = new Uri("http://" + hostname + ":" + port + "/pool_patch_upload?session_id=" + session_id + "&task_id=" + task_id
+                + "&name=" + Uri.EscapeDataString(Path.GetFileNameWithoutExtension(path)));
             using (var file = File.OpenRead(path))
             using (var upload = HTTP.PUT(uri, proxy, file.Length, timeout_ms))
                 HTTP.CopyStream(file, upload, dataCopiedDelegate, cancellingDelegate);
@@ -460,7 +461,14 @@ namespace XenAPI
             var buffer = new byte[1 << 16];
             int n;
             while ((n = body.Read(buffer, 0, buffer.Length)) > 0) size += n;
-            string patch = call.Run(st => (string)st.Add(new Pool_patch { name_label = "Uploaded patch " + DateTime.UtcNow.ToString("s"), size = size }));
+            // The patch is named after its file, and is on every host of the pool, not yet applied.
+            string patch = call.Run(st =>
+            {
+                string name = call.Query.TryGetValue("name", out var n) ? n : "Uploaded patch " + DateTime.UtcNow.ToString("s");
+                string r = (string)st.Add(new Pool_patch { name_label = name, size = size });
+                foreach (var host in st.All<Host>()) st.Add(new Host_patch { name_label = name, host = host.opaque_ref, pool_patch = r });
+                return r;
+            });
             call.Done("<value>" + patch + "</value>");
             call.Head(0);
         }
