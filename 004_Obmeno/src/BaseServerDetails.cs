@@ -55,7 +55,6 @@ namespace Obmeno
                 var cServer = (SavedServer)cboSavedServers.SelectedItem;
                 txtUserName.Text = cServer.Username;
                 txtPassword.Text = cServer.Password;
-                txtServer.Text = cServer.Server;
                 // A port of 0 means the saved entry holds no port, so the current value is kept
                 // (80 and 22 in the designer). Setting 0 would also be accepted, since the minimum
                 // is 0.
@@ -67,6 +66,9 @@ namespace Obmeno
                 txtSSHPassword.Text = cServer.SSHPassword;
                 ktxtKeyFile.Text = cServer.SSHKeyFile;
                 ktxtPassphrase.Text = cServer.SSHPassphrase;
+                // Last, so that ServerDetailsChanged (raised by the server box) hands on the whole
+                // saved server.
+                txtServer.Text = cServer.Server;
             }
         }
 

@@ -69,7 +69,7 @@ namespace Obmeno
         private void wizControl_OKClicked()
         {
             if (SelectedLocation == null)
-                SelectedLocation = new SavedLocation();
+                SelectedLocation = new SavedLocation { Id = Guid.NewGuid().ToString() };
                 
             SelectedLocation.DisplayName = "";
             SelectedLocation.RootPath = ucLocation.RootPath;

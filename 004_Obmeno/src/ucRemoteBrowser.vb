@@ -88,7 +88,7 @@ Public Class ucRemoteBrowser
 
             Dim lDirStuff As List(Of LocationBrowsing.BasicFileInfo)
             If m_bUseSSH Then
-                lDirStuff = m_oLocationAPIProxy.BrowseSSHAsync(m_oXenDetails.Server, m_oXenDetails.SSHPort, m_oXenDetails.SSHUsername, m_oXenDetails.SSHPassword, sPath).Result
+                lDirStuff = m_oLocationAPIProxy.BrowseSSHAsync(m_oXenDetails.Server, m_oXenDetails.SSHPort, m_oXenDetails.EffectiveSSHUsername, m_oXenDetails.EffectiveSSHPassword, sPath).Result
             Else
                 lDirStuff = m_oLocationAPIProxy.BrowseLocalAsync(sPath).Result
             End If
@@ -175,10 +175,12 @@ Public Class ucRemoteBrowser
         ' The listing runs on a worker thread, and the continuation runs on the context captured
         ' here, so this must be called from the UI thread. The continuation also runs when
         ' PopulateList failed, so the path still changes after an error.
-        Task.Factory.StartNew(Sub() Me.PopulateList(sPath)).ContinueWith(Sub(prevTask)
+        Task.Run(Sub() Me.PopulateList(sPath)).ContinueWith(Sub(prevTask)
                                                                              ' SelectedPath keeps the previous folder until the
                                                                              ' listing finishes.
                                                                              m_sPath = sPath
+                                                                             ' Another listing's end may have cleared the flag.
+                                                                             m_bPopulating = True
                                                                              If String.IsNullOrEmpty(m_sPath) Then
                                                                                  kbcPath.Text = "Root"
                                                                                  SetBreadCrumbs("")
@@ -210,7 +212,7 @@ Public Class ucRemoteBrowser
             If m_sPathLimit <> "" Then
                 ' The limit is removed so that crumbs start below it. The leading empty segment
                 ' this leaves is skipped below.
-                sPathSegments = sPath.Replace(m_sPathLimit, "").Split(sDirSep)
+                sPathSegments = If(sPath.StartsWith(m_sPathLimit), sPath.Substring(m_sPathLimit.Length), sPath).Split(sDirSep)
             Else
                 sPathSegments = sPath.Split(sDirSep)
             End If
