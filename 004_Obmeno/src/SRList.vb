@@ -23,11 +23,12 @@ Public Class SRList
     End Sub
 
     ''' <summary>
-    ''' The selected SR's item, or Nothing.
+    ''' The selected SR's item, or Nothing (also before the list is first shown, when SelectedItems
+    ''' is still empty).
     ''' </summary>
     Public ReadOnly Property SelectedItem As ListViewItem
         Get
-            Return If(SelectedItems.Count > 0, SelectedItems(0), Nothing)
+            Return Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.Selected)
         End Get
     End Property
 

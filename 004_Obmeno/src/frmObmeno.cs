@@ -1,5 +1,7 @@
 using Melvevan.Libraries.VelviTia.ApplicationFeedback;
 using Obmeno.Core;
+using Obmeno.Core.Events;
+using Obmeno.Core.JobProcessors;
 using Obmeno.Core.Jobs;
 
 namespace Obmeno
@@ -55,6 +57,25 @@ namespace Obmeno
 
             Load += (s, e) => LoadJobs();
             FormClosing += frmObmeno_FormClosing;
+            EventBus.Instance.Subscribe<JobStatus>(OnJobStatus);
+            FormClosed += (s, e) => EventBus.Instance.Unsubscribe<JobStatus>(OnJobStatus);
+        }
+
+        /// <summary>
+        /// The engine's status of a job run in this process: once it is complete, the job's row
+        /// shows its result from the store while its run window stays open.
+        /// </summary>
+        private void OnJobStatus(JobStatus status)
+        {
+            if (!status.Complete || !IsHandleCreated) return;
+            BeginInvoke((Action)(() =>
+            {
+                var job = ucJobsTree.Jobs()?.FirstOrDefault(j => j.UniqueId == status.JobUniqueId && j.RunningLocally);
+                if (job == null) return;
+                job.RunningLocally = false;
+                job.BaseJob = JobManager.GetJob(job.UniqueId) ?? job.BaseJob;
+                ucJobsTree.UpdateJobDetails(job);
+            }));
         }
 
         private static ToolStripMenuItem Menu(string text, params ToolStripItem[] items)
@@ -78,6 +99,8 @@ namespace Obmeno
                 var jobs = JobManager.GetJobs().Select(j => running.TryGetValue(j.UniqueID, out var r) ? r : new BoundJob(j)).ToList();
                 ucJobsTree.PopulateTree(null, jobs);
                 ucJobsTree.ExpandAll();
+                // Each row then gathers its job's state and schedule (next run) in the background.
+                foreach (var job in jobs) ucJobsTree.UpdateJobDetails(job);
                 ucNotify.Clear();
             }
             catch (Exception ex)

@@ -248,19 +248,13 @@ namespace Obmeno.Core
         public static bool GetOrRestoreAndSyncSettings(string sJobUniqueId, ScheduleSettings oSettings)
         {
             // Returns false for null settings, when neither the live task nor the stored XML
-            // yields a task, or on any exception. On Linux it returns true and leaves the settings
-            // untouched.
+            // yields a task, or on any exception.
             bool bRet = false;
 
             try
             {
                 if (oSettings != null)
                 {
-                    if (General.IsLinux() == true)
-                    {
-                        bRet = true;
-                    }
-                    else
                     {
                         Microsoft.Win32.TaskScheduler.Task oTask = GetTask(sJobUniqueId);
                         if (oTask == null)
@@ -281,17 +275,12 @@ namespace Obmeno.Core
         }
 
         /// <summary>
-        /// Returns false when no task has that id; on Linux it always returns true.
+        /// Returns false when no task has that id.
         /// </summary>
         public static bool RemoveSchedule(string sUniqueId)
         {
             bool bRetVal = false;
 
-            if (General.IsLinux() == true)
-            {
-                bRetVal = true;
-            }
-            else
             {
                 using (TaskService ts = new TaskService())
                 {
@@ -311,21 +300,13 @@ namespace Obmeno.Core
         public static BasicTaskInfo? GetBasicTaskInfo(string sJobUniqueId)
         {
             BasicTaskInfo? oRet = null;
-            if (General.IsLinux() == true)
-            {
-                // Linux gets a placeholder that reports the job as paused with no next run time,
-                // instead of null.
-                oRet = new BasicTaskInfo() { NextRunTime = default(DateTime), Id = "", Paused = true };
-            }
-            else
             {
                 using (TaskService ts = new TaskService())
                 {
                     Microsoft.Win32.TaskScheduler.Task oTask = ts.FindTask(sJobUniqueId, true);
                     if (oTask != null)
                     {
-                        // Null is returned when no task is found, so callers must tell "not
-                        // scheduled" apart from the Linux placeholder.
+                        // Null is returned when no task is found (not scheduled).
                         oRet = new BasicTaskInfo() { NextRunTime = oTask.NextRunTime, Id = oTask.Name, Paused = !oTask.Enabled, TriggerSting = oTask.Definition.Triggers.ToString() };
                     }
                 }
@@ -371,11 +352,6 @@ namespace Obmeno.Core
             // application.
             string path = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Obmeno.JobRunner.exe");
             bool bRet;
-            if (General.IsLinux() == true)
-            {
-                bRet = true;
-            }
-            else
             {
                 // The stored XML is cleared first, so it stays empty when the schedule is disabled
                 // or when the task cannot be found after registration.
@@ -412,10 +388,6 @@ namespace Obmeno.Core
         public static List<BasicTaskEvents> GetTaskEvents(string sJobUniqueId)
         {
             List<BasicTaskEvents> oRet = new List<BasicTaskEvents>();
-            if (General.IsLinux() == true)
-            {
-            }
-            else
             {
                 Microsoft.Win32.TaskScheduler.Task? oTask = GetTask(sJobUniqueId);
                 if (oTask != null)
@@ -436,10 +408,6 @@ namespace Obmeno.Core
         /// </summary>
         public static void SetScheduleState(string sJobUniqueId, ScheduleSettings oSettings, bool paused)
         {
-            if (General.IsLinux() == true)
-            {
-            }
-            else
             {
                 Microsoft.Win32.TaskScheduler.Task? oTask = GetTask(sJobUniqueId);
                 if (oTask != null)
@@ -455,11 +423,6 @@ namespace Obmeno.Core
         /// </summary>
         public static bool IsNewTS(TaskService ts)
         {
-            if (General.IsLinux() == true)
-            {
-                return true;
-            }
-            else
             {
                 // Only scheduler versions above 1.2 get the run level and execution limits
                 // written. Older versions keep the scheduler defaults.
@@ -472,11 +435,6 @@ namespace Obmeno.Core
         /// </summary>
         public static bool IsNewTS()
         {
-            if (General.IsLinux() == true)
-            {
-                return true;
-            }
-            else
             {
                 using (TaskService ts = new TaskService())
                 {

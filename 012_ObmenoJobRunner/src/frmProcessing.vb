@@ -182,7 +182,10 @@ Public Class frmProcessing
         AddHandler m_oProcessor.VMComplete, AddressOf VMComplete
         AddHandler m_oProcessor.VMProgress, AddressOf ucVMProgress.Progress
 
-        m_oProcessor.ProcessJobAsync(m_oJob)
+        ' The engine works on a pool thread (its steps block until they are done); its events
+        ' come back to this window through Invoke, so the window repaints and Abort can be pressed.
+        Dim oProcessor As BaseJobProcessor = m_oProcessor
+        Task.Run(Function() oProcessor.ProcessJobAsync(m_oJob))
 
     End Sub
 

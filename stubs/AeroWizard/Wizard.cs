@@ -199,7 +199,10 @@ public class WizardControl : Control, ISupportInitialize
         if (e.Cancel) return;
         var form = FindForm();
         if (form == null) return;
-        if (form.Modal) form.DialogResult = DialogResult.Cancel;
+        // A modal form closes with its DialogResult; a form shown modeless is left to its own
+        // Cancelling handler to close.
+        if (!form.Modal) return;
+        form.DialogResult = DialogResult.Cancel;
         form.Close();
     }
 }
