@@ -26,6 +26,8 @@ namespace Obmeno.Desktop.Tests
             Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(_root, "data"));
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(_root, "config"));
             ObmenoCoreSettings.ReloadSettings();
+            // The job store makes its folder once a process; other tests may have come first.
+            Directory.CreateDirectory(JobManager.JobPath);
         }
 
         public void Dispose()
