@@ -157,6 +157,10 @@ Public Class BaseJobTreeRow
         Dim pt As Point = Cursor.Position
         SetHighlighted(rc.Contains(pt))
     End Sub
+    Private Sub BaseJobTreeRow_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        tmr.Dispose()
+    End Sub
+
     Protected Overridable Sub SetHighlighted(ByVal bState As Boolean)
         Throw New NotImplementedException
     End Sub

@@ -80,7 +80,12 @@ Public Class JobsTree
 
         Me.SuspendLayout()
 
+        ' The old rows go, with their hover timers, and so do the lists that name them.
+        Dim lstOldRows = Me.Controls.OfType(Of JobTreeGroupRow)().ToList()
         Me.Controls.Clear()
+        lstOldRows.ForEach(Sub(r) r.Dispose())
+        m_lstJobRows.Clear()
+        m_lstSelectedJobRows.Clear()
 
         ' Distinct keeps first-seen order, so group names stay sorted, e.g. B, A, B gives A, B.
         Dim lstJobGroups As IEnumerable(Of String) = (From j In m_lstJobs Order By j.Group).Select(Function(j) j.Group).Distinct
