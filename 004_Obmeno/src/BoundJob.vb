@@ -78,7 +78,9 @@ Public Class BoundJob
     End Property
     Public ReadOnly Property LastRunStatus As String
         Get
-            ' Requires LastRun to be set on the job.
+            ' Requires LastRun to be set on the job. A job that has never run has no status (the
+            ' store's LastRun then says Unknown).
+            If Me.LastRun = DateTime.MinValue Then Return Nothing
             Return Me.m_ObmenoJob.LastRun.StatusString
         End Get
     End Property
@@ -103,7 +105,7 @@ Public Class BoundJob
             If Me.LastStatusImageIndex = 5 Then
                 Return "Running"
             Else
-                Return Me.m_ObmenoJob.LastRun.StatusString
+                Return Me.LastRunStatus
             End If
         End Get
     End Property

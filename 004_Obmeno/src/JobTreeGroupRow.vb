@@ -57,9 +57,9 @@ Public Class JobTreeGroupRow
     Protected Overrides Sub UpdateBasicDetails()
         klblGroup.Text = m_sGroupName
         klblGroup.Values.ExtraText = String.Format("{0} Items", m_lstJobs.Count)
-        ' Only results starting with "Failed" count; null or empty results count as not failed.
-        ' Five jobs with two failures show "5 Items. 2 Failed."
-        Dim lFailedJobs As Long = m_lstJobs.LongCount(Function(x) Not String.IsNullOrEmpty(x.LastRunResult) AndAlso x.LastRunResult.StartsWith("Failed"))
+        ' Only failed results (the store's Error and Fatal) count; null or empty results count as
+        ' not failed. Five jobs with two failures show "5 Items. 2 Failed."
+        Dim lFailedJobs As Long = m_lstJobs.LongCount(Function(x) x.LastRunResult = "Error" OrElse x.LastRunResult = "Fatal")
         Me.klblGroup.Values.ExtraText = String.Format("{0} Items. {1} Failed.", m_lstJobs.Count, lFailedJobs)
 
         If lFailedJobs > 0 Then

@@ -9,7 +9,7 @@ Imports Xunit
 
 ''' <summary>
 ''' D19: a job of the store run in the attended run window: its machine's progress and its result,
-''' the run history row it leaves in the job list, and an abort that stops it with the window open.
+''' an abort that stops it with the window open, and what the job list then shows.
 ''' </summary>
 <Collection("PoolScreens")>
 Public Class RunWindowTests
@@ -50,17 +50,6 @@ Public Class RunWindowTests
                     oForm.Close()
                 End Using
 
-                Using oTree As New JobsTree, oHost As New Form
-                    oHost.Controls.Add(oTree)
-                    oHost.Show()
-                    oTree.PopulateTree(Nothing, New List(Of BoundJob) From {New BoundJob(JobManager.GetJob(oJob.UniqueID))})
-                    oTree.ExpandAll()
-                    Dim oJobRow = Descendants(oTree).OfType(Of JobTreeJobRow)().Single()
-                    oJobRow.Expand()
-                    Descendants(oJobRow).OfType(Of JobTreeVMRow)().Single().Expand()
-                    Assert.Single(Descendants(oJobRow).OfType(Of JobTreeRunHistoryRow)())
-                End Using
-
                 ' Abort while the 'before' task runs: the window stays open and shows the result.
                 Using oForm As New ObmenoJobRunner.frmProcessing(oAborted.UniqueID)
                     oForm.Show()
@@ -73,6 +62,19 @@ Public Class RunWindowTests
                     Assert.True(oForm.Visible)
                     Assert.StartsWith("Error", oWindow.ResultText)
                     oForm.Close()
+                End Using
+
+                ' The job list: the run's history row, and the aborted run counted as failed.
+                Using oTree As New JobsTree, oHost As New Form
+                    oHost.Controls.Add(oTree)
+                    oHost.Show()
+                    oTree.PopulateTree(Nothing, {oJob, oAborted}.Select(Function(j) New BoundJob(JobManager.GetJob(j.UniqueID))).ToList())
+                    oTree.ExpandAll()
+                    Assert.Equal("2 Items. 1 Failed.", Descendants(oTree).OfType(Of JobTreeGroupRow)().Single().klblGroup.Values.ExtraText)
+                    Dim oJobRow = Descendants(oTree).OfType(Of JobTreeJobRow)().Single(Function(r) r.InternalId = oJob.UniqueID)
+                    oJobRow.Expand()
+                    Descendants(oJobRow).OfType(Of JobTreeVMRow)().Single().Expand()
+                    Assert.Single(Descendants(oJobRow).OfType(Of JobTreeRunHistoryRow)())
                 End Using
             End Sub)
 
