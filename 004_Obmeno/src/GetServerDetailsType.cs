@@ -114,7 +114,9 @@ namespace Obmeno
             // 
             // serverDetails
             // 
+            serverDetails.Dock = DockStyle.Top;
             serverDetails.Location = new Point(5, 5);
+            serverDetails.Size = new Size(599, 330);
             serverDetails.Name = "serverDetails";
             serverDetails.TabIndex = 68;
             serverDetails.ServerTested += ucServerDetails_ServerTested;

@@ -39,6 +39,8 @@ namespace Obmeno
                 Item("E&xtract...", (s, e) => Open(new ExtractWizard())),
                 Item("&Clean Up...", (s, e) => Open(new CleanUpWizard())),
                 Item("&Server Utilities...", (s, e) => Open(new frmServerUtils())),
+                Item("Server Connection &Test...", (s, e) => Open(new GetServerDetailsType(null))),
+                Item("&Folder Browser...", (s, e) => { var frm = new frmLocalFolderBrowser(); frm.Initialize(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "", false); Open(frm); }),
                 Item("Hypervisor &Explorer...", (s, e) => Open(new frmXenExplore())),
                 Item("&Landscape Viewer...", (s, e) => Open(new frmLandscapeViewer())),
                 Item("Lo&g Viewer...", (s, e) => ShowLog()));

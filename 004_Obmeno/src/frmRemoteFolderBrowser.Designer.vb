@@ -82,8 +82,8 @@ Partial Class frmRemoteFolderBrowser
         Me.BackColor = System.Drawing.Color.White
         Me.CancelButton = Me.Cancel_Button
         Me.ClientSize = New System.Drawing.Size(659, 564)
-        Me.Controls.Add(Me.ucSSHBrowser)
         Me.Controls.Add(Me.TableLayoutPanel1)
+        Me.Controls.Add(Me.ucSSHBrowser)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
         Me.MinimizeBox = False

@@ -186,8 +186,8 @@ Partial Class frmSFTPBrowser
         Me.Controls.Add(Me.Label24)
         Me.Controls.Add(Me.Label25)
         Me.Controls.Add(Me.Label21)
-        Me.Controls.Add(Me.ucSSHBrowser)
         Me.Controls.Add(Me.TableLayoutPanel1)
+        Me.Controls.Add(Me.ucSSHBrowser)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
