@@ -43,6 +43,8 @@ namespace Obmeno.Core.Tests
 #pragma warning restore CS0618
             string appPath = Melvevan.Libraries.VelviTia.General.GetApplicationPath("Melvevan", "Obmeno");
             Directory.CreateDirectory(appPath);
+            // The job store's folder (made by the store only when it first starts in a process).
+            Directory.CreateDirectory(Path.Combine(appPath, "jobs"));
             using (var db = new LiteDatabase("Filename=" + Path.Combine(appPath, "obmeno-jobs.db")))
                 db.GetCollection<ObmenoJob>().Insert(oldJob);
             // JobManager starts (and converts) here, before any test; the settings it changed are

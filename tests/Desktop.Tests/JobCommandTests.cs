@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
@@ -49,6 +50,17 @@ namespace Obmeno.Desktop.Tests
         }
 
         /// <summary>
+        /// Takes the awaits of the thread's screens back to it (Mono posts those of its own context
+        /// to the first UI thread of the process only).
+        /// </summary>
+        private sealed class QueueContext : SynchronizationContext
+        {
+            private readonly ConcurrentQueue<Action> _work = new ConcurrentQueue<Action>();
+            public override void Post(SendOrPostCallback d, object state) => _work.Enqueue(() => d(state));
+            public void Run() { while (_work.TryDequeue(out var work)) work(); }
+        }
+
+        /// <summary>
         /// Runs on a UI thread of its own; its message boxes are answered with their default button.
         /// </summary>
         private static void OnUIThread(Action action)
@@ -56,11 +68,20 @@ namespace Obmeno.Desktop.Tests
             Exception error = null;
             var thread = new Thread(() =>
             {
-                var timer = new System.Windows.Forms.Timer { Interval = 300 };
-                timer.Tick += (s, e) => { foreach (var f in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.AcceptButton != null).ToList()) f.AcceptButton.PerformClick(); };
+                bool autoInstall = WindowsFormsSynchronizationContext.AutoInstall;
+                WindowsFormsSynchronizationContext.AutoInstall = false;
+                var queue = new QueueContext();
+                SynchronizationContext.SetSynchronizationContext(queue);
+                var timer = new System.Windows.Forms.Timer { Interval = 50 };
+                timer.Tick += (s, e) =>
+                {
+                    queue.Run();
+                    foreach (var f in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.AcceptButton != null).ToList()) f.AcceptButton.PerformClick();
+                };
                 timer.Start();
                 try { action(); } catch (Exception ex) { error = ex; }
                 timer.Dispose();
+                WindowsFormsSynchronizationContext.AutoInstall = autoInstall;
             });
             thread.SetApartmentState(ApartmentState.STA);
             thread.Start();

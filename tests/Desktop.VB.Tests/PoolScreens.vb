@@ -124,8 +124,12 @@ Public NotInheritable Class PoolScreens
     Public Shared Sub OnUIThread(aAction As Action)
         Dim oError As Exception = Nothing
         Dim oThread As New Thread(Sub()
+                                      Dim bAutoInstall = WindowsFormsSynchronizationContext.AutoInstall
+                                      WindowsFormsSynchronizationContext.AutoInstall = False
+                                      SynchronizationContext.SetSynchronizationContext(New QueueContext())
                                       Dim oTimer As New System.Windows.Forms.Timer With {.Interval = 300}
                                       AddHandler oTimer.Tick, Sub()
+                                                                  TryCast(SynchronizationContext.Current, QueueContext)?.Run()
                                                                   For Each f In Application.OpenForms.Cast(Of Form)().ToList()
                                                                       If f.Modal AndAlso f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick()
                                                                   Next
@@ -137,6 +141,7 @@ Public NotInheritable Class PoolScreens
                                           oError = ex
                                       End Try
                                       oTimer.Dispose()
+                                      WindowsFormsSynchronizationContext.AutoInstall = bAutoInstall
                                   End Sub)
         oThread.SetApartmentState(ApartmentState.STA)
         oThread.Start()
@@ -145,11 +150,32 @@ Public NotInheritable Class PoolScreens
     End Sub
 
     ''' <summary>
+    ''' Takes the awaits of the UI thread's screens back to it, run by WaitFor (Mono posts those of its
+    ''' own context to the first UI thread of the process only).
+    ''' </summary>
+    Private NotInheritable Class QueueContext
+        Inherits SynchronizationContext
+        Private ReadOnly m_oWork As New Concurrent.ConcurrentQueue(Of Action)
+
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            m_oWork.Enqueue(Sub() d(state))
+        End Sub
+
+        Public Sub Run()
+            Dim aWork As Action = Nothing
+            While m_oWork.TryDequeue(aWork)
+                aWork()
+            End While
+        End Sub
+    End Class
+
+    ''' <summary>
     ''' Lets the UI thread work until the condition holds (or the time runs out).
     ''' </summary>
     Public Shared Function WaitFor(fCondition As Func(Of Boolean), Optional iSeconds As Integer = 120) As Boolean
         Dim dtEnd = Date.Now.AddSeconds(iSeconds)
         While Not fCondition() AndAlso Date.Now < dtEnd
+            TryCast(SynchronizationContext.Current, QueueContext)?.Run()
             Application.DoEvents()
             Thread.Sleep(50)
         End While
