@@ -1,0 +1,159 @@
+using System;
+using System.Collections.Concurrent;
+using System.Collections.Generic;
+using System.Configuration;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using BrightIdeasSoftware;
+using Obmeno.API.Host;
+using Obmeno.APIInteraction;
+using Obmeno.Core.Models.MultiFSBrowser;
+using Obmeno.Core.Settings;
+using Obmeno.Core.Tests;
+using Xunit;
+
+namespace Obmeno.Desktop.Tests
+{
+    /// <summary>
+    /// D14: a saved location added, tested (api/fs/testpath) and removed through its screens, and a
+    /// folder listed by the folder browser (api/fs), against the API server started in this process
+    /// as its service starts it.
+    /// </summary>
+    public class LocationScreenTests : IDisposable
+    {
+        private readonly CoreEnvironment _env = new CoreEnvironment();
+        private readonly HostService _host = new HostService();
+
+        public LocationScreenTests()
+        {
+            var settings = (ApplicationSettingsBase)typeof(HostService).Assembly.GetType("Obmeno.API.Host.My.MySettings").GetProperty("Default").GetValue(null);
+            settings["Port"] = CoreEnvironment.FreePort();
+            settings["APIHostURL"] = "http://localhost:" + CoreEnvironment.FreePort();
+            _host.Start();
+            ObmenoCoreSettings.ReloadSettings();
+            Assert.True(ObmenoAPIConnection.Instance.InitAsync((string)settings["APIHostURL"]).Result);
+        }
+
+        public void Dispose()
+        {
+            _host.Stop();
+            ObmenoCoreSettings.ReloadSettings();
+            _env.Dispose();
+        }
+
+        private static T Get<T>(object target, string name) =>
+            (T)(target.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance)?.GetValue(target)
+                ?? target.GetType().GetProperty(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(target));
+
+        private static object Call(object target, string name, params object[] args) =>
+            target.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).Invoke(target, args);
+
+        private sealed class QueueContext : SynchronizationContext
+        {
+            public readonly ConcurrentQueue<Action> Work = new ConcurrentQueue<Action>();
+            public override void Post(SendOrPostCallback d, object state) => Work.Enqueue(() => d(state));
+        }
+
+        /// <summary>
+        /// Runs on a UI thread of its own whose awaits come back through a queue that WaitFor works
+        /// off; each modal dialog is handed once to dialog, then answered with its default button.
+        /// </summary>
+        private static void OnUIThread(Action<Func<Func<bool>, bool>> action, Action<Form, Func<Func<bool>, bool>> dialog)
+        {
+            Exception error = null;
+            var thread = new Thread(() =>
+            {
+                WindowsFormsSynchronizationContext.AutoInstall = false;
+                var queue = new QueueContext();
+                SynchronizationContext.SetSynchronizationContext(queue);
+                var seen = new HashSet<Form>();
+                var timer = new System.Windows.Forms.Timer { Interval = 200 };
+                timer.Tick += (s, e) =>
+                {
+                    foreach (var f in Application.OpenForms.Cast<Form>().Where(f => f.Modal && seen.Add(f)).ToList())
+                    {
+                        dialog(f, WaitFor);
+                        if (f.Visible) (f.AcceptButton as IButtonControl)?.PerformClick();
+                    }
+                };
+                timer.Start();
+                bool WaitFor(Func<bool> condition)
+                {
+                    var end = DateTime.Now.AddSeconds(60);
+                    while (!condition() && DateTime.Now < end)
+                    {
+                        while (queue.Work.TryDequeue(out var work)) work();
+                        Application.DoEvents();
+                        Thread.Sleep(50);
+                    }
+                    return condition();
+                }
+                try { action(WaitFor); } catch (Exception ex) { error = ex; }
+                timer.Dispose();
+            });
+            thread.SetApartmentState(ApartmentState.STA);
+            thread.Start();
+            thread.Join();
+            if (error != null) throw new Exception(error.Message, error);
+        }
+
+        [Fact]
+        public void ALocationIsAddedTestedAndRemovedAndTheFolderBrowserListsItsFolders()
+        {
+            string folder = Path.Combine(_env.Root, "backups");
+            Directory.CreateDirectory(Path.Combine(folder, "sub"));
+            File.WriteAllText(Path.Combine(folder, "notes.txt"), "not a backup");
+            PathTestResult tested = null;
+            List<string> listed = null;
+
+            OnUIThread(waitFor =>
+            {
+                using (var frm = new Form())
+                using (var uc = new ucSavedLocations { Dock = DockStyle.Fill })
+                {
+                    frm.Controls.Add(uc);
+                    frm.Show();
+                    uc.Initialize();
+                    Call(uc, "kbtnAdd_Click", null, EventArgs.Empty);
+                    var location = ObmenoCoreSettings.Instance.SavedLocations.Single(l => l.RootPath == folder);
+                    Assert.True(Guid.TryParse(location.Id, out _));
+                    Assert.True(location.IsLocalFileSystem);
+                    Assert.Contains(location, Get<ObjectListView>(uc, "olvSavedLocations").Objects.Cast<SavedLocation>());
+
+                    Get<ObjectListView>(uc, "olvSavedLocations").SelectedObject = location;
+                    Call(uc, "kbtnRemove_Click", null, EventArgs.Empty);
+                    Assert.DoesNotContain(location, ObmenoCoreSettings.Instance.SavedLocations);
+                }
+
+                using (var browser = new frmLocalFolderBrowser())
+                {
+                    browser.Initialize(folder, "", false);
+                    browser.Show();
+                    var lv = Get<ListView>(Get<ucFileBrowser>(browser, "ucSSHBrowser"), "lvBrowse");
+                    Assert.True(waitFor(() => lv.Items.Count > 0));
+                    listed = lv.Items.Cast<ListViewItem>().Select(i => i.Text).ToList();
+                    Assert.Equal(folder, browser.SelectedBasePath);
+                }
+            }, (f, waitFor) =>
+            {
+                if (!(f is frmSavedLocationEdit edit)) return;
+                var location = Get<LocalLocationConfiguration>(edit, "ucLocation");
+                location.RootPath = folder;
+                var test = location.CheckPathAsync(true);
+                Assert.True(waitFor(() => test.IsCompleted));
+                tested = test.Result;
+                using (var result = new frmLocalLocationTest(tested))
+                    Assert.Equal(tested.Tests.Count, Get<ListView>(Get<Control>(result, "ucLocationTest"), "lvResults").Items.Count);
+                Call(edit, "wizControl_OKClicked");
+            });
+
+            Assert.True(tested.Success);
+            Assert.Contains(tested.Tests, t => t.TestName.StartsWith("Write test") && t.Status == true);
+            Assert.DoesNotContain(folder, File.ReadAllText(ObmenoCoreSettings.SettingsFile));
+            Assert.Equal(new[] { "sub" }, listed);
+        }
+    }
+}
