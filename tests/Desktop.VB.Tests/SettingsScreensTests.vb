@@ -10,7 +10,7 @@ Imports Xunit
 ''' <summary>
 ''' The settings screens: saved servers tested, added, kept encrypted and removed (D13), the folder
 ''' browser through the locations proxy (D14), licensing against the refusing licence server (D16),
-''' the e-mail settings' test message (D17), the pre/post task list (D18).
+''' the e-mail settings' test message (D17), the pre/post task list (D18); 001's error and about boxes.
 ''' </summary>
 <Collection("PoolScreens")>
 Public Class SettingsScreensTests
@@ -242,5 +242,23 @@ Public Class SettingsScreensTests
 
         Assert.Equal({sScript & "*edited*" & m_oEnv.Root & "*True"}, lProcesses)
         Assert.Equal("edited", File.ReadAllText(sScript & ".out").Trim())
+    End Sub
+
+    <Fact>
+    Public Sub TheErrorHandlerShowsTheErrorDialogAndTheAboutBoxShowsTheSystem()
+        Dim lDialogs As New List(Of String)
+        OnUI(Sub()
+                 Try
+                     Throw New InvalidOperationException("Broken on purpose")
+                 Catch ex As Exception
+                     DialogProxy.ShowError(ex)
+                 End Try
+                 Using frm As New Melvevan.Libraries.VelviTia.UI.frmAbout
+                     frm.Show()
+                     Assert.Contains(Environment.OSVersion.VersionString, PoolScreens.Member(frm, "lblInfo").Text)
+                 End Using
+             End Sub, Sub(f) lDialogs.Add(f.GetType().Name & Texts(f)))
+        Assert.StartsWith("frmError", lDialogs.Single())
+        Assert.Contains("Broken on purpose", lDialogs.Single())
     End Sub
 End Class
