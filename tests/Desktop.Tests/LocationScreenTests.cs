@@ -20,28 +20,44 @@ namespace Obmeno.Desktop.Tests
     /// <summary>
     /// D14: a saved location added, tested (api/fs/testpath) and removed through its screens, and a
     /// folder listed by the folder browser (api/fs), against the API server started in this process
-    /// as its service starts it.
+    /// as its service starts it; D13: the server connection dialog allows OK only after a passed test.
     /// </summary>
-    public class LocationScreenTests : IDisposable
+    public class LocationScreenTests : IClassFixture<LocationScreenTests.ApiServer>
     {
-        private readonly CoreEnvironment _env = new CoreEnvironment();
-        private readonly HostService _host = new HostService();
-
-        public LocationScreenTests()
+        /// <summary>
+        /// The API server started once in this process as its service starts it, over the core
+        /// tests' temp folders and sshd.
+        /// </summary>
+        public sealed class ApiServer : IDisposable
         {
-            var settings = (ApplicationSettingsBase)typeof(HostService).Assembly.GetType("Obmeno.API.Host.My.MySettings").GetProperty("Default").GetValue(null);
-            settings["Port"] = CoreEnvironment.FreePort();
-            settings["APIHostURL"] = "http://localhost:" + CoreEnvironment.FreePort();
-            _host.Start();
-            ObmenoCoreSettings.ReloadSettings();
-            Assert.True(ObmenoAPIConnection.Instance.InitAsync((string)settings["APIHostURL"]).Result);
+            public CoreEnvironment Env { get; } = new CoreEnvironment();
+            private readonly HostService _host = new HostService();
+
+            public ApiServer()
+            {
+                var settings = (ApplicationSettingsBase)typeof(HostService).Assembly.GetType("Obmeno.API.Host.My.MySettings").GetProperty("Default").GetValue(null);
+                settings["Port"] = CoreEnvironment.FreePort();
+                settings["APIHostURL"] = "http://localhost:" + CoreEnvironment.FreePort();
+                _host.Start();
+                Assert.True(ObmenoAPIConnection.Instance.InitAsync((string)settings["APIHostURL"]).Result);
+            }
+
+            public void Dispose()
+            {
+                _host.Stop();
+                ObmenoCoreSettings.ReloadSettings();
+                Env.Dispose();
+            }
         }
 
-        public void Dispose()
+        private readonly CoreEnvironment _env;
+
+        public LocationScreenTests(ApiServer server)
         {
-            _host.Stop();
+            _env = server.Env;
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(_env.Root, "data"));
+            Environment.SetEnvironmentVariable("XENAPI_STUB_POOL", Path.Combine(_env.Root, "pool"));
             ObmenoCoreSettings.ReloadSettings();
-            _env.Dispose();
         }
 
         private static T Get<T>(object target, string name) =>
@@ -154,6 +170,31 @@ namespace Obmeno.Desktop.Tests
             Assert.Contains(tested.Tests, t => t.TestName.StartsWith("Write test") && t.Status == true);
             Assert.DoesNotContain(folder, File.ReadAllText(ObmenoCoreSettings.SettingsFile));
             Assert.Equal(new[] { "sub" }, listed);
+        }
+    
+        [Fact]
+        public void TheServerConnectionDialogAllowsOKOnlyAfterAPassedTest()
+        {
+            var server = new Obmeno.Core.Jobs.ServerDetails { ServerAddress = "localhost", Port = 8580, UserName = "root", Password = "wrong",
+                SSHPort = _env.SSHPort, SSHUserName = Environment.UserName, SSHKeyFile = _env.SSHKeyFile };
+            var results = new List<bool>();
+            OnUIThread(waitFor =>
+            {
+                using (var frm = new GetServerDetailsType(server))
+                {
+                    frm.Show();
+                    var details = Get<StandardServerDetails>(frm, "serverDetails");
+                    foreach (var password in new[] { "wrong", "xenstub" })
+                    {
+                        details.Password = password;
+                        var test = details.PerformTestAsync(true, true);
+                        Assert.True(waitFor(() => test.IsCompleted));
+                        results.Add(Get<DialogControlBar>(frm, "dlgControl").OKEnabled);
+                    }
+                    Assert.Equal("xenstub", ((Obmeno.Core.Jobs.ServerDetails)Call(frm, "GetServerDetails")).Password);
+                }
+            }, (f, waitFor) => { });
+            Assert.Equal(new[] { false, true }, results);
         }
     }
 }
