@@ -2,6 +2,7 @@ using Melvevan.Libraries.VelviTia.Extensions;
 using System.Net.Http.Json;
 using Obmeno.APIInteraction;
 using Obmeno.Core.Artifacts;
+using ObmenoStandardFile = Obmeno.Core.ObmenoFiles.ObmenoStandardFile;
 using Obmeno.Core.Models.MultiFSBrowser;
 namespace Obmeno
 {

@@ -11,6 +11,7 @@ using Obmeno.Core.Properties;
 using Ionic.Zip;
 using Melvevan.Libraries.VelviTia.Files;
 using Obmeno.Core.Settings;
+using ObmenoStandardFile = Obmeno.Core.ObmenoFiles.ObmenoStandardFile;
 
 namespace Obmeno.Core.Artifacts
 {
@@ -289,7 +290,7 @@ namespace Obmeno.Core.Artifacts
 
                 var dt = DateTime.MinValue;
 
-                // The date is parsed with en-AU month names first, then with the current culture.
+                // The date is parsed with the invariant culture first, then with the current culture.
                 // If both attempts fail, FileTimeStamp stays DateTime.MinValue.
                 if (!DateTime.TryParseExact(FileTimeStampLabel, DATE_FORMAT, CultureInfo.InvariantCulture, DateTimeStyles.AssumeLocal, out dt))
                     DateTime.TryParseExact(FileTimeStampLabel, DATE_FORMAT, null, DateTimeStyles.AssumeLocal, out dt);

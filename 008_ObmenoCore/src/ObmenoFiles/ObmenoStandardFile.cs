@@ -10,7 +10,7 @@ namespace Obmeno.Core.ObmenoFiles
     /// <summary>
     /// This is a simple class for organizing data about processing a backup .xva or .obmeno file 
     /// </summary>
-    public class ObmenoStandardFile : BaseObmenoFile
+    public class ObmenoStandardFile : BaseObmenoFile, Obmeno.Core.Artifacts.IObmenoArtifactProperties
     {
         /// <summary>
         /// Dates are written and read with this format, so it must contain no FILENAME_SPLITTER

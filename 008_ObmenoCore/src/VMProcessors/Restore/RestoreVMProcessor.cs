@@ -12,6 +12,7 @@ using Newtonsoft.Json;
 using Renci.SshNet;
 using XenAPI;
 using Obmeno.Core.Artifacts;
+using ObmenoStandardFile = Obmeno.Core.ObmenoFiles.ObmenoStandardFile;
 using Obmeno.Core.Exceptions;
 using Obmeno.Core.Jobs;
 using Obmeno.Core.JobProcessors;
