@@ -48,7 +48,7 @@ Public Class frmServerUtils
             ' A cached copy may be returned. On any failure the previous update data is kept,
             ' which is empty on first load.
             oWC.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.CacheIfAvailable)
-            m_sUpdateData = oWC.DownloadString(New Uri("http://updates.xensource.com/XenServer/updates.xml"))
+            m_sUpdateData = oWC.DownloadString(New Uri(ucPatchManagment.UpdateURL))
         Catch ex As Exception
         End Try
     End Sub

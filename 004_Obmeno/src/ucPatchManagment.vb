@@ -20,6 +20,10 @@ Public Class ucPatchManagment
     Private m_oHost As Host
     Private m_sUpdateData As String
     Public Const UPDATE_URL As String = "http://updates.xensource.com/XenServer/updates.xml"
+    ''' <summary>
+    ''' The update list read: the program's appSettings "XenServerUpdatesURL" (UPDATE_URL for the vendor's list), else this machine.
+    ''' </summary>
+    Public Shared ReadOnly Property UpdateURL As String = If(System.Configuration.ConfigurationManager.AppSettings("XenServerUpdatesURL"), "http://localhost/XenServer/updates.xml")
     Private m_dsXenUpdates As DataSet
     Public Sub Initialize(ByVal oSession As Session, ByVal oHost As Host, ByVal sUpdateData As String)
         m_oSession = oSession
@@ -34,7 +38,7 @@ Public Class ucPatchManagment
             Dim strUpdateData As String
             If m_sUpdateData = "" Then
                 wc.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.CacheIfAvailable)
-                strUpdateData = wc.DownloadString(New Uri(UPDATE_URL))
+                strUpdateData = wc.DownloadString(New Uri(UpdateURL))
             Else
                 strUpdateData = m_sUpdateData
             End If

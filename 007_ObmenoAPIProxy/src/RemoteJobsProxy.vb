@@ -286,7 +286,7 @@ Public Class RemoteJobsProxy
     ''' <param name="sJobUniqueId">the job UID for which the schedule will be removed</param>
     ''' <returns>True if the schedule settings were deleted successfully</returns>
     Public Async Function RemoveScheduleAsync(ByVal sJobUniqueId As String) As Threading.Tasks.Task(Of Boolean) Implements Proxy.IJobsProxy.RemoveScheduleAsync
-        ' Success here means the server accepted the removal. The schedule settings are not
+        ' True when the server removed the schedule (False when it had none). The schedule settings are not
         ' returned.
         Dim apiResult = Await GetAPIResultAsync(Of Boolean)("removeschedule/?id=" & sJobUniqueId)
         Return apiResult.Content
