@@ -43,13 +43,6 @@ namespace Obmeno
             ResumeLayout(false);
         }
 
-        /// <summary>
-        /// Called after every change to the task count, with the current count.
-        /// </summary>
-        protected virtual void AmountOfWork(int tasks)
-        {
-        }
-
         protected void StartWork()
         {
             _workLoad++;
@@ -77,7 +70,6 @@ namespace Obmeno
                 lblPleaseWait.Text = "Complete";
                 pnlWorking.Visible = false;
             }
-            AmountOfWork(_workLoad);
         }
     }
 }

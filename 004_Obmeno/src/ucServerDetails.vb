@@ -1,7 +1,6 @@
 Imports Obmeno.Core
 Imports ComponentFactory.Krypton.Toolkit
 Imports Obmeno.API.Proxy
-Imports Obmeno.Core.Jobs
 Imports WindowsFormsAero.TaskDialog
 
 Namespace Obmeno
@@ -13,7 +12,6 @@ Public Class ucServerDetails
     Inherits UserControl
 
     Public Event ServerDetailsChanged()
-    Public Event ServerTestStarted()
     Public Event ServerTested(bResult As Boolean)
 
     Private m_oObmenoServerConfig As ObmenoServerConfig
@@ -125,11 +123,6 @@ Public Class ucServerDetails
     ''' </summary>
     Public Property AlternateServers As List(Of String) = New List(Of String)
 
-    ''' <summary>
-    ''' When True, a test shows no dialog.
-    ''' </summary>
-    Public Property Silent As Boolean
-
     Public ReadOnly Property XenServerDetails As SavedServer
         Get
             Return New SavedServer(Server, Port, SSHPort, Username, Password, Server, SSHUsername, SSHPassword, Nothing, Nothing)
@@ -152,30 +145,11 @@ Public Class ucServerDetails
         End If
     End Sub
 
-    Public Sub Initialize(oServer As ServerDetails, lstServers As List(Of SavedServer))
-        If oServer IsNot Nothing Then
-            Server = oServer.ServerAddress
-            Port = oServer.Port
-            SSHPort = oServer.SSHPort
-            Username = oServer.UserName
-            Password = oServer.Password
-            SSHUsername = oServer.SSHUserName
-            SSHPassword = oServer.SSHPassword
-        End If
-        Initialize(CType(Nothing, ObmenoServerConfig), lstServers)
-    End Sub
-
-    Public Function GetServerDetails() As ServerDetails
-        Return New ServerDetails With {.ServerAddress = Server, .Port = Port, .SSHPort = SSHPort, .UserName = Username,
-            .Password = Password, .SSHUserName = SSHUsername, .SSHPassword = SSHPassword, .AlternateServers = AlternateServers}
-    End Function
-
     ''' <summary>
     ''' Tests the login; True when the server answered. A success is shown unless bSilentSuccess,
-    ''' an error unless bSilentErrors (or Silent).
+    ''' an error unless bSilentErrors.
     ''' </summary>
     Public Function TestServerConnection(bSilentSuccess As Boolean, Optional bSilentErrors As Boolean = False) As Boolean
-        RaiseEvent ServerTestStarted()
         Dim bResult As Boolean
         Dim sMessage As String
         Try
@@ -189,9 +163,9 @@ Public Class ucServerDetails
             sMessage = ex.Message
         End Try
 
-        If bResult AndAlso Not bSilentSuccess AndAlso Not Silent Then
+        If bResult AndAlso Not bSilentSuccess Then
             DialogProxy.ShowDialogOK("Connection Successful", "Success", "Obmeno connected to " & Server & ".", TaskDialogIcon.Information)
-        ElseIf Not bResult AndAlso Not bSilentErrors AndAlso Not Silent Then
+        ElseIf Not bResult AndAlso Not bSilentErrors Then
             DialogProxy.ShowDialogOK("Connection Error", "Error", sMessage, TaskDialogIcon.Stop)
         End If
 

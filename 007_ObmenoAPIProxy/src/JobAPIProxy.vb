@@ -2,10 +2,10 @@ Imports Obmeno.Core
 Imports Obmeno.Core.Jobs
 
 ''' <summary>
-''' The synchronous face of the jobs proxies, for the screens and the job runner: each call runs
-''' the IJobsProxy that ProxyFactory gives for the server (RemoteJobsProxy, or LocalJobsProxy for
-''' Nothing) and waits for it. GetJobState, which IJobsProxy lacks, asks the job/getjobstate route
-''' or, in-process, the job store.
+''' The synchronous face of the jobs proxies, for the screens: each call runs the IJobsProxy that
+''' ProxyFactory gives for the server (RemoteJobsProxy, or LocalJobsProxy for Nothing) and waits for
+''' it. GetJobState, which IJobsProxy lacks, asks the job/getjobstate route or, in-process, the job
+''' store.
 ''' </summary>
 Public Class JobAPIProxy
     Inherits BaseAPIProxy
@@ -17,20 +17,11 @@ Public Class JobAPIProxy
         m_oJobsProxy = ProxyFactory.CreateJobsProxy(oObmenoServerConfig, Nothing)
     End Sub
 
-    Public Sub New(sHost As String, iPort As Integer)
-        MyBase.New(sHost, iPort)
-        m_oJobsProxy = ProxyFactory.CreateJobsProxy(sHost, iPort)
-    End Sub
-
     Protected Overrides ReadOnly Property RoutePrefix As String
         Get
             Return "job"
         End Get
     End Property
-
-    Public Function GetJob(sUniqueID As String) As ObmenoJob
-        Return Task.Run(Function() m_oJobsProxy.GetJobAsync(sUniqueID)).Result
-    End Function
 
     Public Function GetJobState(sUniqueID As String) As JobManager.JobStateEnum
         If UseRemoteAPI Then Return GetAPIObject(Of JobManager.JobStateEnum)("getjobstate/?id=" & Uri.EscapeDataString(sUniqueID))

@@ -9,10 +9,6 @@ namespace Obmeno.Core
     /// </summary>
     public class VMOrSnapshotInfo
     {
-        public VMOrSnapshotInfo()
-        {
-        }
-
         public VMOrSnapshotInfo(string sSnapshotName, string sOriginalName, XenRef<VM> oRef, string sUUID, bool bIsSnapshot)
         {
             SnapshotName = sSnapshotName;

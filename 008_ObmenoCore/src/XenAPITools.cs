@@ -90,11 +90,6 @@ namespace Obmeno.Core
             return oValue is T t ? t : default(T);
         }
 
-        public static void KillVMAndStorage(Session oSession, VMOrSnapshotInfo oVMOrSnapInfo, bool bShutDownFirst, bool bThrowOnError = false, IJobLogger jobLogger = null)
-        {
-            KillVMAndStorage(oSession, oVMOrSnapInfo.Ref, bShutDownFirst, bThrowOnError, jobLogger);
-        }
-
         public static void KillVMAndStorage(Session oSession, VM oVM, bool bShutDownFirst, bool bThrowOnError = false, IJobLogger jobLogger = null)
         {
             KillVMAndStorage(oSession, VM.get_by_uuid(oSession, oVM.uuid), bShutDownFirst, bThrowOnError, jobLogger);

@@ -12,8 +12,7 @@ namespace Obmeno.Core.Models
         {
             Failure,
             Success,
-            NotMaster,
-            OK = Success
+            NotMaster
         }
 
         public ResultStatus Status { get; set; } = ResultStatus.Failure;

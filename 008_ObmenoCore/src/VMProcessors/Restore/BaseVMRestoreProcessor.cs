@@ -15,8 +15,6 @@ namespace Obmeno.Core.VMProcessors.Restore
     /// </summary>
     public abstract class BaseVMRestoreProcessor : BaseVMProcessor
     {
-        public const string RESTORED_PREFIX = "Restored#";
-
         public BaseVMRestoreProcessor(ObmenoJob oJob, SessionAndInfo oSession, SshClient oSSHClient, CancellationToken cancellationToken, IJobLogger jobLogger)
             : base(oJob, oSession, oSSHClient, cancellationToken, jobLogger)
         {
