@@ -1,6 +1,6 @@
 // Stand-in for AeroWizard: a wizard control that pages through its WizardPages with Back, Next/Finish
-// and Cancel, raising the pages' Initialize, Commit and Rollback events and the control's
-// SelectedPageChanged, Cancelling and Finished events.
+// and Cancel, raising the pages' Initialize and Commit events and the control's Cancelling and
+// Finished events.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -10,7 +10,7 @@ using System.Windows.Forms;
 
 namespace AeroWizard;
 
-public enum WizardClassicStyle { AeroStyle, BasicStyle, Automatic, WinXP }
+public enum WizardClassicStyle { Automatic, WinXP }
 
 public class WizardPageConfirmEventArgs : CancelEventArgs
 {
@@ -27,7 +27,7 @@ public class WizardPageInitEventArgs : EventArgs
 
 public class WizardPage : Panel
 {
-    bool _allowNext = true, _allowBack = true, _allowCancel = true, _showNext = true, _showCancel = true, _isFinishPage, _suppress;
+    bool _allowNext = true, _allowBack = true, _allowCancel = true, _showNext = true, _isFinishPage, _suppress;
     WizardPage _nextPage;
     internal WizardControl Owner;
     public WizardPage() { Dock = DockStyle.Fill; Visible = false; }
@@ -36,23 +36,19 @@ public class WizardPage : Panel
     public bool AllowBack { get => _allowBack; set { _allowBack = value; Changed(); } }
     public bool AllowCancel { get => _allowCancel; set { _allowCancel = value; Changed(); } }
     public bool ShowNext { get => _showNext; set { _showNext = value; Changed(); } }
-    public bool ShowCancel { get => _showCancel; set { _showCancel = value; Changed(); } }
     public bool IsFinishPage { get => _isFinishPage; set { _isFinishPage = value; Changed(); } }
     /// <summary>A suppressed page is skipped when paging forward.</summary>
     public bool Suppress { get => _suppress; set { _suppress = value; Changed(); } }
     /// <summary>The page Next goes to; null for the following page in the list.</summary>
     public WizardPage NextPage { get => _nextPage; set { _nextPage = value; Changed(); } }
-    public string HelpText { get; set; }
 
     public event EventHandler<WizardPageConfirmEventArgs> Commit;
     public event EventHandler<WizardPageInitEventArgs> Initialize;
-    public event EventHandler<WizardPageConfirmEventArgs> Rollback;
 
     [Browsable(true)] public override string Text { get => base.Text; set { base.Text = value; Changed(); } }
 
     void Changed() { if (Owner?.SelectedPage == this) Owner.UpdateChrome(); }
     internal bool RaiseCommit() { var e = new WizardPageConfirmEventArgs(this); Commit?.Invoke(this, e); return !e.Cancel; }
-    internal bool RaiseRollback() { var e = new WizardPageConfirmEventArgs(this); Rollback?.Invoke(this, e); return !e.Cancel; }
     internal void RaiseInitialize(WizardPage previous) => Initialize?.Invoke(this, new WizardPageInitEventArgs(this, previous));
 }
 
@@ -107,14 +103,10 @@ public class WizardControl : Control, ISupportInitialize
     public bool SuppressParentFormCaptionSync { get; set; }
     public bool SuppressParentFormIconSync { get; set; }
     public bool ShowProgressInTaskbarIcon { get; set; }
-    public string BackButtonText { get => _back.Text; set => _back.Text = value; }
     public string CancelButtonText { get => _cancel.Text; set => _cancel.Text = value; }
-    public string NextButtonText { get; set; } = "&Next";
-    public string FinishButtonText { get; set; } = "&Finish";
 
     public event CancelEventHandler Cancelling;
     public event EventHandler Finished;
-    public event EventHandler SelectedPageChanged;
 
     public void BeginInit() { }
     public void EndInit() { }
@@ -142,9 +134,7 @@ public class WizardControl : Control, ISupportInitialize
     public void PreviousPage()
     {
         if (_history.Count == 0) return;
-        var cur = _selected;
-        if (cur != null && !cur.RaiseRollback()) return;
-        Show(_history.Pop(), cur, false);
+        Show(_history.Pop(), _selected, false);
     }
 
     WizardPage Following(WizardPage page)
@@ -167,7 +157,6 @@ public class WizardControl : Control, ISupportInitialize
         page.Visible = true;
         page.RaiseInitialize(previous);
         UpdateChrome();
-        SelectedPageChanged?.Invoke(this, EventArgs.Empty);
     }
 
     internal void UpdateChrome()
@@ -176,11 +165,10 @@ public class WizardControl : Control, ISupportInitialize
         if (p == null) return;
         _heading.Text = p.Text;
         _back.Enabled = _history.Count > 0 && p.AllowBack;
-        _next.Text = p.IsFinishPage || Following(p) == null ? FinishButtonText : NextButtonText;
+        _next.Text = p.IsFinishPage || Following(p) == null ? "&Finish" : "&Next";
         _next.Enabled = p.AllowNext;
         _next.Visible = p.ShowNext;
         _cancel.Enabled = p.AllowCancel;
-        _cancel.Visible = p.ShowCancel;
     }
 
     void Finish()

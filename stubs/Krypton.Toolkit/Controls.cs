@@ -18,14 +18,10 @@ public class KryptonLabelBase : Label
     {
         Values = new ContentValues(this, Relayout);
         StateCommon = new PaletteState(this);
-        StateNormal = new PaletteState(null);
-        StateDisabled = new PaletteState(null);
     }
     [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
     public ContentValues Values { get; }
     public PaletteState StateCommon { get; }
-    public PaletteState StateNormal { get; }
-    public PaletteState StateDisabled { get; }
     public PaletteMode PaletteMode { get; set; }
     public VisualOrientation Orientation { get; set; }
     public LabelStyle LabelStyle { get => _labelStyle; set { _labelStyle = value; _drawFont = null; Relayout(); } }
@@ -110,12 +106,10 @@ public class KryptonButton : Button
     {
         Values = new ContentValues(this, () => { Image = Values.Image; TextImageRelation = TextImageRelation.ImageBeforeText; });
         StateCommon = new PaletteState(this);
-        StateNormal = new PaletteState(null);
     }
     [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
     public ContentValues Values { get; }
     public PaletteState StateCommon { get; }
-    public PaletteState StateNormal { get; }
     public ButtonStyle ButtonStyle { get; set; }
     public PaletteMode PaletteMode { get; set; }
     public float CornerRoundingRadius { get; set; }
@@ -221,7 +215,6 @@ public class KryptonPanel : Panel, ISupportInitialize
 {
     public KryptonPanel() { StateCommon = new PaletteState(this); }
     public PaletteState StateCommon { get; }
-    public PaletteBackStyle PanelBackStyle { get; set; }
     public PaletteMode PaletteMode { get; set; }
     public void BeginInit() { }
     public void EndInit() { }
@@ -293,8 +286,6 @@ public class KryptonForm : Form
 {
     public PaletteMode PaletteMode { get; set; }
     public PaletteState StateCommon { get; } = new PaletteState(null);
-    public bool AllowFormChrome { get; set; }
-    public bool AllowStatusStripMerge { get; set; }
 }
 
 /// <summary>Asks for one line of text; returns it, or an empty string when cancelled.</summary>

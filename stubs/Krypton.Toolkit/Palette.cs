@@ -10,18 +10,18 @@ namespace ComponentFactory.Krypton.Toolkit;
 namespace Krypton.Toolkit;
 #endif
 
-public enum LabelStyle { NormalControl, BoldControl, ItalicControl, TitleControl, NormalPanel, BoldPanel, ItalicPanel, TitlePanel, GroupBoxCaption, ToolTip, SuperTip, KeyTip, Custom1, Custom2, Custom3 }
-public enum ButtonStyle { Standalone, Alternate, LowProfile, BreadCrumb, ListItem, Command, Cluster, Gallery, NavigatorStack, NavigatorOverflow, NavigatorMini, InputControl, ButtonSpec, Form, FormClose, Custom1, Custom2, Custom3 }
-public enum PaletteButtonStyle { Inherit, Standalone, Alternate, LowProfile, BreadCrumb, ListItem, ButtonSpec, Form, InputControl, Custom1 }
-public enum PaletteMode { Global, ProfessionalSystem, ProfessionalOffice2003, Office2007Blue, Office2007Silver, Office2007Black, Office2010Blue, Office2010Silver, Office2010Black, Office2013White, Microsoft365Blue, Microsoft365Silver, Microsoft365Black, SparkleBlue, Custom }
-public enum PaletteBackStyle { PanelClient, PanelAlternate, ControlClient, HeaderPrimary, HeaderSecondary, HeaderSecondaryForm, FormMain, InputControlStandalone, ButtonStandalone }
-public enum PaletteRelativeAlign { Inherit = -1, Near = 0, Center = 1, Far = 2 }
-public enum PaletteRelativeEdgeAlign { Inherit = -1, Near = 0, Far = 1 }
-public enum PaletteTextTrim { Inherit, Hide, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
-public enum InheritBool { Inherit, True, False }
-public enum VisualOrientation { Top, Bottom, Left, Right }
-public enum HeaderStyle { Primary, Secondary, DockInactive, DockActive, Form, Calendar, Custom1, Custom2 }
-[Flags] public enum PaletteDrawBorders { None = 0, Top = 1, Bottom = 2, Left = 4, Right = 8, TopBottom = 3, LeftRight = 12, All = 15, Inherit = 16 }
+public enum LabelStyle { NormalControl, BoldControl, ItalicControl, TitleControl, NormalPanel, BoldPanel, ItalicPanel, GroupBoxCaption, ToolTip, SuperTip, KeyTip }
+public enum ButtonStyle { LowProfile, ListItem, NavigatorMini, InputControl, Form }
+public enum PaletteButtonStyle { LowProfile, ButtonSpec }
+public enum PaletteMode { Office2010Blue, Office2010Silver, Microsoft365Silver }
+public enum PaletteBackStyle { HeaderSecondaryForm }
+public enum PaletteRelativeAlign { Near = 0, Center = 1, Far = 2 }
+public enum PaletteRelativeEdgeAlign { Near = 0 }
+public enum PaletteTextTrim { Word, EllipsisCharacter, EllipsisWord }
+public enum InheritBool { True, False }
+public enum VisualOrientation { Right }
+public enum HeaderStyle { Secondary }
+[Flags] public enum PaletteDrawBorders { Top = 1, Bottom = 2, Left = 4, Right = 8, All = 15 }
 
 /// <summary>Text settings of a state; colour and font go to the owning control.</summary>
 public class PaletteText
@@ -30,7 +30,6 @@ public class PaletteText
     Color _color1; Font _font;
     public PaletteText(Control owner) { _owner = owner; }
     public Color Color1 { get => _color1; set { _color1 = value; if (_owner != null) _owner.ForeColor = value; } }
-    public Color Color2 { get; set; }
     public Font Font { get => _font; set { _font = value; if (_owner != null && value != null) _owner.Font = value; } }
     public PaletteTextTrim Trim { get; set; }
     public InheritBool MultiLine { get; set; }
@@ -55,7 +54,6 @@ public class PaletteBack
     readonly Control _owner; Color _color1;
     public PaletteBack(Control owner) { _owner = owner; }
     public Color Color1 { get => _color1; set { _color1 = value; if (_owner != null && !value.IsEmpty) _owner.BackColor = value; } }
-    public Color Color2 { get; set; }
 }
 
 public class PaletteContent

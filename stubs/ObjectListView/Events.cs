@@ -16,11 +16,8 @@ public class CellEventArgs : EventArgs
     public int RowIndex { get; internal set; } = -1;
     public int ColumnIndex { get; internal set; } = -1;
     public Point Location { get; internal set; }
-    public Keys ModifierKeys { get; internal set; }
-    public bool Handled { get; set; }
 }
 
-public class CellClickEventArgs : CellEventArgs { public int ClickCount { get; internal set; } }
 public class CellRightClickEventArgs : CellEventArgs { public ContextMenuStrip MenuStrip { get; set; } }
 public class HyperlinkClickedEventArgs : CellEventArgs { public string Url { get; set; } }
 
@@ -33,7 +30,7 @@ public class ToolTipShowingEventArgs : CellEventArgs
 
 public class ToolTipControl
 {
-    public enum StandardIcons { None, Info, Warning, Error, InfoLarge, WarningLarge, ErrorLarge }
+    public enum StandardIcons { None, Info, Error }
 }
 
 public class FormatRowEventArgs : EventArgs
@@ -59,11 +56,10 @@ public class BaseRenderer
 /// <summary>A title in bold over a description, with an optional image to the left.</summary>
 public class DescribedTaskRenderer : BaseRenderer
 {
-    public string DescriptionAspectName { get; set; }
     public ImageList ImageList { get; set; }
 
     public override void Render(Graphics g, Rectangle r) =>
-        DrawDescribedTask(g, r, Column?.GetStringValue(RowObject) ?? "", Aspect.Get(RowObject, DescriptionAspectName)?.ToString() ?? "", Column?.GetImage(RowObject));
+        DrawDescribedTask(g, r, Column?.GetStringValue(RowObject) ?? "", "", Column?.GetImage(RowObject));
 
     protected virtual void DrawDescribedTask(Graphics g, Rectangle r, string title, string description, object imageSelector)
     {

@@ -37,7 +37,6 @@ public class OLVColumn : ColumnHeader
     public string AspectName { get; set; }
     public AspectGetterDelegate AspectGetter { get; set; }
     public AspectToStringConverterDelegate AspectToStringConverter { get; set; }
-    public string AspectToStringFormat { get; set; }
     public ImageGetterDelegate ImageGetter { get; set; }
     public string ImageAspectName { get; set; }
     public bool Hyperlink { get; set; }
@@ -47,11 +46,8 @@ public class OLVColumn : ColumnHeader
     public bool Hideable { get; set; } = true;
     public bool Sortable { get; set; } = true;
     public bool CheckBoxes { get; set; }
-    public bool FillsFreeSpace { get; set; }
     public int MinimumWidth { get; set; } = -1;
-    public int MaximumWidth { get; set; } = -1;
     public Font HeaderFont { get => _headerFont ?? ListView?.Font ?? Control.DefaultFont; set => _headerFont = value; }
-    public HorizontalAlignment? HeaderTextAlign { get; set; }
     public BaseRenderer Renderer { get; set; }
 
     public object GetValue(object model) => AspectGetter != null ? AspectGetter(model) : Aspect.Get(model, AspectName);
@@ -60,8 +56,7 @@ public class OLVColumn : ColumnHeader
     {
         var v = GetValue(model);
         if (AspectToStringConverter != null) return AspectToStringConverter(v) ?? "";
-        if (v == null) return "";
-        return string.IsNullOrEmpty(AspectToStringFormat) ? v.ToString() : string.Format(AspectToStringFormat, v);
+        return v?.ToString() ?? "";
     }
 
     public object GetImage(object model) => ImageGetter != null ? ImageGetter(model) : Aspect.Get(model, ImageAspectName);
@@ -103,7 +98,7 @@ public class HeaderFormatStyle
 
 public class ObjectListView : ListView, ISupportInitialize
 {
-    public enum ColumnSelectBehaviour { None, InlineMenu, Submenu, ModelDialog }
+    public enum ColumnSelectBehaviour { None }
 
     protected ArrayList _objects = new ArrayList();
     readonly HashSet<object> _checked = new HashSet<object>();
@@ -157,7 +152,6 @@ public class ObjectListView : ListView, ISupportInitialize
 
     public event EventHandler SelectionChanged;
     public event EventHandler<HyperlinkClickedEventArgs> HyperlinkClicked;
-    public event EventHandler<CellClickEventArgs> CellClick;
     public event EventHandler<CellRightClickEventArgs> CellRightClick;
     public event EventHandler<ToolTipShowingEventArgs> CellToolTipShowing;
     public event EventHandler<FormatRowEventArgs> FormatRow;
@@ -167,7 +161,6 @@ public class ObjectListView : ListView, ISupportInitialize
 
     // ---- the model objects ----
     public virtual IEnumerable Objects { get => _objects; set => SetObjects(value); }
-    public IEnumerable FilteredObjects => _objects.Cast<object>().Where(Passes).ToList();
     bool Passes(object m) => !UseFiltering || _modelFilter == null || _modelFilter.Filter(m);
 
     public virtual void SetObjects(IEnumerable collection) => SetObjects(collection, false);
@@ -176,9 +169,6 @@ public class ObjectListView : ListView, ISupportInitialize
         _objects = collection == null ? new ArrayList() : new ArrayList(collection.Cast<object>().ToList());
         BuildList(preserveState);
     }
-    public void AddObject(object model) => AddObjects(new[] { model });
-    public virtual void AddObjects(ICollection models) { _objects.AddRange(models); BuildList(true); }
-    public virtual void RemoveObjects(ICollection models) { foreach (var m in models) { _objects.Remove(m); _checked.Remove(m); } BuildList(true); }
     public void ClearObjects() => SetObjects(null);
 
     /// <summary>Redraws the model's row; a model not in the list is added.</summary>
@@ -186,7 +176,7 @@ public class ObjectListView : ListView, ISupportInitialize
     {
         var item = ModelToItem(model);
         if (item != null) Fill(item, model);
-        else if (model != null && !_objects.Contains(model)) AddObject(model);
+        else if (model != null && !_objects.Contains(model)) { _objects.Add(model); BuildList(true); }
     }
 
     public void BuildList() => BuildList(true);
@@ -333,7 +323,6 @@ public class ObjectListView : ListView, ISupportInitialize
         foreach (var c in Columns.OfType<OLVColumn>())
         {
             if (c.MinimumWidth > 0 && c.Width < c.MinimumWidth) c.Width = c.MinimumWidth;
-            if (c.MaximumWidth > 0 && c.Width > c.MaximumWidth) c.Width = c.MaximumWidth;
         }
     }
 
@@ -358,7 +347,6 @@ public class ObjectListView : ListView, ISupportInitialize
         args.SubItem = hit.SubItem;
         args.ColumnIndex = hit.Item != null && hit.SubItem != null ? hit.Item.SubItems.IndexOf(hit.SubItem) : -1;
         args.Column = args.ColumnIndex >= 0 && args.ColumnIndex < Columns.Count ? Columns[args.ColumnIndex] as OLVColumn : null;
-        args.ModifierKeys = ModifierKeys;
         return args;
     }
 
@@ -366,9 +354,8 @@ public class ObjectListView : ListView, ISupportInitialize
     {
         base.OnMouseClick(e);
         if (e.Button != MouseButtons.Left) return;
-        var args = Cell(e.Location, new CellClickEventArgs { ClickCount = 1 });
-        CellClick?.Invoke(this, args);
-        if (!args.Handled && UseHyperlinks && args.Column?.Hyperlink == true && args.Model != null)
+        var args = Cell(e.Location, new CellEventArgs());
+        if (UseHyperlinks && args.Column?.Hyperlink == true && args.Model != null)
             HyperlinkClicked?.Invoke(this, new HyperlinkClickedEventArgs { ListView = this, Model = args.Model, Item = args.Item, SubItem = args.SubItem,
                 Column = args.Column, RowIndex = args.RowIndex, ColumnIndex = args.ColumnIndex, Location = args.Location, Url = args.SubItem?.Text });
     }
@@ -379,7 +366,7 @@ public class ObjectListView : ListView, ISupportInitialize
         if (e.Button != MouseButtons.Right) return;
         var args = Cell(e.Location, new CellRightClickEventArgs());
         CellRightClick?.Invoke(this, args);
-        if (!args.Handled && args.MenuStrip != null) args.MenuStrip.Show(this, e.Location);
+        args.MenuStrip?.Show(this, e.Location);
     }
 
     protected override void OnMouseMove(MouseEventArgs e)
@@ -397,9 +384,8 @@ public class ObjectListView : ListView, ISupportInitialize
         _tip.ToolTipTitle = args.Title ?? "";
         _tip.ToolTipIcon = args.StandardIcon switch
         {
-            ToolTipControl.StandardIcons.Error or ToolTipControl.StandardIcons.ErrorLarge => ToolTipIcon.Error,
-            ToolTipControl.StandardIcons.Warning or ToolTipControl.StandardIcons.WarningLarge => ToolTipIcon.Warning,
-            ToolTipControl.StandardIcons.Info or ToolTipControl.StandardIcons.InfoLarge => ToolTipIcon.Info,
+            ToolTipControl.StandardIcons.Error => ToolTipIcon.Error,
+            ToolTipControl.StandardIcons.Info => ToolTipIcon.Info,
             _ => ToolTipIcon.None,
         };
         _tip.Show(args.Text, this, e.X + 12, e.Y + 18, 5000);

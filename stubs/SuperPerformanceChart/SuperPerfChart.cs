@@ -9,7 +9,7 @@ using System.Windows.Forms;
 
 namespace SuperPerformanceChart;
 
-public enum TimerMode { Disabled, Internal, Auto, Simple, SynchronizedAverage, SynchronizedSum }
+public enum TimerMode { Disabled, Internal, Auto }
 
 public class TextStyle { public Font Font { get; set; } public Color Color { get; set; } = Color.Black; }
 public class LineStyle { public Color Color { get; set; } public float Width { get; set; } = 1; public DashStyle DashStyle { get; set; } }
@@ -29,7 +29,7 @@ public class SeriesStyle
 public class Series
 {
     public enum eValueDisplayType { PlainOrFormatted, AutomaticReduceBytes, only_max_value, Custom, All, None }
-    public enum eScaleMode { Proportional, multiples_of_ten, Scaled, Fixed }
+    public enum eScaleMode { Proportional, multiples_of_ten, Scaled }
     public Series(string name, string text, SeriesStyle style) { Name = name; Text = text; Style = style; }
     public string Name { get; }
     public string Text { get; set; }

@@ -40,7 +40,7 @@ public class TextBox : System.Windows.Forms.TextBox
 /// <summary>A caption with a line beside it or under it.</summary>
 public class LabeledDivider : Control
 {
-    public enum DividerPositions { Center, Right, Bottom }
+    public enum DividerPositions { Right, Bottom }
     public LabeledDivider() { Size = new Size(150, 23); SetStyle(ControlStyles.ResizeRedraw | ControlStyles.OptimizedDoubleBuffer, true); }
     public Color DividerColor { get; set; } = SystemColors.ControlDark;
     public DividerPositions DividerPosition { get; set; } = DividerPositions.Right;

@@ -1,8 +1,6 @@
 // Stand-in for WindowsFormsAero.TaskDialog: a modal dialog (a plain Form) with the main instruction,
-// content, icon, command buttons, radio buttons and verification box the caller sets; Show returns
-// the button that closed it.
+// content, icon and command buttons the caller sets; Show returns the button that closed it.
 using System;
-using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
@@ -13,16 +11,14 @@ namespace WindowsFormsAero.TaskDialog;
 public enum Result { None = 0, OK = 1, Cancel = 2, Abort = 3, Retry = 4, Ignore = 5, Yes = 6, No = 7, Close = 8 }
 public enum TaskDialogIcon
 {
-    None, Information, Warning, Stop, Error, Question, SecurityError, SecuritySuccess, SecurityWarning, SecurityShield, SecurityShieldBlue,
-    SecurityShieldGray, Shield, ShieldSuccessGreenBar, ShieldErrorRedBar, ShieldWarningYellowBar, ShieldGrayBar, ShieldBlueBar
+    None, Information, Warning, Stop, Error, Question, SecurityError, SecuritySuccess, SecurityWarning, SecurityShield, SecurityShieldBlue, SecurityShieldGray, Shield, ShieldSuccessGreenBar, ShieldErrorRedBar
 }
-public enum CommonIcon { None, Information, Warning, Error, Stop = Error, Shield, ShieldOK, ShieldWarning, ShieldError, ShieldErrorRed, ShieldGray, ShieldBlue }
+public enum CommonIcon { None, Information, Warning, Error, ShieldOK, ShieldWarning, ShieldError, ShieldErrorRed }
 [Flags] public enum CommonButton { None = 0, OK = 1, Yes = 2, No = 4, Cancel = 8, Retry = 16, Close = 32 }
 public enum CommonButtonResult { None = 0, OK = 1, Cancel = 2, Abort = 3, Retry = 4, Ignore = 5, Yes = 6, No = 7, Close = 8 }
 
 public class TaskDialog
 {
-    public TaskDialog() { }
     public TaskDialog(string instruction, string title = null, string content = null, TaskDialogButton buttons = TaskDialogButton.OK, TaskDialogIcon icon = TaskDialogIcon.None)
     { Instruction = instruction; Title = title; Content = content; CommonButtons = buttons; CommonIcon = icon; }
     public TaskDialog(string instruction, string title, string content, CommonButton buttons, CommonIcon icon)
@@ -31,17 +27,11 @@ public class TaskDialog
     public string Title { get; set; }
     public string Instruction { get; set; }
     public string Content { get; set; }
-    public string Footer { get; set; }
     public TaskDialogButton CommonButtons { get; set; }
     public TaskDialogIcon CommonIcon { get; set; }
-    public string[] RadioButtons { get; set; }
-    public int SelectedRadioButton { get; set; }
-    public string VerificationText { get; set; }
-    public bool IsVerificationChecked { get; set; }
 
     public static Result Show(string instruction, string title, string content, TaskDialogButton buttons, TaskDialogIcon icon)
         => new TaskDialog(instruction, title, content, buttons, icon).Show();
-    public static Result Show(string instruction, string title = null, string content = null) => Show(instruction, title, content, TaskDialogButton.OK, TaskDialogIcon.None);
     public static CommonButtonResult Show(string instruction, string title, string content, CommonButton buttons, CommonIcon icon)
         => (CommonButtonResult)new TaskDialog(instruction, title, content, buttons, icon).Show();
 
@@ -66,10 +56,10 @@ public class TaskDialog
         return SystemIcons.Information;
     }
 
-    public Result Show(IWin32Window owner = null)
+    public Result Show()
     {
         using var form = new Form { Text = Title ?? Application.ProductName, FormBorderStyle = FormBorderStyle.FixedDialog, MinimizeBox = false,
-            MaximizeBox = false, ShowInTaskbar = owner == null, StartPosition = owner == null ? FormStartPosition.CenterScreen : FormStartPosition.CenterParent,
+            MaximizeBox = false, ShowInTaskbar = true, StartPosition = FormStartPosition.CenterScreen,
             AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, BackColor = Color.White, Padding = new Padding(10) };
         var body = new FlowLayoutPanel { FlowDirection = FlowDirection.TopDown, AutoSize = true, WrapContents = false, Dock = DockStyle.Fill };
         var top = new FlowLayoutPanel { AutoSize = true, WrapContents = false };
@@ -79,17 +69,10 @@ public class TaskDialog
         Label Text(string s, Font f, Color c) => new Label { Text = s, Font = f, ForeColor = c, AutoSize = true, MaximumSize = new Size(420, 0), Margin = new Padding(3, 6, 3, 3) };
         if (!string.IsNullOrEmpty(Instruction)) text.Controls.Add(Text(Instruction, new Font(form.Font.FontFamily, 11.5f), Color.FromArgb(0, 51, 153)));
         if (!string.IsNullOrEmpty(Content)) text.Controls.Add(Text(Content, form.Font, Color.Black));
-        var radios = new List<RadioButton>();
-        for (int i = 0; RadioButtons != null && i < RadioButtons.Length; i++)
-        {
-            var rb = new RadioButton { Text = RadioButtons[i], AutoSize = true, Checked = i == SelectedRadioButton };
-            radios.Add(rb); text.Controls.Add(rb);
-        }
         top.Controls.Add(text);
         body.Controls.Add(top);
 
         var bar = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, AutoSize = true, Dock = DockStyle.Bottom, BackColor = SystemColors.Control, Padding = new Padding(4) };
-        CheckBox verify = null;
         var buttons = CommonButtons == TaskDialogButton.None ? TaskDialogButton.OK : CommonButtons;
         Result chosen = Result.None;
         foreach (var b in new[] { TaskDialogButton.Close, TaskDialogButton.Cancel, TaskDialogButton.Retry, TaskDialogButton.No, TaskDialogButton.Yes, TaskDialogButton.OK }.Where(b => buttons.HasFlag(b)))
@@ -101,14 +84,11 @@ public class TaskDialog
             if (b == TaskDialogButton.Cancel || b == TaskDialogButton.Close || b == TaskDialogButton.No) form.CancelButton = btn;
             form.AcceptButton = btn;
         }
-        if (!string.IsNullOrEmpty(VerificationText)) bar.Controls.Add(verify = new CheckBox { Text = VerificationText, AutoSize = true, Checked = IsVerificationChecked });
         form.Controls.Add(body);
         form.Controls.Add(bar);
         form.Shown += (s, e) => (form.AcceptButton as Control)?.Focus();
-        form.ShowDialog(owner);
+        form.ShowDialog();
         if (chosen == Result.None && buttons.HasFlag(TaskDialogButton.Cancel)) chosen = Result.Cancel;
-        if (verify != null) IsVerificationChecked = verify.Checked;
-        SelectedRadioButton = radios.FindIndex(rb => rb.Checked);
         return chosen;
     }
 }
