@@ -8,6 +8,7 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
+using DiscUtils.StandIn;
 using DiscUtils.Streams;
 using DiscUtils.Vfs;
 
@@ -216,52 +217,25 @@ namespace DiscUtils.Fat
         }
 
         /// <summary>A file's bytes through its cluster chain.</summary>
-        private sealed class ChainStream : SparseStream
+        private sealed class ChainStream : BlockMappedStream
         {
             private readonly FatFileSystem _fs;
             private readonly List<uint> _clusters;
-            private readonly long _length;
-            private long _position;
 
             public ChainStream(FatFileSystem fs, List<uint> clusters, long length)
+                : base(fs._clusterBytes, Math.Min(length, (long)clusters.Count * fs._clusterBytes))
             {
                 _fs = fs;
                 _clusters = clusters;
-                _length = Math.Min(length, (long)clusters.Count * fs._clusterBytes);
             }
 
-            public override IEnumerable<StreamExtent> Extents => new[] { new StreamExtent(0, _length) };
-
-            public override int Read(byte[] buffer, int offset, int count)
+            protected override Stream Locate(long block, out long start)
             {
-                int done = 0;
-                while (done < count && _position < _length)
-                {
-                    int within = (int)(_position % _fs._clusterBytes);
-                    int n = (int)Math.Min(Math.Min(count - done, _fs._clusterBytes - within), _length - _position);
-                    _fs._data.Position = _fs.ClusterOffset(_clusters[(int)(_position / _fs._clusterBytes)]) + within;
-                    int read = 0, r;
-                    while (read < n && (r = _fs._data.Read(buffer, offset + done + read, n - read)) > 0) read += r;
-                    done += n;
-                    _position += n;
-                }
-                return done;
+                start = _fs.ClusterOffset(_clusters[(int)block]);
+                return _fs._data;
             }
 
-            public override long Seek(long offset, SeekOrigin origin)
-            {
-                _position = origin == SeekOrigin.Begin ? offset : origin == SeekOrigin.Current ? _position + offset : _length + offset;
-                return _position;
-            }
-
-            public override bool CanRead => true;
-            public override bool CanSeek => true;
-            public override bool CanWrite => false;
-            public override long Length => _length;
-            public override long Position { get => _position; set => _position = value; }
-            public override void Flush() { }
-            public override void SetLength(long value) => throw new NotSupportedException();
-            public override void Write(byte[] buffer, int offset, int count) => throw new NotSupportedException();
+            public override IEnumerable<StreamExtent> Extents => new[] { new StreamExtent(0, Length) };
         }
     }
 }

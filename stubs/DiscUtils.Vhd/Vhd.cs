@@ -8,6 +8,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using DiscUtils.Internal;
+using DiscUtils.StandIn;
 using DiscUtils.Streams;
 
 namespace DiscUtils.Vhd
@@ -121,55 +122,38 @@ namespace DiscUtils.Vhd
         private static void Put(byte[] b, int at, ulong v) { for (int i = 0; i < 8; i++) b[at + i] = (byte)(v >> (56 - 8 * i)); }
 
         /// <summary>The disk's bytes in its blocks: a block is allocated at the end of the file on its first non-zero write.</summary>
-        private sealed class BlockStream : SparseStream
+        private sealed class BlockStream : BlockMappedStream
         {
             private readonly Disk _disk;
-            private readonly long _length;
-            private long _position;
             public uint[] Table;
             public long End;
 
-            public BlockStream(Disk disk, long length)
+            public BlockStream(Disk disk, long length) : base(BlockSize, length)
             {
                 _disk = disk;
-                _length = length;
             }
 
             private long DataAt(long block) => (long)Table[block] * 512 + 512;
 
             public override IEnumerable<StreamExtent> Extents =>
                 Enumerable.Range(0, Table.Length).Where(i => Table[i] != uint.MaxValue)
-                    .Select(i => new StreamExtent((long)i * BlockSize, Math.Min(BlockSize, _length - (long)i * BlockSize))).ToList();
+                    .Select(i => new StreamExtent((long)i * BlockSize, Math.Min(BlockSize, Length - (long)i * BlockSize))).ToList();
 
-            public override int Read(byte[] buffer, int offset, int count)
+            protected override Stream Locate(long block, out long start)
             {
-                int done = 0;
-                while (done < count && _position < _length)
-                {
-                    long block = _position / BlockSize;
-                    int within = (int)(_position % BlockSize);
-                    int n = (int)Math.Min(Math.Min(count - done, BlockSize - within), _length - _position);
-                    Array.Clear(buffer, offset + done, n);
-                    if (Table[block] != uint.MaxValue)
-                    {
-                        _disk._file.Position = DataAt(block) + within;
-                        int read = 0, r;
-                        while (read < n && (r = _disk._file.Read(buffer, offset + done + read, n - read)) > 0) read += r;
-                    }
-                    done += n;
-                    _position += n;
-                }
-                return done;
+                bool allocated = Table[block] != uint.MaxValue;
+                start = allocated ? DataAt(block) : 0;
+                return allocated ? _disk._file : null;
             }
 
             public override void Write(byte[] buffer, int offset, int count)
             {
-                if (_position + count > _length) throw new IOException("Write past the end of the disk.");
+                if (Position + count > Length) throw new IOException("Write past the end of the disk.");
                 int done = 0;
                 while (done < count)
                 {
-                    long block = _position / BlockSize;
-                    int within = (int)(_position % BlockSize);
+                    long block = Position / BlockSize;
+                    int within = (int)(Position % BlockSize);
                     int n = Math.Min(count - done, BlockSize - within);
                     if (Table[block] == uint.MaxValue)
                     {
@@ -183,7 +167,7 @@ namespace DiscUtils.Vhd
                         _disk._file.Write(buffer, offset + done, n);
                     }
                     done += n;
-                    _position += n;
+                    Position += n;
                 }
             }
 
@@ -201,19 +185,8 @@ namespace DiscUtils.Vhd
                 _disk._file.Write(entry, 0, 4);
             }
 
-            public override long Seek(long offset, SeekOrigin origin)
-            {
-                _position = origin == SeekOrigin.Begin ? offset : origin == SeekOrigin.Current ? _position + offset : _length + offset;
-                return _position;
-            }
-
-            public override bool CanRead => true;
-            public override bool CanSeek => true;
             public override bool CanWrite => true;
-            public override long Length => _length;
-            public override long Position { get => _position; set => _position = value; }
             public override void Flush() => _disk._file.Flush();
-            public override void SetLength(long value) => throw new NotSupportedException();
         }
     }
 }
