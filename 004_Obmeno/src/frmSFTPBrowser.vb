@@ -25,6 +25,7 @@ Public Class frmSFTPBrowser
     Private m_oXenAPIProxy As XenAPIProxy
     Private m_oXenDetails As SavedServer
     Private m_oObmenoServerConfig As ObmenoServerConfig
+    Private m_sDomain As String
     Private Sub frmSFTPBrowser_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         ucSSHBrowser.Initialize(m_oObmenoServerConfig, m_oXenDetails, m_sPath, m_sPath, m_bPathIsFixed, m_bFoldersOnly)
         ' The index starts at -1, so this always raises SelectedIndexChanged, which loads the
@@ -60,8 +61,6 @@ Public Class frmSFTPBrowser
         txtLocationPassword.Text = sPassword
         cboLocationType.Enabled = Not hostOnly
     End Sub
-
-    Private m_sDomain As String
 
     ''' <summary>
     ''' The root of the chosen location: the share for CIFS and NFS, else the browsed root.

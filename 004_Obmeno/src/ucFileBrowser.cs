@@ -191,7 +191,7 @@ namespace Obmeno
         }
 
         /// <summary>
-        /// Browses this machine's file system (when AllowBrowseLocal) from path joined with subPath.
+        /// Browses this machine's file system from path joined with subPath.
         /// </summary>
         public Task InitializeAsync(string path, string subPath, bool foldersOnly)
         {

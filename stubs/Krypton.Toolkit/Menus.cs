@@ -43,8 +43,6 @@ public class ButtonSpecAny : Component
     }
 }
 
-/// <summary>Button specs of a control. A text box or combo box cannot show child controls on every
-/// platform, so there the buttons sit over its right edge in its parent and follow it.</summary>
 /// <summary>Draws a button spec's image or text; a click performs the spec.</summary>
 class SpecButton : Control
 {
@@ -57,6 +55,8 @@ class SpecButton : Control
     }
 }
 
+/// <summary>Button specs of a control. A text box or combo box cannot show child controls on every
+/// platform, so there the buttons sit over its right edge in its parent and follow it.</summary>
 public class ButtonSpecAnyCollection : Collection<ButtonSpecAny>
 {
     readonly Control _owner;
