@@ -69,12 +69,9 @@ namespace XenAPI
         public static void clean_shutdown(Session session, string _vm) => session.Set(st => st.Power(_vm, vm_power_state.Halted, vm_power_state.Running));
         public static void hard_shutdown(Session session, string _vm) =>
             session.Set(st => st.Power(_vm, vm_power_state.Halted, vm_power_state.Running, vm_power_state.Paused, vm_power_state.Suspended));
-        public static XenRef<Task> async_hard_shutdown(Session session, string _vm) =>
-            session.Async("VM.hard_shutdown", st => { st.Power(_vm, vm_power_state.Halted, vm_power_state.Running, vm_power_state.Paused, vm_power_state.Suspended); return ""; });
         public static void suspend(Session session, string _vm) => session.Set(st => st.Power(_vm, vm_power_state.Suspended, vm_power_state.Running));
         public static void resume(Session session, string _vm, bool _start_paused, bool _force) =>
             session.Set(st => st.Power(_vm, _start_paused ? vm_power_state.Paused : vm_power_state.Running, vm_power_state.Suspended));
-        public static void pause(Session session, string _vm) => session.Set(st => st.Power(_vm, vm_power_state.Paused, vm_power_state.Running));
         public static void unpause(Session session, string _vm) => session.Set(st => st.Power(_vm, vm_power_state.Running, vm_power_state.Paused));
         public static void power_state_reset(Session session, string _vm) =>
             session.Set(st => st.Power(_vm, vm_power_state.Halted, (vm_power_state[])Enum.GetValues(typeof(vm_power_state))));
@@ -112,8 +109,6 @@ namespace XenAPI
         public static VDI get_record(Session session, string _vdi) => session.Get(st => st.Get<VDI>(_vdi));
         public static List<XenRef<VDI>> get_all(Session session) => session.Get(st => st.Refs<VDI>());
         public static Dictionary<XenRef<VDI>, VDI> get_all_records(Session session) => session.Get(st => st.Records<VDI>());
-        public static XenRef<VDI> get_by_uuid(Session session, string _uuid) => session.Get(st => st.ByUuid<VDI>(_uuid));
-        public static List<XenRef<VBD>> get_VBDs(Session session, string _vdi) => get_record(session, _vdi).VBDs;
         public static void set_name_label(Session session, string _vdi, string _label) => session.Set(st => { st.Get<VDI>(_vdi).name_label = _label; });
         public static void set_name_description(Session session, string _vdi, string _description) => session.Set(st => { st.Get<VDI>(_vdi).name_description = _description; });
         public static void add_tags(Session session, string _vdi, string _value) =>
@@ -336,7 +331,6 @@ namespace XenAPI
         public static double get_progress(Session session, string _task) => get_record(session, _task).progress;
         public static List<XenRef<Task>> get_all(Session session) => session.Get(st => st.Refs<Task>());
         public static Dictionary<XenRef<Task>, Task> get_all_records(Session session) => session.Get(st => st.Records<Task>());
-        public static XenRef<Task> get_by_uuid(Session session, string _uuid) => session.Get(st => st.ByUuid<Task>(_uuid));
         public static void destroy(Session session, string _task) => session.Set(st => st.Remove<Task>(_task));
 
         /// <summary>A pending task is cancelled; an HTTP transfer working for it stops.</summary>
