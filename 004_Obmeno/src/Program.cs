@@ -58,7 +58,9 @@ namespace Obmeno
 
             ObmenoCoreSettings.Instance.Save();
             // The screens' own settings (My.Settings of the VB screens), saved on exit as the VB
-            // application framework did.
+            // application framework did. Mono marks a setting dirty only when it is assigned, so the
+            // lists that the screens change in place (the wizards' recent paths) are marked first.
+            foreach (SettingsPropertyValue value in My.MySettings.Default.PropertyValues) value.IsDirty = true;
             My.MySettings.Default.Save();
             Logging.LogInfo("Application Shutdown Complete");
         }

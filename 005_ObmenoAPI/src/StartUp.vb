@@ -1,6 +1,5 @@
 Imports Owin
 Imports System.Web.Http
-Imports System.Web.Http.ExceptionHandling
 
 
 Namespace Obmeno.API
@@ -10,7 +9,6 @@ Public Class StartUp
         Dim config As New HttpConfiguration()
         config.MapHttpAttributeRoutes()
         config.IncludeErrorDetailPolicy = IncludeErrorDetailPolicy.Always
-        config.Services.Replace(GetType(IExceptionHandler), New APIExceptionHandler())
 
         app.UseWebApi(config)
 

@@ -195,6 +195,10 @@ namespace Obmeno.Core
             var allLocations = ObmenoCoreSettings.Instance.SavedLocations;
             SavedLocation matchedLocation = null;
 
+            // A job with no path and no known location (snapshot-only, or its location is gone) is
+            // left as it is: no location is made from an empty path.
+            if (string.IsNullOrEmpty(job.Backup.BackupLocation) && allLocations.All(x => x.Id != job.Backup.SavedLocationId)) return;
+
             if (job.Backup.SavedLocationId is null)
             {
                 matchedLocation = ObmenoCoreSettings.Instance.SavedLocations.FirstOrDefault(x =>  x.RootPath == job.Backup.BackupLocation);

@@ -182,6 +182,8 @@ public class KryptonComboBox : ComboBox, ISupportInitialize
     public PaletteState StateCommon { get; }
     public bool AllowButtonSpecToolTips { get; set; }
     public PaletteMode PaletteMode { get; set; }
+    /// <summary>The Krypton control draws its items whatever DrawMode is set, so the value is kept here and the base ComboBox draws as Normal.</summary>
+    public new DrawMode DrawMode { get; set; }
     public void BeginInit() { }
     public void EndInit() { }
 }

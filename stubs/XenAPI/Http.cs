@@ -301,7 +301,9 @@ namespace XenAPI
             string compression = call.Query.TryGetValue("use_compression", out var c) ? c : "false";
             if (compression == "zstd") throw new Failure("NOT_IMPLEMENTED", "zstd compression");
             call.Head(null);
-            Stream o = compression == "true" || compression == "gzip" ? new GZipStream(call.Net, CompressionLevel.Fastest, true) : call.Net;
+            // Closed on every path: an unfinished gzip stream left to Mono's finalizer crashes the process.
+            using var gzip = compression == "true" || compression == "gzip" ? new GZipStream(call.Net, CompressionLevel.Fastest, true) : null;
+            Stream o = (Stream)gzip ?? call.Net;
             Tar.WriteEntry(o, "ova.xml", Encoding.UTF8.GetBytes(plan.Xml), Encoding.UTF8.GetByteCount(plan.Xml));
             long total = plan.Disks.Sum(d => d.Size) + 1, done = 0;
             var buffer = new byte[chunk];
@@ -333,8 +335,8 @@ namespace XenAPI
         {
             var first = new byte[2];
             Io.ReadFully(body, first, 2);
-            Stream input = new Wire.Prefixed(first, body);
-            if (first[0] == 0x1F && first[1] == 0x8B) input = new GZipStream(input, CompressionMode.Decompress);
+            using var gzip = first[0] == 0x1F && first[1] == 0x8B ? new GZipStream(new Wire.Prefixed(first, body), CompressionMode.Decompress) : null;
+            Stream input = (Stream)gzip ?? new Wire.Prefixed(first, body);
             if (!Tar.Next(input, out string name, out int size) || name != "ova.xml") throw new Failure("IMPORT_ERROR", "The stream is not an XVA: ova.xml does not come first");
             string xml = Encoding.UTF8.GetString(Tar.Data(input, size));
             bool restore = call.Query.TryGetValue("restore", out var r) && r == "true";

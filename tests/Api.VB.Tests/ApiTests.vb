@@ -71,8 +71,8 @@ Public Class ApiTests
         Assert.Equal(XenServerTestResult.ResultStatus.Failure, oResult.Status)
         Assert.DoesNotContain("Connected to", oResult.Message)
 
-        ' A route that fails gives the caller the server's error.
-        Assert.Throws(Of ObmenoAPIException)(Function() oProxy.ListVMs("localhost", ApiServer.PoolPort, ApiServer.PoolUser, "wrong"))
+        ' A route that fails gives the caller the server's error and its cause.
+        Assert.Contains("SESSION_AUTHENTICATION_FAILED", Assert.Throws(Of ObmenoAPIException)(Function() oProxy.ListVMs("localhost", ApiServer.PoolPort, ApiServer.PoolUser, "wrong")).Message)
     End Sub
 
     <Fact>

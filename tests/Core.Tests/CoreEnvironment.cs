@@ -23,6 +23,7 @@ namespace Obmeno.Core.Tests
     public sealed class CoreEnvironment : IDisposable
     {
         public const string OLD_JOB_NAME = "Job of the older store";
+        public const string GONE_LOCATION_JOB_NAME = "Job whose location is gone";
 
         public string Root { get; } = Path.Combine(Path.GetTempPath(), "obmeno-core-tests-" + Guid.NewGuid().ToString("N"));
         public string OldJobLocation => Path.Combine(Root, "old-location");
@@ -46,7 +47,9 @@ namespace Obmeno.Core.Tests
             // The job store's folder (made by the store only when it first starts in a process).
             Directory.CreateDirectory(Path.Combine(appPath, "jobs"));
             using (var db = new LiteDatabase("Filename=" + Path.Combine(appPath, "obmeno-jobs.db")))
-                db.GetCollection<ObmenoJob>().Insert(oldJob);
+                db.GetCollection<ObmenoJob>().Insert(new[] { oldJob,
+                    new ObmenoJob(ObmenoJob.JobTypeEnum.Backup) { DisplayName = "Snapshot job of the older store", Backup = { SnapshotOnly = true } },
+                    new ObmenoJob(ObmenoJob.JobTypeEnum.Backup) { DisplayName = GONE_LOCATION_JOB_NAME, Backup = { SavedLocationId = "gone" } } });
             // JobManager starts (and converts) here, before any test; the settings it changed are
             // saved as the desktop program saves them when it closes.
             JobManager.GetJobCount();

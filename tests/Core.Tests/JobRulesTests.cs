@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using CommonLicensing.Lib;
 using Melvevan.Libraries.VelviTia.ApplicationFeedback;
+using Obmeno.Core.JobProcessors;
 using Obmeno.Core.Jobs;
 using XenAPI;
 using Task = System.Threading.Tasks.Task;
@@ -151,14 +152,19 @@ namespace Obmeno.Core.Tests
         {
             var session = Login();
             var vm = SamplePool.CopyVM(session, "Debian Small", "Aborted Source");
+            // A disk that does not compress, so that the aborted (compressed) transfer is cut short part way.
+            var noise = new byte[8 * SamplePool.MiB];
+            new Random(1).NextBytes(noise);
+            SamplePool.WriteDisk(session, vm, 0, noise);
             var location = NewLocation();
             var job = NewJob(ObmenoJob.JobTypeEnum.Backup, vm);
             job.Backup.SavedLocationId = location.Id;
             bool abortRaised = false;
 
+            void AbortAtTransfer(BaseJobProcessor p) => p.VMProgress += (s, status) => { if (status.LastMessage?.StartsWith("Generating Backup File") == true) p.Aborted = true; };
             var processor = await RunAsync(job, p =>
             {
-                p.VMProgress += (s, status) => { if (status.LastMessage?.StartsWith("Generating Backup File") == true) p.Aborted = true; };
+                AbortAtTransfer(p);
                 p.Abort += (s, status) => abortRaised = true;
             });
 
@@ -170,6 +176,14 @@ namespace Obmeno.Core.Tests
             Assert.Empty(Directory.GetFiles(location.RootPath, "*", SearchOption.AllDirectories));
             Assert.Empty(VM.get_snapshots(session, vm.opaque_ref));
             Assert.False(JobManager.IsJobLocked(job.UniqueID));
+
+            // Aborted again and again, the process that serves the transfers lives on (through the
+            // collections that finalize what they left) and the job then runs to the end.
+            for (int i = 0; i < 5; i++) await RunAsync(job, AbortAtTransfer);
+            for (int i = 0; i < 50; i++) GC.KeepAlive(new byte[SamplePool.MiB]);
+            GC.Collect();
+            GC.WaitForPendingFinalizers();
+            Assert.Equal(RunStatusEnum.Info, (await RunAsync(job)).Status.OverallStatus);
             session.logout();
         }
     }

@@ -42,6 +42,11 @@ namespace Obmeno.Core.Tests
             Assert.False(File.Exists(JobManager.OldJobsDatabase));
             var location = ObmenoCoreSettings.Instance.SavedLocations.Single(l => l.Id == job.Backup.SavedLocationId);
             Assert.Equal(_env.OldJobLocation, location.RootPath);
+
+            // No location is made from an empty path: a job whose location is gone still ends with the code's own message.
+            Assert.DoesNotContain(ObmenoCoreSettings.Instance.SavedLocations, l => string.IsNullOrEmpty(l.RootPath));
+            var gone = JobManager.GetJobs().Single(j => j.DisplayName == CoreEnvironment.GONE_LOCATION_JOB_NAME);
+            Assert.Equal("The Job refers to a Saved Location that does not exist.", Assert.Throws<System.ApplicationException>(() => JobProcessors.BaseJobProcessor.CreateProcessor(gone)).Message);
         }
     }
 }
