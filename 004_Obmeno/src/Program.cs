@@ -58,10 +58,14 @@ namespace Obmeno
 
             ObmenoCoreSettings.Instance.Save();
             // The screens' own settings (My.Settings of the VB screens), saved on exit as the VB
-            // application framework did. Mono marks a setting dirty only when it is assigned, so the
-            // lists that the screens change in place (the wizards' recent paths) are marked first.
-            foreach (SettingsPropertyValue value in My.MySettings.Default.PropertyValues) value.IsDirty = true;
-            My.MySettings.Default.Save();
+            // application framework did. Mono writes a setting again only when it is assigned, so the
+            // lists that the wizards change in place (the recent paths) are assigned back first.
+            var screens = My.MySettings.Default;
+            screens.StorageLocations = screens.StorageLocations;
+            screens.PreviousCIFSPaths = screens.PreviousCIFSPaths;
+            screens.PreviousNFSPaths = screens.PreviousNFSPaths;
+            screens.PreviousMountPaths = screens.PreviousMountPaths;
+            screens.Save();
             Logging.LogInfo("Application Shutdown Complete");
         }
 
