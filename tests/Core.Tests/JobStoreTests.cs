@@ -1,17 +1,15 @@
 using System.IO;
 using System.Linq;
+using System.Threading.Tasks;
 using Obmeno.Core.Jobs;
 using Obmeno.Core.Settings;
 using Xunit;
 
 namespace Obmeno.Core.Tests
 {
-    [Collection("Core")]
-    public class JobStoreTests
+    public class JobStoreTests : JobTest
     {
-        private readonly CoreEnvironment _env;
-
-        public JobStoreTests(CoreEnvironment env) => _env = env;
+        public JobStoreTests(CoreEnvironment env) : base(env) { }
 
         [Fact]
         public void AJobIsSavedListedLoadedClonedLockedAndUnlocked()
@@ -34,7 +32,7 @@ namespace Obmeno.Core.Tests
         }
 
         [Fact]
-        public void AJobOfTheOlderStoreIsConvertedWithItsLocationSaved()
+        public async Task AJobOfTheOlderStoreIsConvertedWithItsLocationSavedAndRuns()
         {
             var job = JobManager.GetJobs().Single(j => j.DisplayName == CoreEnvironment.OLD_JOB_NAME);
 
@@ -42,6 +40,15 @@ namespace Obmeno.Core.Tests
             Assert.False(File.Exists(JobManager.OldJobsDatabase));
             var location = ObmenoCoreSettings.Instance.SavedLocations.Single(l => l.Id == job.Backup.SavedLocationId);
             Assert.Equal(_env.OldJobLocation, location.RootPath);
+            // The older store gave the job's empty task lists back as null: the job still runs to its end.
+            job.SourceServer = SampleServer();
+            var session = Login();
+            var vm = XenAPI.VM.get_all_records(session).Values.First(v => v.name_label == "Debian Small");
+            session.logout();
+            job.VMs.IncludedVMs.Add(new VMInfo { UUID = vm.uuid, DisplayName = vm.name_label });
+            var processor = await RunAsync(job);
+            Assert.True(processor.Status.OverallStatus == LastRun.RunStatusEnum.Info, Log(processor));
+            Assert.Single(Directory.GetFiles(_env.OldJobLocation, "Debian Small#*.xva"));
 
             // No location is made from an empty path: a job whose location is gone still ends with the code's own message.
             Assert.DoesNotContain(ObmenoCoreSettings.Instance.SavedLocations, l => string.IsNullOrEmpty(l.RootPath));

@@ -158,12 +158,12 @@ namespace Obmeno.Core.Jobs
             List<string> ret = new List<string>();
             if (bIsPreTask)
             {
-                if (PreTasks != "")
+                if (!string.IsNullOrEmpty(PreTasks))
                     ret.AddRange(PreTasks.Split(Convert.ToChar(";")));
             }
             else
             {
-                if (PostTasks != "")
+                if (!string.IsNullOrEmpty(PostTasks))
                     ret.AddRange(PostTasks.Split(Convert.ToChar(";")));
             }
             return ret;
