@@ -186,7 +186,7 @@ public abstract class JSONApplicationSettingsBase
 			if (File.Exists(settingsFile))
 				File.Delete(settingsFile);
 
-			File.WriteAllText(settingsFile, contents, System.Text.Encoding.Default);
+			File.WriteAllText(settingsFile, contents, new System.Text.UTF8Encoding(false));
 		}
 	}
 }
