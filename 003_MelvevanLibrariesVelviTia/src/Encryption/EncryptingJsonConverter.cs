@@ -44,7 +44,7 @@ namespace Melvevan.Libraries.VelviTia.Encryption
             {
                 //Something went wrong while trying to decrypt the string, this could be because our data wasn't encrypted to begin with
                 //so this is likely a legacy data issue...
-                return string.Empty;
+                return valueToDeserialize;
             }
         }
 
