@@ -135,13 +135,17 @@ namespace Melvevan.Libraries.VelviTia.Files
             oNr.DisplayType = ResourceDisplaytype.Share;
             oNr.RemoteName = networkName;
 
-            var userName = string.IsNullOrEmpty(credentials.Domain)
+            bool useDefault = string.IsNullOrEmpty(credentials.UserName);
+            var userName = useDefault
+                               ? null
+                               : string.IsNullOrEmpty(credentials.Domain)
                                ? credentials.UserName
                                : string.Format(@"{0}\{1}", 
                                                credentials.Domain, 
                                                credentials.UserName);
+            var password = useDefault ? null : credentials.Password;
 
-            int iResult = WNetAddConnection2(oNr, credentials.Password, userName, 0);
+            int iResult = WNetAddConnection2(oNr, password, userName, 0);
 
             switch(iResult)
             {
@@ -162,7 +166,7 @@ namespace Melvevan.Libraries.VelviTia.Files
 
         protected virtual void Dispose(bool disposing)
         {
-            if (_isNetworkDrive)
+            if (_isNetworkDrive && _newConnectionRequired)
             {
                 WNetCancelConnection2(_networkName, 0, true);
             }
