@@ -150,6 +150,10 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
                 if (Validate())
                 {
                     string tempFilename = Path.ChangeExtension(_fileName, "wrk");
+                    if (File.Exists(tempFilename))
+                    {
+                        File.Delete(tempFilename);
+                    }
                     using (BinaryReader inputReader = OpenBinaryReader())
                     {
                         // The limit is converted in place from MB to bytes, 1024 * 1024 per MB. 2
@@ -181,7 +185,7 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
                     }
 
                     // The original is replaced only if the work file holds whole records. A stale
-                    // .wrk left from an earlier run would also pass this check.
+                    // .wrk left from an earlier run was deleted above.
                     if (Validate(tempFilename))
                     {
                         string bakFilename = Path.ChangeExtension(_fileName, "bak");
@@ -256,6 +260,11 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
         /// <returns>List of records found</returns>
         public List<T> FindRecords<TValue>(TValue startValue, TValue endValue, Func<T, TValue> valueGetter, Func<T, bool> isMatch) where TValue : IComparable
         {
+            if (startValue.CompareTo(valueGetter(GetLastRecord())) > 0 || endValue.CompareTo(valueGetter(GetFirstRecord())) < 0)
+            {
+                return new List<T>();
+            }
+
             long? firstRecord = FindRecordNumber(startValue, valueGetter, false);
             // Passing the first match as the hint narrows the end search to records at or after
             // it. A null hint falls back to 0.
@@ -287,10 +296,10 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
 
             // We use fuzzy search. Exact matches do not work for IP addresses, timestamps, simply
             // because multiple rows will contain the same IP/Timestamp
-            long start = startHint ?? 0;  // Range 0 - numOfRecords-1
+            long start = (startHint ?? 0) - (isEndSearch ? 0 : 1);  // Range -1 - numOfRecords-1
             // The loop keeps start on the "before" side and end on the "after" side. With end one
-            // past the last index, a search never reads beyond the file. Example with 8 records:
-            // start 0, end 8, middle 4.
+            // past the last index, a search never reads beyond the file. Example with 8 records
+            // in an end search: start 0, end 8, middle 4. A start search begins at -1.
             long end = TotalRecords;  // Range 0 - numOfRecords-1
             long middle = (start + end) / 2;  // We need no rounding. we rely on integer truncation spanning from start to end
             do
@@ -314,8 +323,8 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
                 else
                 {
                     // For a start search, equal values move end back, so end stops on the first
-                    // record whose value is at least searchValue. That record is start + 1, hence
-                    // the +1 below.
+                    // record whose value is at least searchValue. That record is end, which is
+                    // returned below.
                     if (comp < 0)
                     {
                         start = middle;
@@ -327,15 +336,13 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
                 }
 
                 middle = (start + end) / 2;
-                // The loop exits only once start and end are adjacent. Then middle equals start,
-                // because (start + end) / 2 truncates. Example: start 3, end 4 gives middle 3, so
-                // a start search returns 4 and an end search returns 3.
+                // The loop exits only once start and end are adjacent. Example: start 3, end 4,
+                // so a start search returns 4 and an end search returns 3.
                 if ((end - start) == 1)  // Last step, out the door...
                 {
-                    // A start search returns middle + 1. If record 0 itself matches, start never
-                    // moves from 0, so the result is 1. Callers get the first match only when it
-                    // lies after the starting point.
-                    retVal = middle + (isEndSearch ? 0 : 1);
+                    // A start search returns end. Since start begins one before the first record,
+                    // record 0 is returned when it matches.
+                    retVal = isEndSearch ? start : end;
                 }
 
             }
@@ -421,12 +428,12 @@ namespace Melvevan.Libraries.VelviTia.GenericBinaryDatabase
             if (fromEnd)
             {
                 end = TotalRecords - 1;   // Start from the last record
-                start = end - count;
+                start = end - count + 1;
             }
             else
             {
                 start = 0;                // Start from the first records
-                end = count;              // specific number requested...
+                end = count - 1;          // specific number requested...
             }
 
             return GetRecords(start, end, isMatch);
