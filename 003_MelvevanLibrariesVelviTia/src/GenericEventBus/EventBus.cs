@@ -25,9 +25,14 @@ public class EventBus : IEventBus
 	{
 		if (_subscriptions.TryGetValue(typeof(T), out var subscriptions))
 		{
-			// The list is walked without the lock, so subscribing or unsubscribing during a
-			// publish can throw.
-			foreach (var subscription in subscriptions)
+			// The list is copied under the lock and the copy is walked, so subscribing or
+			// unsubscribing during a publish takes effect on the next publish.
+			object[] snapshot;
+			lock (subscriptions)
+			{
+				snapshot = subscriptions.ToArray();
+			}
+			foreach (var subscription in snapshot)
 			{
 				((Action<T>)subscription).Invoke(message);
 			}
