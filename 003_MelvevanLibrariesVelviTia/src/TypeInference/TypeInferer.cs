@@ -123,22 +123,26 @@ public class TypeInferer
                     else if (desiredType == typeof(int))
                     {
                         // If the parse fails the cell is left unset, so the row keeps the column's
-                        // default value. This can happen for rows outside the sample or for text
-                        // with signs or thousands separators that inference accepted.
-                        if (int.TryParse(str, out var integer))
+                        // default value. This can happen for rows outside the sample.
+                        if (TryParse(str, out int integer))
                             row[i] = integer;
                     }
                     else if (desiredType == typeof(double))
                     {
-                        if (double.TryParse(str, out var dbl))
+                        if (TryParse(str, out double dbl))
                             row[i] = dbl;
                     }
                     else if (desiredType == typeof(DateTime))
                     {
-                        // Bool-typed columns fall through to the final branch and store the raw
-                        // string, leaving the DataTable to convert it to the bool column type.
                         if (TryParseDate(str, out var date))
                             row[i] = date;
+                    }
+                    else if (desiredType == typeof(bool))
+                    {
+                        // Bool-typed columns are parsed with the same rules used during
+                        // inference.
+                        if (TryParse(str, out bool flag))
+                            row[i] = flag;
                     }
                     else
                         row[i] = str;
@@ -265,17 +269,18 @@ public class TypeInferer
         var microDataset = data.GetEnumerator();
         while (microDataset.MoveNext())
         {
-            // A null cell throws here, since ToString is called on it; cells must be non-null or
-            // DBNull.
-            var inputString = microDataset.Current[columnIndex].ToString();
+            // A null cell is treated like an empty one and skipped.
+            var inputString = microDataset.Current[columnIndex]?.ToString();
             if (string.IsNullOrEmpty(inputString))
                 continue;
 
             //Keep track of the total number of this column's contents that are not empty
             totalStringValues++;
+            if (getMaxStringLength)
+                maxStringLength = Math.Max(maxStringLength, inputString.Length);
 
             // The int check uses the current culture and accepts thousands separators, so "1,000"
-            // counts as an int even though the later int.TryParse during import rejects it.
+            // counts as an int; the import parses it with the same rules.
             if (TryParse(inputString, out int _))
             {
                 ints++;
@@ -299,10 +304,6 @@ public class TypeInferer
                 // measuring, the scan stops early.
                 if (!getMaxStringLength)
                     break;
-
-                // Only values that failed every other type are measured, so numeric-looking text
-                // in a string column does not count toward maxStringLength.
-                maxStringLength = Math.Max(maxStringLength, inputString.Length);
             }
         }
         // A column that is all empty becomes string.
@@ -539,10 +540,8 @@ public class TypeInferer
                     }
                     break;
                 case TypeCode.Object:
-                    retVal = true;
-                    // Object targets take the input as it is, with no conversion.
-                    result = (T)obj;
-                    break;
+                    // Object targets that are not already a T go through the type's converter.
+                    goto default;
                 case TypeCode.String:
                     retVal = true;
                     result = ExtendedChangeType<T>(obj.ToString(), baseType);
