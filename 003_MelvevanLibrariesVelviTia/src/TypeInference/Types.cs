@@ -51,7 +51,9 @@ public static class Types
                 outDouble = ((DateTime)inputVal).ToOADate();
 
             else if(inputVal.GetType() == typeof(string))
-                double.TryParse((string)inputVal, out outDouble);
+            {
+                if(!double.TryParse((string)inputVal, out outDouble)) outDouble = defaultVal;
+            }
 
             else
                 outDouble = (double)Convert.ChangeType(inputVal, typeof(double));
@@ -71,7 +73,9 @@ public static class Types
                 outDecimal = (decimal)((DateTime)inputVal).ToOADate();
 
             else if(inputVal.GetType() == typeof(string))
-                decimal.TryParse((string)inputVal, out outDecimal);
+            {
+                if(!decimal.TryParse((string)inputVal, out outDecimal)) outDecimal = defaultVal;
+            }
 
             else
                 outDecimal = (decimal)Convert.ChangeType(inputVal, typeof(decimal));
