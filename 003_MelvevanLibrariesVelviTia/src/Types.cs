@@ -28,7 +28,7 @@ namespace Melvevan.Libraries.VelviTia
             bool b = defaultVal;
             // The call resolves to the object overload of TryParse, which accepts 1/0, yes/no and
             // y/n as well as true/false.
-            TryParse(inputVal, out b);
+            if (!TryParse(inputVal, out b)) b = defaultVal;
 
             return b;
         }
@@ -36,7 +36,7 @@ namespace Melvevan.Libraries.VelviTia
         public static DateTime SafeCDate(object inputVal, DateTime defaultVal = default)
         {
             DateTime b = defaultVal;
-            TryParse(inputVal, out b);
+            if (!TryParse(inputVal, out b)) b = defaultVal;
 
             return b;
         }
@@ -55,7 +55,7 @@ namespace Melvevan.Libraries.VelviTia
                 }
                 else if (inputVal.GetType() == typeof(string))
                 {
-                    double.TryParse((string)inputVal, out b); // the .net safe way
+                    if (!double.TryParse((string)inputVal, out b)) b = defaultVal; // the .net safe way
                 }
                 else
                 {
@@ -83,7 +83,7 @@ namespace Melvevan.Libraries.VelviTia
                 }
                 else if (inputVal.GetType() == typeof(string))
                 {
-                    decimal.TryParse((string)inputVal, out b); //the .net safe way
+                    if (!decimal.TryParse((string)inputVal, out b)) b = defaultVal; //the .net safe way
                 }
                 else
                 {
@@ -99,7 +99,7 @@ namespace Melvevan.Libraries.VelviTia
         public static int SafeCInt(object inputVal, int defaultVal = 0)
         {
             int b = defaultVal;
-            TryParse(inputVal, out b);
+            if (!TryParse(inputVal, out b)) b = defaultVal;
 
             return b;
         }
@@ -195,7 +195,7 @@ namespace Melvevan.Libraries.VelviTia
             T b = defaultVal;
             // The object overload of TryParse is called here, so null, DBNull and blank strings
             // follow its nullable rules.
-            TryParse(inputVal, out b);
+            if (!TryParse(inputVal, out b)) b = defaultVal;
 
             return b;
         }
