@@ -278,12 +278,24 @@ namespace Obmeno
 
             // All three scans run one after another on a single background thread. Each scan opens
             // and closes its own session.
-            await Task.Run(() =>
+            try
             {
-                cleanUpItems = this.BuildSnapshotList(ref totalSnaps, selectedJob);
-                obmenoTasks = this.FindStuckTasks();
-                orphVDIs = this.FindOrphanedVDIs();
-            });
+                await Task.Run(() =>
+                {
+                    cleanUpItems = this.BuildSnapshotList(ref totalSnaps, selectedJob);
+                    obmenoTasks = this.FindStuckTasks();
+                    orphVDIs = this.FindOrphanedVDIs();
+                });
+            }
+            catch (Exception ex)
+            {
+                DialogProxy.ShowOK("The follow error occured.", "Error", ex.ToString(), MessageBoxIcon.Error);
+                this.tsbDeleteVMs.Enabled = true;
+                this.tsbDeleteTasks.Enabled = true;
+                this.tsbDeleteVDIs.Enabled = true;
+                this.EndWork();
+                return;
+            }
 
             this.lvSnapShots.PopulateObjects(cleanUpItems, this.olvcName);
             this.lvTasks.PopulateObjects(obmenoTasks, this.olvcName);
@@ -360,13 +372,21 @@ namespace Obmeno
             wizControlBar.NextEnabled = e.TabPage != this.tpVDIs;
         }
 
+        private bool _serverDetailsChecked;
         private async void tabBar_Deselecting(object sender, TabControlCancelEventArgs e)
         {
-            if (e.TabPage == this.tpServerDetails)
+            if (e.TabPage == this.tpServerDetails && !this._serverDetailsChecked)
             {
+                e.Cancel = true;
                 this.Cursor = Cursors.WaitCursor;
-                e.Cancel = !(await this.ucServerDetails.IsServerConnectionOKAsync(false));
+                bool ok = await this.ucServerDetails.IsServerConnectionOKAsync(false);
                 this.Cursor = Cursors.Default;
+                if (ok)
+                {
+                    this._serverDetailsChecked = true;
+                    this.tabBar.SelectNextTab();
+                    this._serverDetailsChecked = false;
+                }
             }
         }
 
