@@ -143,7 +143,7 @@ namespace Obmeno
             dlgControl.Location = new Point(0, 609);
             dlgControl.Margin = new Padding(5, 3, 5, 3);
             dlgControl.Name = "dlgControl";
-            dlgControl.OKEnabled = true;
+            dlgControl.OKEnabled = false;
             dlgControl.OKVisible = true;
             dlgControl.Padding = new Padding(0, 5, 12, 6);
             dlgControl.Size = new Size(599, 39);
