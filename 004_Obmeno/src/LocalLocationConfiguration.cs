@@ -96,6 +96,7 @@ namespace Obmeno
         public LocalLocationConfiguration()
         {
             InitializeComponent();
+            SetUIState();
         }
 
         public void SetSavedLocations(List<SavedLocation> savedPaths, List<string> commonPaths)
@@ -239,8 +240,9 @@ namespace Obmeno
 
         private void txtRootPath_TextChanged(object sender, EventArgs e)
         {
-            // Runs on every keystroke so the detection label updates while typing. It does not
-            // call SetUIState, so the Test button's enabled state is refreshed only by Populate.
+            // Runs on every keystroke so the detection label updates while typing. It also calls
+            // SetUIState, so the Test button's enabled state follows the typed path.
+            SetUIState();
             var info = Browser.PathInfo(txtRootPath.Text);
             klblDetection.Text = $"{info.AccessibilityTypeName} with {info.ProtocolName}";
             // Raised after the label is updated, so listeners see the new detection text.
