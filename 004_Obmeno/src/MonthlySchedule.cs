@@ -146,6 +146,9 @@ public partial class MonthlySchedule : UserControl
             }
             else {
                 // Set the individual months
+                var allItem = kcmnuMonths.Items.Cast<KryptonContextMenuCheckBox>().FirstOrDefault(m => (MonthsOfYearEnum)m.Tag == MonthsOfYearEnum.All);
+                if (allItem != null)
+                    allItem.Checked = false;
                 foreach (var mnu in kcmnuMonths.Items.Cast<KryptonContextMenuCheckBox>().Where(m => (MonthsOfYearEnum)m.Tag != MonthsOfYearEnum.All)) {
                     MonthsOfYearEnum mEnum = (MonthsOfYearEnum)mnu.Tag;
                     mnu.Checked = value.HasFlag(mEnum);
