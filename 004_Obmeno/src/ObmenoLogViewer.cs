@@ -196,7 +196,7 @@ namespace Obmeno
                     }
                     // Resumes after the match; in line mode the whole line is still highlighted
                     // once per match on it.
-                    found = start + term.Length;
+                    found = start + Math.Max(term.Length - 1, 0);
                 }
             }
 
