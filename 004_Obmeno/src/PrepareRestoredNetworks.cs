@@ -42,11 +42,20 @@ namespace Obmeno
             // Lets the wait cursor show before the mapping load starts.
             Application.DoEvents();
 
-            // Get networks
-            await ucNetworkMappingList.BuildDefaultMappingAsync(_xenServerDetails, _restoredVMRef);
-
-            // Not reached if the mapping load throws.
-            Cursor = Cursors.Default;
+            try
+            {
+                // Get networks
+                await ucNetworkMappingList.BuildDefaultMappingAsync(_xenServerDetails, _restoredVMRef);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(this, ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+            finally
+            {
+                // Restored whether or not the mapping load throws.
+                Cursor = Cursors.Default;
+            }
         }
 
         private void dlgControl_OKClicked()
