@@ -22,6 +22,8 @@ namespace Obmeno
         private ObmenoJob _job;
         private bool? _srcServerOK;
         private bool? _dstServerOK;
+        private bool _srcServerAccepted;
+        private bool _dstServerAccepted;
         private LegacyLicensingHelper.LicenseMode _licMode = LegacyLicensingHelper.LicenseMode.None;
         private List<string> _groups = new List<string>();
 
@@ -458,19 +460,26 @@ namespace Obmeno
             {
                 // Both null (untested since last change) and false trigger a fresh test before
                 // leaving the tab.
-                if (_srcServerOK != true)
+                if (_srcServerOK != true && !_srcServerAccepted)
                 {
+                    // The event returns at the first await, so the tab is held here; once the test
+                    // passes, or the user chooses to continue anyway, the next attempt leaves the
+                    // tab. Continuing anyway holds for that one attempt.
+                    e.Cancel = true;
                     XenServerTestResult result = await ucSrcServerDetails.PerformTestAsync(true, true);
-                    e.Cancel = !WarnAndRespond("Connection Error", result, true);
+                    _srcServerAccepted = WarnAndRespond("Connection Error", result, true);
                 }
+                else _srcServerAccepted = false;
             }
             else if (e.TabPage == tpDestServerDetails)
             {
-                if (_dstServerOK != true)
+                if (_dstServerOK != true && !_dstServerAccepted)
                 {
+                    e.Cancel = true;
                     XenServerTestResult result = await ucDestServerDetails.PerformTestAsync(true);
-                    e.Cancel = !WarnAndRespond("Connection Error", result, true);
+                    _dstServerAccepted = WarnAndRespond("Connection Error", result, true);
                 }
+                else _dstServerAccepted = false;
             }
             else if (e.TabPage == tpVirtualMachineSelection)
             {
@@ -503,6 +512,7 @@ namespace Obmeno
         private void ucSrcServerDetails_ServerDetailsChanged()
         {
             _srcServerOK = null;
+            _srcServerAccepted = false;
             tabBar.Supress(tpVirtualMachineSelection);
             tabBar.Supress(tpNetworkMapping);
             klblSourceChangedWarning.Visible = _srcServerOK != true;
@@ -514,6 +524,7 @@ namespace Obmeno
         private void ucDestServerDetails_ServerDetailsChanged()
         {
             _dstServerOK = null;
+            _dstServerAccepted = false;
             tabBar.Supress(tpStorageLocation);
             tabBar.Supress(tpNetworkMapping);
             klblSDestChangedWarning.Visible = _dstServerOK != true;
