@@ -493,9 +493,8 @@ namespace Obmeno.Core
                     // For an ordinary account a password is needed. It is stored in serialized
                     // form and deserialized here.
                     td.Principal.LogonType = TaskLogonType.InteractiveTokenOrPassword;
-                    td.Principal.UserId = oSettings.UserName.Trim();
-                    // This throws if UserName is null, because the null fallback above only
-                    // applies to the switch.
+                    td.Principal.UserId = (oSettings.UserName ?? "").Trim();
+                    // A null UserName is treated as empty here, the same as in the switch above.
                     sPass = oSettings.Password.BinaryDeserializeObject<string>();
                     break;
             }
