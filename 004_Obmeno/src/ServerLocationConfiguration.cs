@@ -79,7 +79,12 @@ namespace Obmeno
         /// </summary>
         public async Task<LocationTestResult> CheckPathAsync()
         {
-            var task = Task.Run<LocationTestResult>(() => ServerTools.MountTest(_serverDetails, txtLocationUserName.Text, txtLocationDomain.Text, txtLocationPassword.Text, txtRootPath.Text));
+            var serverDetails = _serverDetails;
+            var userName = txtLocationUserName.Text;
+            var domain = txtLocationDomain.Text;
+            var password = txtLocationPassword.Text;
+            var rootPath = txtRootPath.Text;
+            var task = Task.Run<LocationTestResult>(() => ServerTools.MountTest(serverDetails, userName, domain, password, rootPath));
             var result = await task;
             return result;
         }
@@ -351,8 +356,15 @@ namespace Obmeno
         /// </summary>
         private async void btnRemoreBrowse_ClickAsync(object sender, EventArgs e)
         {
-            await this.BuildPresetMenuAsync();
-            cmsLocations.Show(txtRootPath, txtRootPath.Width, 0);
+            try
+            {
+                await this.BuildPresetMenuAsync();
+                cmsLocations.Show(txtRootPath, txtRootPath.Width, 0);
+            }
+            catch (Exception ex)
+            {
+                DialogProxy.ShowDialogOK("Server Error", "Error", ex.Message, CommonIcon.ShieldErrorRed);
+            }
         }
 
         /// <summary>
