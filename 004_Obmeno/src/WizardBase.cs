@@ -75,14 +75,15 @@ namespace Obmeno
                 }
                 else
                 {
-                    // When no override is allowed, an OK-only dialog is shown. It still returns
-                    // OK, which counts as true below.
-                    result = DialogProxy.ShowOK(caption, "Warning", message, MessageBoxIcon.Warning);
+                    // When no override is allowed, an OK-only dialog is shown and the result
+                    // counts as false below.
+                    DialogProxy.ShowOK(caption, "Warning", message, MessageBoxIcon.Warning);
+                    result = DialogResult.No;
                 }
             }
 
-            // Both Yes and OK mean continue. A warning without override, once acknowledged, also
-            // returns true.
+            // Both Yes and OK mean continue. A warning without override, once acknowledged,
+            // returns false.
             return result == DialogResult.Yes || result == DialogResult.OK;
         }
 
