@@ -41,8 +41,8 @@ public partial class frmXenExplore : frmBaseWorkForm
             iPort, sUserName, sPassword);
 
         // Handlers are attached before Prepare so scan events raised during it are caught.
-        xenTree.StartScan += (s, e) => StartWork();
-        xenTree.EndScan += (s, e) => EndWork();
+        xenTree.StartScan += (s, e) => Invoke(() => StartWork());
+        xenTree.EndScan += (s, e) => Invoke(() => EndWork());
 
         await Task.Run(xenTree.Prepare);
         // The getters are set before SetObjects so the roots already know whether they can expand.
