@@ -180,7 +180,7 @@ namespace Obmeno
 
             // Parent is enabled only below the browse root. A trailing separator is added to both
             // sides, so "c:\data" and "c:\data\" count as equal.
-            btnParent.Enabled = ((_initialPath.EnsureEndsWith(_sep) != _lastResult.Path.EnsureEndsWith(_sep))) ? true : false;
+            btnParent.Enabled = _lastResult is not null && _initialPath.EnsureEndsWith(_sep) != _lastResult.Path.EnsureEndsWith(_sep);
         }
 
         public async Task InitializeAsync(string path, bool foldersOnly)
@@ -321,12 +321,12 @@ namespace Obmeno
             try
             {
                 //clear and rebuild items list
-                await GetItemsAsync(_lastResult.Path);
+                await GetItemsAsync(_lastResult?.Path ?? _initialPath);
                 BuildItemsList();
             }
             catch (Exception ex)
             {
-                DialogProxy.ShowOK("Cannot browse " + _lastResult.Path, "Error", ex.Message, MessageBoxIcon.Error);
+                DialogProxy.ShowOK("Cannot browse " + (_lastResult?.Path ?? _initialPath), "Error", ex.Message, MessageBoxIcon.Error);
             }
         }
 
