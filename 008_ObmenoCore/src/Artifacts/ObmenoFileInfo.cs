@@ -168,7 +168,8 @@ namespace Obmeno.Core.Artifacts
                 var format = ParseCompresionType(testStream);
                 if (format == CompressionTypeEnum.Zip)
                 {
-                     var oZip = new ZipFile(sObmenoFile);
+                    using (var oZip = new ZipFile(sObmenoFile))
+                    {
                     var oZipFile = oZip.Entries.ElementAtOrDefault(0);
 
                     // A zip whose first entry is itself zip, gzip or zstd is reported as the
@@ -193,6 +194,7 @@ namespace Obmeno.Core.Artifacts
                                 format = CompressionTypeEnum.ZipZStd;
                                 break;
                         }
+                    }
                     }
                 }
                 return format;
