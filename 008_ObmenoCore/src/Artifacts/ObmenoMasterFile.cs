@@ -62,9 +62,9 @@ namespace Obmeno.Core.Artifacts
 
         public override string FileName
         {
-            // FileName pads the set number to three digits, so it can differ from a name produced
+            // FileName pads the set number to two digits, matching the name produced
             // with the two-digit format.
-            get { return string.Format(ObmenoMasterFile.FILE_MASK, VirtualMachineName, BaseObmenoFile.DateToString(_dtBackupDate, ObmenoMasterFile.LEGACY_DATE_FORMAT), _iSetNo.ToString("000")); }
+            get { return string.Format(ObmenoMasterFile.FILE_MASK, VirtualMachineName, BaseObmenoFile.DateToString(_dtBackupDate, ObmenoMasterFile.LEGACY_DATE_FORMAT), _iSetNo.ToString("00")); }
         }
         #endregion properties
     }
