@@ -27,9 +27,11 @@ namespace Obmeno.Core.Events
         {
             if (subscriptions.TryGetValue(typeof(T), out List<object> subscribers))
             {
-                // Invoked without taking the lock, while Subscribe and Unsubscribe lock the same
-                // list.
-                subscribers.ForEach(action => ((Action<T>)action).Invoke(message));
+                // Invoked on a copy taken under the same lock that Subscribe and Unsubscribe take
+                // on the list.
+                List<object> snapshot;
+                lock (subscribers) { snapshot = new List<object>(subscribers); }
+                snapshot.ForEach(action => ((Action<T>)action).Invoke(message));
             }
         }
 
