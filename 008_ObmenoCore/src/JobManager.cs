@@ -105,7 +105,7 @@ namespace Obmeno.Core
 
         /// <summary>
         /// Writes directly to the target, keeping a ".bak" copy of the previous content. On failure
-        /// the copy is moved back; the finally block removes any copy that's left, so after a
+        /// the copy is copied back; the finally block removes any copy that's left, so after a
         /// successful write no ".bak" remains. Returns false rather than throwing.
         /// </summary>
         private static bool InternalSaveJob(ObmenoJob oJob, string sJobFile)
@@ -125,9 +125,9 @@ namespace Obmeno.Core
                 catch (Exception ex)
                 {
                     Logging.LogError("EXCEPTION : InternalSaveJob | " + ex.Message, ex);
-                    // The failed write may have left a partial file at sJobFile, so this Move can
-                    // throw, and that exception escapes to the caller.
-                    if (File.Exists(backupFile)) File.Move(backupFile, sJobFile);
+                    // The failed write may have left a partial file at sJobFile, so the copy
+                    // overwrites it.
+                    if (File.Exists(backupFile)) File.Copy(backupFile, sJobFile, true);
                 }
             }
             finally
@@ -383,7 +383,7 @@ namespace Obmeno.Core
                 // Exported files are named after the display name, so two jobs whose cleaned names
                 // are the same overwrite each other; the last one wins.
                 var sFile = Path.Combine(sPath, oJob.DisplayName.CleanFileName() + OBMENO_NEW_JOB_EXT);
-                InternalSaveJob(oJob, sFile);
+                if (!InternalSaveJob(oJob, sFile)) throw new IOException("Job [" + oJob.DisplayName + "] could not be exported to " + sFile);
             }
         }
 
