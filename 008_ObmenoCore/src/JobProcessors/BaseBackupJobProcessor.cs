@@ -14,6 +14,8 @@ namespace Obmeno.Core.JobProcessors
         {
             // Uses _savedLocation, which the base sets only when the job has a non-snapshot backup
             // section.
+            if (_savedLocation == null)
+                return;
             _netConnection = new NetworkConnection(_savedLocation.RootPath, _savedLocation.Username, _savedLocation.Password, _savedLocation.Domain);            
         }
 
