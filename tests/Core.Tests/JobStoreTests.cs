@@ -12,7 +12,7 @@ namespace Obmeno.Core.Tests
         public JobStoreTests(CoreEnvironment env) : base(env) { }
 
         [Fact]
-        public void AJobIsSavedListedLoadedClonedLockedAndUnlocked()
+        public async Task AJobIsSavedListedLoadedClonedLockedAndUnlocked()
         {
             var job = new ObmenoJob(ObmenoJob.JobTypeEnum.Migration) { DisplayName = "Store test" };
             JobManager.SaveJob(job);
@@ -26,6 +26,10 @@ namespace Obmeno.Core.Tests
             Assert.Equal("Clone of Store test", JobManager.GetJob(clone.UniqueID).DisplayName);
 
             JobManager.LockJob(job.UniqueID, JobManager.LockReasonEnum.Editing);
+            Assert.True(JobManager.IsJobLocked(job.UniqueID));
+            // A run refused by the lock leaves the lock to the one who holds it.
+            var refused = await RunAsync(JobManager.GetJob(job.UniqueID));
+            Assert.Contains("already in the Locked State", Log(refused));
             Assert.True(JobManager.IsJobLocked(job.UniqueID));
             Assert.True(JobManager.UnlockJob(job.UniqueID));
             Assert.False(JobManager.IsJobLocked(job.UniqueID));

@@ -293,6 +293,7 @@ namespace Obmeno.Core.JobProcessors
         /// <param name="oJob"></param>
         public async Task ProcessJobAsync(ObmenoJob oJob, bool resumeFailedVMs = false, bool forceLockedJobs = false)
         {
+            bool lockHeld = false;
             try
             {
                 #region Setup the Global Job Objects
@@ -321,6 +322,7 @@ namespace Obmeno.Core.JobProcessors
                     throw new InvalidOperationException("The Job cannot be run as it was already in the Locked State");
                 // so far so good, lock the job.
                 JobManager.LockJob(m_oJob.UniqueID, JobManager.LockReasonEnum.Processing);
+                lockHeld = true;
 
                 // This throw happens before RaiseStarted, so the finally block reads a stopwatch
                 // that was never started, and the duration is recorded as zero.
@@ -385,12 +387,14 @@ namespace Obmeno.Core.JobProcessors
                 // The job is saved before it is unlocked, so the stored job, including an updated
                 // server address and the LastRun data, is current when another run can take the
                 // lock.
-                JobManager.SaveJob(m_oJob);
+                if (lockHeld)
+                    JobManager.SaveJob(m_oJob);
 
                 // Release the Lock
-                JobManager.UnlockJob(m_oJob.UniqueID);
-                // The job is saved and unlocked even after an exception, including a refused lock
-                // caused by a lock that already existed, which then gets released.
+                if (lockHeld)
+                    JobManager.UnlockJob(m_oJob.UniqueID);
+                // The job is saved and unlocked even after an exception, as long as this run took
+                // the lock. A lock that another run already held is left in place.
                 _jobStatus.Complete = true;
                 #endregion Clean Up Code
             }
