@@ -76,6 +76,8 @@ namespace Obmeno.Core.Landscape
 		{
 			List<string> ret = new List<string>();
 			string folder = LandscapePath();
+			if (!System.IO.Directory.Exists(folder))
+				return ret;
 
 			string[] files = System.IO.Directory.GetFiles(folder, "*.json", SearchOption.AllDirectories);
 			foreach (string file in files)
