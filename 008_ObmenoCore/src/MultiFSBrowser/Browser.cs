@@ -297,6 +297,9 @@ namespace Obmeno.Core.MultiFSBrowser
             {
                 foreach (DriveInfo drive in DriveInfo.GetDrives())
                 {
+                    if (!drive.IsReady)
+                        continue;
+
                     FileSystemEntry fsi = new FileSystemEntry()
                     {
                         FullPath = drive.RootDirectory.FullName,
