@@ -81,7 +81,7 @@ namespace Obmeno.Core.ObmenoFiles
 
         public static string SiblingMask(string sVMName, int iSetNo)
         {
-            return string.Format(FILE_MASK, sVMName, "*", iSetNo.ToString("000"));
+            return string.Format(FILE_MASK, sVMName, "*", iSetNo.ToString("00"));
         }
 
         public static string GetSetId(string sFile)
@@ -109,7 +109,7 @@ namespace Obmeno.Core.ObmenoFiles
             string[] sTemp = System.IO.Path.GetFileNameWithoutExtension(sFile).Split(FILENAME_SPLITTER.ToCharArray());
             if (sTemp.Length >= 2)
             {
-                string dateStamp = sTemp[1];
+                string dateStamp = sTemp[1].Split(".".ToCharArray())[0];
                 dtBackupDate = StringToDate(dateStamp, LEGACY_DATE_FORMAT);
             }
             return dtBackupDate;
