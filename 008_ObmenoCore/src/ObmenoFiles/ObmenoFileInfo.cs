@@ -86,10 +86,9 @@ namespace Obmeno.Core.ObmenoFiles
                 if (oVM != null)
                     sValue = sValue.Replace(P_VMName, FileHelpers.CleanFileName(oVM.name_label));
 
-                // The weekday is shifted by one, so Monday gives "Tuesday". Saturday gives "7",
-                // which is not a named DayOfWeek.
-                sValue = sValue.Replace(P_DayOfWeek, Convert.ToString((System.DayOfWeek)((int)oDateTime.DayOfWeek + 1)));
-                // The day of the year is shifted by one too, so 1 January gives "2".
+                // The weekday is written as its name, so Monday gives "Monday".
+                sValue = sValue.Replace(P_DayOfWeek, Convert.ToString(oDateTime.DayOfWeek));
+                // The day of the year is shifted by one, so 1 January gives "2".
                 sValue = sValue.Replace(P_DayOfYear, Convert.ToString((int)oDateTime.DayOfYear + 1));
 
                 if (oJob != null)
@@ -180,7 +179,7 @@ namespace Obmeno.Core.ObmenoFiles
             if (sSplit.Length >= 2)
             {
                 BaseMachineLabel = sSplit[0];
-                FileTimeStampLabel = sSplit[1];
+                FileTimeStampLabel = sSplit[1].Split('.')[0];
                 DateTime dtFileTimeStamp = DateTime.MinValue;
                 // Tries en-AU first, then the current culture. If both fail, the timestamp is
                 // DateTime.MinValue.
