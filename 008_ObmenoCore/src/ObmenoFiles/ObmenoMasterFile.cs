@@ -118,7 +118,7 @@ namespace Obmeno.Core.ObmenoFiles
             string[] sTemp = System.IO.Path.GetFileNameWithoutExtension(sFile).Split(FILENAME_SPLITTER.ToCharArray());
             if (sTemp.Length >= 2)
             {
-                string dateStamp = sTemp[1];
+                string dateStamp = sTemp[1].Split(".".ToCharArray())[0];
                 dtBackupDate = StringToDate(dateStamp, LEGACY_DATE_FORMAT);
             }
             return dtBackupDate;
