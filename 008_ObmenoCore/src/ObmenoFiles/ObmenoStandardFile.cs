@@ -81,14 +81,15 @@ namespace Obmeno.Core.ObmenoFiles
             string[] arrParts = System.IO.Path.GetFileNameWithoutExtension(sFullFileName).Split(FILENAME_SPLITTER.ToCharArray());
             _sExt = System.IO.Path.GetExtension(sFullFileName);
             _sPath = System.IO.Path.GetDirectoryName(sFullFileName);
-            // The VM name is the text before the first splitter and only the second piece is read
-            // as the date; any further pieces are ignored.
-            _sVMName = arrParts[0];
+            // The VM name is the text before the last splitter and only the last piece is read
+            // as the date, so a VM name may itself contain the splitter.
+            string sBaseName = System.IO.Path.GetFileNameWithoutExtension(sFullFileName);
+            _sVMName = arrParts.Length > 1 ? sBaseName.Substring(0, sBaseName.LastIndexOfAny(FILENAME_SPLITTER.ToCharArray())) : arrParts[0];
 
             /* Check if datestring is in new expected format or old; 
              * if old pull creation time frm updateFile */
             if( arrParts.Length > 1 )
-                _dtBackupDate = BaseObmenoFile.StringToDate(arrParts[1], ObmenoStandardFile.LEGACY_DATE_FORMAT);
+                _dtBackupDate = BaseObmenoFile.StringToDate(arrParts[arrParts.Length - 1], ObmenoStandardFile.LEGACY_DATE_FORMAT);
             else
             {
                 // A name without a splitter has no date, so the date comes from the file system
