@@ -84,9 +84,9 @@ namespace Obmeno.Core.VMProcessors.Backup
                     {
                         General.ShellandWait(sDiffEXE, sCommandArgs, true, null, null, false);
                         // The processing file is deleted only when the diff file exists; if the
-                        // tool produced nothing it stays behind, and ObmenoFile still points at
-                        // the diff name.
-                        if (File.Exists(sDestinationDiffFile)) File.Delete(oObmenoFI.ProcessingFile);
+                        // tool produced nothing, the standard file fallback below is used.
+                        if (!File.Exists(sDestinationDiffFile)) throw new FileNotFoundException("The difference file was not created.", sDestinationDiffFile);
+                        File.Delete(oObmenoFI.ProcessingFile);
                         oObmenoFI.ObmenoFile = sDestinationDiffFile;
                         LogInfo($"Differencing process complete.");
                     }
