@@ -98,7 +98,9 @@ namespace Obmeno.Core.VMProcessors.Backup
             _sshClient.RunCommand(String.Format("chmod 666 {0}", QuoteShellArgument(oObmenoFI.ProcessingFile)));
 
             // Now that the backup is complete, remove the .processing qualifier...
-            _sshClient.RunCommand(String.Format("mv {0} {1}", QuoteShellArgument(oObmenoFI.ProcessingFile), QuoteShellArgument(oObmenoFI.ObmenoFile)));
+            var mvCommand = _sshClient.RunCommand(String.Format("mv {0} {1}", QuoteShellArgument(oObmenoFI.ProcessingFile), QuoteShellArgument(oObmenoFI.ObmenoFile)));
+            if (mvCommand.ExitStatus != 0)
+                throw new IOException("Failed to rename [" + oObmenoFI.ProcessingFile + "] to [" + oObmenoFI.ObmenoFile + "]: " + mvCommand.Error);
 
             // Enforce retention again...
             if (!_job.Backup.ApplyRetentionFirst)
