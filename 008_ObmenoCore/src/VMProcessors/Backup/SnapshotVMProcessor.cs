@@ -62,7 +62,7 @@ namespace Obmeno.Core.VMProcessors.Backup
                 // Post-retention runs only when a snapshot was actually created, so a failed
                 // snapshot never triggers removal of old ones.
                 if (oVMOrSnapshot != null) EnforceSnapshotRetentionPeriods(_vmStatus.MachineName, m_oVM.opaque_ref, sSnapshotName, false);
-                ret = true;
+                ret = oVMOrSnapshot != null;
             }
             catch (Exception ex)
             {
