@@ -57,7 +57,7 @@ namespace Obmeno.Core.VMProcessors.Backup
         {
             string sFolder = Path.GetDirectoryName(oObmenoFI.ObmenoFile);
 
-            if (_job.Backup.ClientCompression)
+            if (_job.Backup.ClientCompression && _job.Backup.CompressionLevel > -1)
             {
                 // Save it to ObmenoFI.ProcessingFile as a .zip with an uncompressed XVA packaged inside it
                 ZipOutputStream zStream = new ZipOutputStream(oObmenoFI.ProcessingFile);
