@@ -77,6 +77,7 @@ namespace Obmeno.Core.VMProcessors.Backup
                     if (_job.Backup.ApplyRetentionFirst) { EnforceRetention(true); }
                     bool bSuccess = await ProcessMasterAsync();
                     if (bSuccess && !_job.Backup.ApplyRetentionFirst) { EnforceRetention(false); }
+                    if (!bSuccess) { return ret; }
 
                 }
                 else
@@ -246,7 +247,8 @@ namespace Obmeno.Core.VMProcessors.Backup
             if (!File.Exists(oMasterFile.FullFileName))
             {
                 LogWarning("Could not find Master file. This will be recreated from the existing Snapshot.");
-                await ExportMasterSnapShotAsync(oMasterFile, oMasterSnap, false);
+                if (!await ExportMasterSnapShotAsync(oMasterFile, oMasterSnap, false))
+                    throw new NonRecoverableProcessingError("The Master file could not be recreated from the existing Snapshot.");
             }
 
             try
@@ -455,7 +457,7 @@ namespace Obmeno.Core.VMProcessors.Backup
             // Oldest sets are removed first, relying on GetSiblingsInOrder returning sets in
             // ascending order. Each set's deltas are deleted before its master file. A
             // RetentionCount of 0 with pre-retention removes every existing set.
-            while (iCount > _job.Backup.RetentionCount)
+            while (iCount > _job.Backup.RetentionCount && sSetFiles.Count > 0)
             {
                 var oMainFile = new TruDiffMasterFile(sSetFiles[0]);
 
