@@ -54,6 +54,13 @@ namespace Obmeno.Core.Tests
             Assert.Equal("Internal network", NetworkOf(dest, copy, "1"));
             Assert.NotNull(Find(source, "Migration Source"));
 
+            // A migration that fails keeps the earlier copy.
+            job.Migrate.StorageId = System.Guid.NewGuid().ToString();
+            processor = await RunAsync(job);
+            Assert.NotEqual(RunStatusEnum.Info, processor.Status.OverallStatus);
+            Assert.Equal(copy.uuid, Find(dest, "[Existing] Migrated#Migration Source").uuid);
+            job.Migrate.StorageId = "";
+
             job.Migrate.ShutdownSourceMachine = job.Migrate.DeleteSourceMachine = true;
             processor = await RunAsync(job);
 

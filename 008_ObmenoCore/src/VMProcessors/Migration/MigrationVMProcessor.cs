@@ -97,16 +97,15 @@ namespace Obmeno.Core.VMProcessors.Migration
             finally
             {
                 FinalizeExportBasedJob(oVMOrSnapInfo);
-                // The earlier machine with the same name is removed only after the transfer has
-                // finished, whatever the result, so the destination never lacks a copy while the
-                // stream is running.
-                if (oExistingNewVMRef != null) CleanUpPreexitingMachine(_destSession, oExistingNewVMRef);
+                // The earlier machine with the same name is removed only after the migration has
+                // succeeded, so the destination never lacks a copy.
+                if (bSuccess && oExistingNewVMRef != null) CleanUpPreexitingMachine(_destSession, oExistingNewVMRef);
                 
                 // Without success, any machine already carrying the new name on the destination is
-                // treated as a partial import and deleted with its storage. When RetentionCount is
-                // null the name carries no date, so this matches a name that was already checked
-                // earlier in the run.
-                if (!bSuccess && !string.IsNullOrEmpty(migratedVMName))
+                // treated as a partial import and deleted with its storage. The search runs only
+                // once the transfer has given a task; an earlier machine with the name was renamed
+                // before that, so only a machine from this run can match.
+                if (!bSuccess && oTask != null && !string.IsNullOrEmpty(migratedVMName))
                 {
                     LogInfo("Looking for partially migrated Machine [" + migratedVMName);
                     var oRef = XenAPITools.FindVMRef(null, _destSession, migratedVMName);
@@ -236,7 +235,7 @@ namespace Obmeno.Core.VMProcessors.Migration
                 LogInfo("   Finding all VMs matching [" + sMask + "]");
                 // The mask carries the dated suffix, so an undated copy made while RetentionCount
                 // is null never matches it and is never removed by retention.
-                var lstOldVMsRef = VM.get_all_records(_destSession).Where(kvp => kvp.Value.is_a_snapshot == false && kvp.Value.is_a_template == false && kvp.Value.name_label.Like(sMask)).Select(kvp => kvp.Value).ToList();
+                var lstOldVMsRef = VM.get_all_records(_destSession).Where(kvp => kvp.Value.is_a_snapshot == false && kvp.Value.is_a_template == false && kvp.Value.name_label.Like(sMask) && HasMigrationDateSuffix(kvp.Value.name_label, sMask.Substring(0, sMask.Length - 1))).Select(kvp => kvp.Value).ToList();
                 lstOldVMsRef.Sort(new VMDateComparer());
                 LogInfo($"   {lstOldVMsRef.Count()} matching VMs were found, {_job.Migrate.RetentionCount} are allowed.");
                 // Example: 5 matching copies with a RetentionCount of 3 gives a difference of 2,
@@ -258,6 +257,12 @@ namespace Obmeno.Core.VMProcessors.Migration
             }
 
             return iRemoved;
+        }
+
+        private static bool HasMigrationDateSuffix(string sName, string sPrefix)
+        {
+            DateTime dt;
+            return sName.StartsWith(sPrefix) && DateTime.TryParseExact(sName.Substring(sPrefix.Length), "yyyy-MMM-dd-HH-mm", null, System.Globalization.DateTimeStyles.AssumeLocal, out dt);
         }
 
         /// <summary>
