@@ -306,6 +306,9 @@ namespace Obmeno.Core.VMProcessors.Restore
 			while (Task.get_status(_session, t) == task_status_type.pending) System.Threading.Thread.Sleep(1000);
 
 			Task f = Task.get_record(_session, t);
+
+			if (f.status == task_status_type.cancelled) throw new JobAbortedError();
+			if (f.status == task_status_type.failure) throw new NonRecoverableProcessingError(string.Join(Environment.NewLine, f.error_info));
 		}
 
 		/// <summary>
@@ -500,7 +503,7 @@ namespace Obmeno.Core.VMProcessors.Restore
 			if (ObmenoFileInfo.IsCompressedFormat(sObmenoFile))
 			{
 				SshCommand oSSHCmd;
-				string sDecompressionBaseDir = oObmenoFI.BaseMachinePath.Replace("\\", "/") + "/";
+				string sDecompressionBaseDir = sObmenoFile.Substring(0, sObmenoFile.LastIndexOf('/') + 1).Replace("\\", "/");
 				//For embedded SSH, the temp file is in the folder of the XVA
 				sXVAFileToImport = sDecompressionBaseDir + "XVAImportTmp.xva";
 
@@ -615,9 +618,9 @@ namespace Obmeno.Core.VMProcessors.Restore
 				else
 					LogInfo("Selected file was not Differential. Skipping merge process.");
 
-				// The lookup here uses the per-job temporary name, not RestoredVMName. Whatever it
+				// The lookup here uses RestoredVMName. Whatever it
 				// returns is removed in the finally block.
-				oExistingVMRef = ManagePreExistingMachine(_session, sTempVMName, false);
+				oExistingVMRef = ManagePreExistingMachine(_session, _job.Restore.RestoredVMName, false);
 
 				RaiseVMAction("Restoring : " + _job.Restore.RestoredVMName, true);
 
