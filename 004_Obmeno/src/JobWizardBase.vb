@@ -53,7 +53,8 @@ Public Class JobWizardBase
                 message += _continueAnyway
                 result = DialogProxy.ShowDialogYesNo(caption, "Warning", message, TaskDialog.TaskDialogIcon.Warning)
             Else
-                result = DialogProxy.ShowDialogOK(caption, "Warning", message, TaskDialog.TaskDialogIcon.Warning)
+                DialogProxy.ShowDialogOK(caption, "Warning", message, TaskDialog.TaskDialogIcon.Warning)
+                result = TaskDialog.Result.No
             End If
         End If
         ' An empty message shows no dialog and leaves the result as Yes, so the check passes.
