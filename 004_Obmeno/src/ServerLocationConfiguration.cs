@@ -84,9 +84,7 @@ namespace Obmeno
             var domain = txtLocationDomain.Text;
             var password = txtLocationPassword.Text;
             var rootPath = txtRootPath.Text;
-            var task = Task.Run<LocationTestResult>(() => ServerTools.MountTest(serverDetails, userName, domain, password, rootPath));
-            var result = await task;
-            return result;
+            return await Task.Run(() => ServerTools.MountTest(serverDetails, userName, domain, password, rootPath));
         }
 
         private void SetUIState()
@@ -98,11 +96,7 @@ namespace Obmeno
 
         private async Task<List<MountPointInfo>> GetMountsAsync()
         {
-            var lstLocations = new List<MountPointInfo>();
-
-            var task = Task.Run(() => ServerTools.GetMountPointPaths(_serverDetails));
-            lstLocations = await task;
-            return lstLocations;
+            return await Task.Run(() => ServerTools.GetMountPointPaths(_serverDetails));
         }
 
 

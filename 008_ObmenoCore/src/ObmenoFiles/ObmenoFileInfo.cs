@@ -89,7 +89,7 @@ namespace Obmeno.Core.ObmenoFiles
                 // The weekday is written as its name, so Monday gives "Monday".
                 sValue = sValue.Replace(P_DayOfWeek, Convert.ToString(oDateTime.DayOfWeek));
                 // The day of the year is shifted by one, so 1 January gives "2".
-                sValue = sValue.Replace(P_DayOfYear, Convert.ToString((int)oDateTime.DayOfYear + 1));
+                sValue = sValue.Replace(P_DayOfYear, Convert.ToString(oDateTime.DayOfYear + 1));
 
                 if (oJob != null)
                 {
