@@ -130,7 +130,7 @@ namespace Obmeno
             this.pnlSearch.Enabled = true;
             // The open link works only when a non-empty file path was given; pasted log data with
             // no file leaves it disabled.
-            this.klnkOpenLogFile.Enabled = ((this.klnkOpenLogFile.Tag == null) || (string.IsNullOrEmpty((string)this.klnkOpenLogFile.Tag)) ? false : true);
+            this.klnkOpenLogFile.Enabled = !string.IsNullOrEmpty(logFile);
         }
 
         #endregion
