@@ -60,12 +60,12 @@ namespace Obmeno
             // The screens' own settings (My.Settings of the VB screens), saved on exit as the VB
             // application framework did. Mono writes a setting again only when it is assigned, so the
             // lists that the wizards change in place (the recent paths) are assigned back first.
-            var screens = My.MySettings.Default;
-            screens.StorageLocations = screens.StorageLocations;
-            screens.PreviousCIFSPaths = screens.PreviousCIFSPaths;
-            screens.PreviousNFSPaths = screens.PreviousNFSPaths;
-            screens.PreviousMountPaths = screens.PreviousMountPaths;
-            screens.Save();
+            var settings = My.MySettings.Default;
+            settings.StorageLocations = settings.StorageLocations;
+            settings.PreviousCIFSPaths = settings.PreviousCIFSPaths;
+            settings.PreviousNFSPaths = settings.PreviousNFSPaths;
+            settings.PreviousMountPaths = settings.PreviousMountPaths;
+            settings.Save();
             Logging.LogInfo("Application Shutdown Complete");
         }
 

@@ -79,12 +79,11 @@ namespace Obmeno
         /// </summary>
         public async Task<LocationTestResult> CheckPathAsync()
         {
-            var serverDetails = _serverDetails;
             var userName = txtLocationUserName.Text;
             var domain = txtLocationDomain.Text;
             var password = txtLocationPassword.Text;
             var rootPath = txtRootPath.Text;
-            return await Task.Run(() => ServerTools.MountTest(serverDetails, userName, domain, password, rootPath));
+            return await Task.Run(() => ServerTools.MountTest(_serverDetails, userName, domain, password, rootPath));
         }
 
         private void SetUIState()
