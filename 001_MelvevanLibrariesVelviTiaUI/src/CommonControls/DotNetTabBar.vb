@@ -40,7 +40,7 @@ Imports System.Drawing.Drawing2D
 		<ComponentModel.DefaultValue(GetType(Boolean), "True")>
 		Public Property DrawChevron As Boolean = True
 
-		<ComponentModel.DefaultValue(GetType(Integer), "15")>
+		<ComponentModel.DefaultValue(GetType(Integer), "16")>
 		Public Property ChevronHeight As Integer = 16
 
 		<ComponentModel.DefaultValue(GetType(Integer), "5")>
@@ -87,16 +87,21 @@ Imports System.Drawing.Drawing2D
 				brshBackColor As New SolidBrush(TabBackColor),
 				brshSelectedTab As New SolidBrush(SelectedTabBackColor)
 
+			Try
 			grphHelper.Clear(Color.White)
 
 			grphHelper.SmoothingMode = SmoothingMode.HighQuality
 			grphHelper.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
 
-			grphHelper.FillRectangle(New SolidBrush(TabPageBackColor), New Rectangle(0, 0, Width, Height))
+			Using brshPageBack As New SolidBrush(TabPageBackColor)
+				grphHelper.FillRectangle(brshPageBack, New Rectangle(0, 0, Width, Height))
+			End Using
 
 			' The header strip is ItemSize.Height + 4 wide (140 px at the defaults); the chevron's
 			' base sits on its right edge.
-			grphHelper.FillRectangle(New SolidBrush(TabHeaderBackColor), New Rectangle(0, 0, ItemSize.Height + 4, Height))
+			Using brshHeaderBack As New SolidBrush(TabHeaderBackColor)
+				grphHelper.FillRectangle(brshHeaderBack, New Rectangle(0, 0, ItemSize.Height + 4, Height))
+			End Using
 
 			If DrawBorders Then
 				grphHelper.DrawLine(penLines, New Point(Width - 1, 0), New Point(Width - 1, Height - 1))
@@ -104,7 +109,7 @@ Imports System.Drawing.Drawing2D
 				grphHelper.DrawLine(penLines, New Point(ItemSize.Height + 3, Height - 1), New Point(Width - 1, Height - 1))
 			End If
 
-			grphHelper.DrawLine(penLines, New Point(ItemSize.Height + 3, 0), New Point(ItemSize.Height + 3, 999))
+			grphHelper.DrawLine(penLines, New Point(ItemSize.Height + 3, 0), New Point(ItemSize.Height + 3, Height - 1))
 
 			For iTabIndex As Integer = 0 To TabCount - 1
 				' Example: a tab rect of (2, 2, 136, 50) gives a working area of (0, 0, 139, 49).
@@ -127,14 +132,20 @@ Imports System.Drawing.Drawing2D
 								New Point(ItemSize.Height + 4, iBottomMarker)
 							}
 
-						grphHelper.FillPolygon(New SolidBrush(ChevronBackColor), ptChevron)
+						Using brshChevron As New SolidBrush(ChevronBackColor)
+							grphHelper.FillPolygon(brshChevron, ptChevron)
+						End Using
 						grphHelper.DrawPolygon(penLines, ptChevron)
 					End If
 
-					DrawTabContents(grphHelper, iTabIndex, rtWorkingArea, New Font(Font.FontFamily, Font.Size, FontStyle.Bold))
+					Using fntBold As New Font(Font.FontFamily, Font.Size, FontStyle.Bold)
+						DrawTabContents(grphHelper, iTabIndex, rtWorkingArea, fntBold)
+					End Using
 
 					If UnderlineSelectedTab Then
-						grphHelper.DrawLine(New Pen(Color.Orange, 2.0F), New Point(rtWorkingArea.Location.X, rtWorkingArea.Bottom), New Point(rtWorkingArea.Right, rtWorkingArea.Bottom))
+						Using penUnderline As New Pen(Color.Orange, 2.0F)
+							grphHelper.DrawLine(penUnderline, New Point(rtWorkingArea.Location.X, rtWorkingArea.Bottom), New Point(rtWorkingArea.Right, rtWorkingArea.Bottom))
+						End Using
 					End If
 				Else
 					grphHelper.FillRectangle(brshBackColor, rtWorkingArea)
@@ -144,14 +155,15 @@ Imports System.Drawing.Drawing2D
 				End If
 			Next
 
-			penLines.Dispose()
-			brshBackColor.Dispose()
-			brshSelectedTab.Dispose()
+				e.Graphics.DrawImage(bmpImage, 0, 0)
+			Finally
+				penLines.Dispose()
+				brshBackColor.Dispose()
+				brshSelectedTab.Dispose()
 
-			e.Graphics.DrawImage(CType(bmpImage.Clone(), Image), 0, 0)
-
-			grphHelper.Dispose()
-			bmpImage.Dispose()
+				grphHelper.Dispose()
+				bmpImage.Dispose()
+			End Try
 		End Sub
 
 #Region "Wizard Navigation"
@@ -208,13 +220,15 @@ Imports System.Drawing.Drawing2D
 				' An ImageIndex outside the list throws here; that tab then shows no icon and its
 				' text keeps the left position.
 				Try
-					If ImageList.Images(TabPages(iTabIndex).ImageIndex) IsNot Nothing Then
-						' The icon starts 8 px in, so the text starts 2 px after it; with 16 px
-						' icons that is 26 px in.
-						rtNew = New Rectangle(rtTab.X + ImageList.ImageSize.Width + 10, rtTab.Y, rtTab.Width, rtTab.Height)
+					Using imgTab As Image = ImageList.Images(TabPages(iTabIndex).ImageIndex)
+						If imgTab IsNot Nothing Then
+							' The icon starts 8 px in, so the text starts 2 px after it; with 16 px
+							' icons that is 26 px in.
+							rtNew = New Rectangle(rtTab.X + ImageList.ImageSize.Width + 10, rtTab.Y, rtTab.Width, rtTab.Height)
 
-						G.DrawImage(ImageList.Images(TabPages(iTabIndex).ImageIndex), New Point(rtTab.Location.X + 8, CInt(rtTab.Location.Y + (rtTab.Height / 2) - (ImageList.ImageSize.Height / 2))))
-					End If
+							G.DrawImage(imgTab, New Point(rtTab.Location.X + 8, CInt(rtTab.Location.Y + (rtTab.Height / 2) - (ImageList.ImageSize.Height / 2))))
+						End If
+					End Using
 				Catch ex As Exception
 				End Try
 			End If
