@@ -83,6 +83,7 @@ Namespace Licensing
                     pProxy.Credentials = New System.Net.NetworkCredential(frmP.ProxyUsername, frmP.ProxyPassword, frmP.ProxyDomain)
                 End If
             End If
+            frmP.Dispose()
             ' This is Nothing whenever the dialog closes with anything other than OK, so callers
             ' must check before use.
             Return pProxy
