@@ -657,8 +657,8 @@ Public Class ListViewPrint
             End If
 
             ' Title space is reserved on every page when the title repeats, otherwise on each page
-            ' that starts at column 0.
-            If mRepeatTitle Or mColumnFrom = 0 Then
+            ' of the first row band.
+            If mRepeatTitle Or mRowFrom = 0 Then
                 PrintTop = PrintTop + mTitleFont.Height * yScale * 1.5
             End If
         End If
@@ -683,6 +683,7 @@ Public Class ListViewPrint
                     OutRegion = New Region(BoundsRect)
                     ' Clipping to the cell cuts off text longer than the column at the cell edge.
                     e.Graphics.Clip() = OutRegion
+                    OutRegion.Dispose()
 
                     'SHADE THIS AREA AND DRAW BOUNDING RECTANGLE
                     If PrintCol = mColumnTo Then
@@ -742,6 +743,7 @@ Public Class ListViewPrint
                     OutRegion = New Region(BoundsRect)
                     ' Each cell sets its own clip, so text cannot spill into the next cell.
                     e.Graphics.Clip() = OutRegion
+                    OutRegion.Dispose()
 
                     'DRAW THE BOUNDING RECTANGLE, ONLY
                     If PrintCol = mColumnTo Then
