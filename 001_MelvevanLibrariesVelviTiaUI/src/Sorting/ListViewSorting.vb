@@ -60,8 +60,8 @@ Public Class ListViewSorting : Implements IComparer
             ' Numbers are compared only when both texts are numeric; mixed pairs fall through to
             ' date or text.
             If IsNumeric(string1) AndAlso IsNumeric(string2) Then
-                Retorno = Decimal.Compare(Decimal.Parse(string1), _
-                Decimal.Parse(string2))
+                Retorno = Decimal.Compare(Decimal.Parse(string1, Globalization.NumberStyles.Any), _
+                Decimal.Parse(string2, Globalization.NumberStyles.Any))
 
             ElseIf Globalization.DateTimeFormatInfo.CurrentInfo.DateSeparator <> " " AndAlso _
             IsDate(string1) AndAlso IsDate(string2) Then
