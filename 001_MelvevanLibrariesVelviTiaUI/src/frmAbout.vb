@@ -44,6 +44,7 @@ Public Class frmAbout
 
         'System Info
         sbFont = New StringBuilder
+        sbFont.AppendLine(Environment.OSVersion.Platform.ToString)
         sbFont.AppendLine(Environment.OSVersion.VersionString)
         ' IIf returns Object, hence the CType. A 64-bit OS can run this app as a 32-bit process,
         ' so these two lines may differ.
