@@ -129,12 +129,12 @@ Friend Class frmError
 
             strMsg.Append("?subject=")
 
-            strMsg.Append(strSubj)
+            strMsg.Append(Uri.EscapeDataString(strSubj))
 
             strMsg.Append("&body=")
 
-            ' Only line breaks are escaped, so the report keeps its lines in the mail body.
-            Dim m_strCrashTxt As String = m_strCrash.Replace(vbCrLf, "%0A")
+            ' Line breaks become %0A, so the report keeps its lines in the mail body.
+            Dim m_strCrashTxt As String = Uri.EscapeDataString(m_strCrash.Replace(vbCrLf, vbLf))
 
             strMsg.Append(m_strCrashTxt)
 
@@ -178,6 +178,7 @@ Friend Class frmError
         ' trace box.
         frmError.ErrorReport = args.ExceptionMessageText
         frmError.ShowDialog()
+        frmError.Dispose()
     End Sub
 #End Region
 End Class
