@@ -132,7 +132,9 @@ Namespace Melvevan.Libraries.VelviTia.CustomSettings
          For Each spv As SettingsPropertyValue In propvals
             If Not (IsNothing(spv.SerializedValue)) Then
                ' SetValue picks the registry value type from the runtime type of SerializedValue.
-               GetRegKey(spv.Property).SetValue(spv.Name, spv.SerializedValue)
+               Using key As Microsoft.Win32.RegistryKey = GetRegKey(spv.Property)
+                  key.SetValue(spv.Name, spv.SerializedValue)
+               End Using
             End If
          Next
 
@@ -153,7 +155,7 @@ Namespace Melvevan.Libraries.VelviTia.CustomSettings
             spv.IsDirty = False
             ' GetValue returns Nothing when the value is absent, so unsaved properties load
             ' without a stored value.
-            spv.SerializedValue = GetRegKey(prop).GetValue(prop.Name)
+            spv.SerializedValue = GetValueFromRegKey(prop)
 
             values.Add(spv)
          Next
@@ -181,6 +183,19 @@ Namespace Melvevan.Libraries.VelviTia.CustomSettings
          appRoot = appRoot.CreateSubKey(Me.GetSubKeyPath)
          Return appRoot
 
+      End Function
+
+      'Read a stored value; application-scoped values are read from a read-only key.
+      Private Function GetValueFromRegKey(ByVal prop As SettingsProperty) As Object
+         If Me.IsUserScoped(prop) = True Then
+            Using key As Microsoft.Win32.RegistryKey = GetRegKey(prop)
+               Return key.GetValue(prop.Name)
+            End Using
+         End If
+         Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(Me.GetSubKeyPath)
+            If key Is Nothing Then Return Nothing
+            Return key.GetValue(prop.Name)
+         End Using
       End Function
 
       'Return the registry subkey in which to save and load
