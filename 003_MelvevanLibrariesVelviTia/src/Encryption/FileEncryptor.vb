@@ -40,6 +40,7 @@ Namespace Melvevan.Libraries.VelviTia.Encryption
 
             'use For Next to convert and store chrData into bytDataToHash
             For i As Integer = 0 To chrData.GetUpperBound(0)
+                If Convert.ToInt32(chrData(i)) > 255 Then bytDataToHash = System.Text.Encoding.UTF8.GetBytes(strPassword) : Exit For
                 bytDataToHash(i) = CType(Convert.ToInt32(chrData(i)), Byte)
             Next
 
@@ -66,6 +67,7 @@ Namespace Melvevan.Libraries.VelviTia.Encryption
             Dim intLength As Integer = chrData.GetUpperBound(0)
             Dim bytDataToHash(intLength) As Byte
             For i As Integer = 0 To chrData.GetUpperBound(0)
+                If Convert.ToInt32(chrData(i)) > 255 Then bytDataToHash = System.Text.Encoding.UTF8.GetBytes(strPassword) : Exit For
                 bytDataToHash(i) = CType(Convert.ToInt32(chrData(i)), Byte)
             Next
             Dim SHA512 As New SHA512Managed()
