@@ -32,7 +32,7 @@ Namespace Melvevan.Libraries.VelviTia.Encryption
 
                 Return Convert.ToBase64String(ms.ToArray())
             Catch ex As Exception
-                Return ex.Message
+                Throw
             End Try
 
         End Function
