@@ -5,7 +5,7 @@ Namespace Melvevan.Libraries.VelviTia.ErrorHandling
 
         Private Shared m_oDebugInfo As cDebugInfo
         Private Shared m_bInited As Boolean
-        Private Const DATE_FORMAT As String = "dd-MMM-yyy hh:mm:ss"
+        Private Const DATE_FORMAT As String = "dd-MMM-yyy HH:mm:ss"
 
         Public Shared Silent As Boolean
         Public Shared FriendlyMode As Boolean
@@ -109,9 +109,11 @@ Namespace Melvevan.Libraries.VelviTia.ErrorHandling
             sTmp.Add("")
             sTmp.Add("-EXCEPTION--------------------------------")
             sTmp.Add("    Date             : " & DateTime.Now.ToString(DebugHelper.DATE_FORMAT))
-            sTmp.Add("    Product          : " & m_oDebugInfo.ProductName)
-            sTmp.Add("    Product Version  : " & m_oDebugInfo.ProductVersion)
-            sTmp.Add("    Assembly Version : " & m_oDebugInfo.AssemblyVersion)
+            If m_oDebugInfo IsNot Nothing Then
+                sTmp.Add("    Product          : " & m_oDebugInfo.ProductName)
+                sTmp.Add("    Product Version  : " & m_oDebugInfo.ProductVersion)
+                sTmp.Add("    Assembly Version : " & m_oDebugInfo.AssemblyVersion)
+            End If
 
             sTmp.Add("")
             sTmp.Add("-Error Details---------------------------")
