@@ -173,19 +173,21 @@ Namespace Melvevan.Libraries.VelviTia.Extensions
             Else
                 Dim sOutput As String = sInput
                 iWraplength = iWidth
+                Dim iLineStart As Integer = 0
                 ' iWraplength is the index in sOutput up to which the current line is searched,
                 ' advanced by iWidth after each line. "aaa bbb ccc" with 5 breaks at index 3, then
                 ' at 8 in the grown text, giving "aaa", "bbb" and "ccc".
                 While sOutput.Length > iWraplength
                     Dim iLength As Integer = iWraplength
                     Dim bWrapped As Boolean = False
-                    ' The scan runs back from the limit to index 1, so a space at index 0 is never
-                    ' used as a break.
-                    For i As Integer = iLength To 1 Step -1
+                    ' The scan runs back from the limit to the index after the current line's start,
+                    ' so a space at the line's first index is never used as a break.
+                    For i As Integer = iLength To iLineStart + 1 Step -1
                         sChar = sOutput.Chars(i)
                         If sChar = " "c Then
                             sOutput = sOutput.Remove(i, 1)
                             sOutput = sOutput.Insert(i, System.Environment.NewLine)
+                            iLineStart = i + System.Environment.NewLine.Length
                             iWraplength += iWidth
                             bWrapped = True
                             Exit For
