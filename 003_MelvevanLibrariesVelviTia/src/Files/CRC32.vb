@@ -105,6 +105,7 @@ End Property
 Public Sub CleanUp()
 ' Nothing is deleted until more than CacheSize paths are recorded. Then all are deleted and the
 ' list is cleared, even if some deletes failed.
+SyncLock m_lstStagingFilesCreated
 If m_lstStagingFilesCreated.Count > m_iCacheSize Then
 For Each sFile As String In m_lstStagingFilesCreated
 Try
@@ -115,6 +116,7 @@ End Try
 Next
 m_lstStagingFilesCreated.Clear()
 End If
+End SyncLock
 End Sub
 Public Function GetTempFileName() As String
 Dim sRetVal As String = ""
