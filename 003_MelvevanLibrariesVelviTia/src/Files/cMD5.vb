@@ -20,7 +20,7 @@ Namespace Melvevan.Libraries.VelviTia.Files
 
         Public Shared Function MD5OfImageFile(ByVal filepath As String) As String
             ' Get a copy of the image file as a bitmap
-            Dim oBM As Bitmap
+            Dim oBM As Bitmap = Nothing
 
             Try
                 oBM = New Bitmap(filepath)
@@ -41,6 +41,8 @@ Namespace Melvevan.Libraries.VelviTia.Files
 
             Catch ex As Exception
                 Return ""
+            Finally
+                If oBM IsNot Nothing Then oBM.Dispose()
             End Try
 
         End Function
