@@ -79,11 +79,11 @@ End Function
 ''' <param name="ePriority">Priority</param>
 Public Shared Function SendEmail(ByVal strMessage As String, ByVal sAttachments As String, ByVal strToAddress As String, ByVal strCCAddress As String, ByVal strFromAddress As String, ByVal strSubject As String, ByVal sSMTPServer As String, iPort As Integer, sUserName As String, sPassword As String, bUseSSL As Boolean, Optional ByVal ePriority As MailPriority = MailPriority.Normal) As Boolean
 Dim bRetVal As Boolean
-Dim oMessage As MailMessage
+Dim oMessage As MailMessage = Nothing
 Dim strRetVal As String
 Dim oEx As Exception
 Try
-oMessage = New MailMessage(strFromAddress, strToAddress)
+oMessage = New MailMessage(strFromAddress, strToAddress.Replace(";", ","))
 With oMessage
 If sAttachments <> "" Then
 ' Each comma-separated entry is opened as a file path, and a missing file throws into the Catch
@@ -94,7 +94,7 @@ For Each sAttachment In saAttachments
 .Attachments.Add(New Attachment(sAttachment))
 Next
 End If
-If strCCAddress <> "" Then .CC.Add(strCCAddress)
+If strCCAddress <> "" Then .CC.Add(strCCAddress.Replace(";", ","))
 .Body = strMessage
 .Subject = strSubject
 .Priority = ePriority
@@ -122,6 +122,8 @@ strRetVal &= oEx.InnerException.Message
 oEx = oEx.InnerException
 Loop
 Throw New Exception(strRetVal)
+Finally
+If oMessage IsNot Nothing Then oMessage.Dispose()
 End Try
 Return bRetVal
 End Function
