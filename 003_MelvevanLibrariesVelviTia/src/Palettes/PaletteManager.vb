@@ -85,7 +85,7 @@ Namespace Melvevan.Libraries.VelviTia.Palettes
 
         Public Shared Function GetRandomColour(ByVal aPalette As Color(), Alpha As Integer) As Color
             Dim rnd As New Random()
-            Return aPalette(rnd.Next(aPalette.Length))
+            Return Color.FromArgb(Alpha, aPalette(rnd.Next(aPalette.Length)))
         End Function
 
     End Class
