@@ -3,9 +3,11 @@ Imports System.IO, System.Drawing
 Namespace Melvevan.Libraries.VelviTia.ShellFolder
     Public Class Info
 
+        Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
         ''' <summary>
-        ''' Returns Nothing when the shell supplies no icon handle. Icon.FromHandle does not take
-        ''' ownership, so disposing the returned Icon does not release the shell's handle.
+        ''' Returns Nothing when the shell supplies no icon handle. The returned Icon is a copy that
+        ''' owns its own handle; the shell's handle is released before returning.
         ''' </summary>
         Public Shared Function GetIcon(ByVal sFullName As String, Optional ByVal bGetOpenIcon As Boolean = False, Optional ByVal bGetSelectedIcon As Boolean = False, Optional ByVal bGetLinkIcon As Boolean = False, Optional ByVal bGetBigIcon As Boolean = False, Optional ByVal bGetFromAttributes As Boolean = False) As Icon
 
@@ -46,7 +48,10 @@ Namespace Melvevan.Libraries.VelviTia.ShellFolder
             ShellDll.SHGetFileInfo(sFullName, FileAttributes, ShellInfo, ShellDll.cbFileInfo, SHFlags)
 
             If ShellInfo.hIcon <> IntPtr.Zero Then
-                Ico = Icon.FromHandle(ShellInfo.hIcon)
+                Using Tmp As Icon = Icon.FromHandle(ShellInfo.hIcon)
+                    Ico = CType(Tmp.Clone(), Icon)
+                End Using
+                DestroyIcon(ShellInfo.hIcon)
             End If
 
             Return Ico
@@ -88,6 +93,10 @@ Namespace Melvevan.Libraries.VelviTia.ShellFolder
             ShellDll.SHGetFileInfo(sFullName, FileAttributes, ShellInfo, ShellDll.cbFileInfo, SHFlags Or ShellDll.SHGFI_SMALLICON)
 
             RetVal = ShellInfo.iIcon
+
+            If ShellInfo.hIcon <> IntPtr.Zero Then
+                DestroyIcon(ShellInfo.hIcon)
+            End If
 
             Return RetVal
 
