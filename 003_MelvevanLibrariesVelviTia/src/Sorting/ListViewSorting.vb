@@ -28,14 +28,16 @@ Public Class ListViewSorting
         Dim i As Integer
 
         Try
-            Dim strItemText1 As String = CType(x, ListViewItem).SubItems(_intColumn).Text
-            Dim strItemText2 As String = CType(y, ListViewItem).SubItems(_intColumn).Text
+            Dim strItemText1 As String = GetItemText(CType(x, ListViewItem))
+            Dim strItemText2 As String = GetItemText(CType(y, ListViewItem))
+            Dim decValue1 As Decimal
+            Dim decValue2 As Decimal
 
             'Check if data is numeric
-            If IsNumeric(strItemText1) AndAlso IsNumeric(strItemText2) Then
+            If IsNumeric(strItemText1) AndAlso IsNumeric(strItemText2) AndAlso Decimal.TryParse(strItemText1, NumberStyles.Any, CultureInfo.CurrentCulture, decValue1) AndAlso Decimal.TryParse(strItemText2, NumberStyles.Any, CultureInfo.CurrentCulture, decValue2) Then
                 ' Numbers compare by value, so "9" sorts before "10", which plain text order would
                 ' reverse.
-                i = Decimal.Compare(Decimal.Parse(strItemText1), Decimal.Parse(strItemText2))
+                i = Decimal.Compare(decValue1, decValue2)
             ElseIf DateTimeFormatInfo.CurrentInfo.DateSeparator <> " " AndAlso IsDate(strItemText1) AndAlso IsDate(strItemText2) Then
                 'check if data is a date
                 i = DateTime.Parse(strItemText1).CompareTo(DateTime.Parse(strItemText2))
@@ -55,6 +57,11 @@ Public Class ListViewSorting
         End If
 
         Return i
+    End Function
+
+    Private Function GetItemText(ByVal item As ListViewItem) As String
+        If _intColumn < item.SubItems.Count Then Return item.SubItems(_intColumn).Text
+        Return String.Empty
     End Function
     ''' <summary>
     ''' The interface forwards to the overridable Compare, so subclasses change the ordering by
