@@ -55,7 +55,7 @@ Public Class cRedirectedConsole
         End If
         Dim stDataIn As IO.StreamReader
         stDataIn = DirectCast(streamReader, System.IO.StreamReader)
-        Do Until m_oProc.HasExited OrElse stDataIn.EndOfStream
+        Do Until stDataIn.EndOfStream
             RaiseMessageRecieved(stDataIn.ReadLine())
         Loop
     End Sub
@@ -84,7 +84,11 @@ Public Class cRedirectedConsole
                 End If
             End If
         Loop
-        oReader.Abort()
+        If m_oProc.HasExited Then
+            oReader.Join()
+        Else
+            oReader.Abort()
+        End If
         oReader = Nothing
 
         ' Only a process that exited by itself raises ProcessComplete. A timed-out one is killed
