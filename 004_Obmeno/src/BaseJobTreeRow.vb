@@ -25,6 +25,7 @@ Public Class BaseJobTreeRow
     Protected bo As BaseJobTreeRow
     Protected m_bExpanded As Boolean
     Protected m_oCurrentServer As ObmenoServerConfig
+    Private m_bHoverTimer As Boolean
 
     ''' <summary>
     ''' Only this constructor starts the hover timer. The parameterless one leaves it off. The
@@ -38,6 +39,7 @@ Public Class BaseJobTreeRow
         bo = ucParent
         m_oCurrentServer = oCurrentServer
 
+        m_bHoverTimer = True
         tmr.Enabled = True
     End Sub
 
@@ -157,6 +159,18 @@ Public Class BaseJobTreeRow
         Dim pt As Point = Cursor.Position
         SetHighlighted(rc.Contains(pt))
     End Sub
+
+    Private Sub BaseJobTreeRow_ParentChanged(sender As Object, e As EventArgs) Handles Me.ParentChanged
+        SetHoverTimer(Not Parent Is Nothing)
+    End Sub
+
+    Private Sub SetHoverTimer(ByVal bOn As Boolean)
+        tmr.Enabled = bOn AndAlso m_bHoverTimer
+        ForEachRow(Of BaseJobTreeRow)(
+            Sub(uc As BaseJobTreeRow)
+                uc.SetHoverTimer(bOn)
+            End Sub)
+    End Sub
     Private Sub BaseJobTreeRow_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         tmr.Dispose()
     End Sub
@@ -192,7 +206,7 @@ Public Class BaseJobTreeRow
             Sub(uc As BaseJobTreeRow)
                 AddHandler uc.Expanded,
                     Sub(id As String)
-                        m_lstKnownExpansions.Add(id)
+                        If Not m_lstKnownExpansions.Contains(id) Then m_lstKnownExpansions.Add(id)
                     End Sub
 
                 AddHandler uc.Collapsed,
