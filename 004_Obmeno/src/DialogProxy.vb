@@ -71,7 +71,7 @@ Public Class DialogProxy
                 Case DialogResult.Ignore
                     eResult = Result.Ignore
                 Case DialogResult.No
-                    eResult = Result.None
+                    eResult = Result.No
                 Case DialogResult.None
                     eResult = Result.None
                 Case DialogResult.OK
