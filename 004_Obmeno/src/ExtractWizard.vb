@@ -187,9 +187,9 @@ Public Class ExtractWizard
             m_qActions = New Queue(Of ProcessFile_Delegate)
 
             ' Generate Required Actions
-            Select Case fiBackup.Extension
-                ' The extension match is case-sensitive. An extension in any other case enqueues
-                ' nothing, and the original file path is then used as the image.
+            Select Case fiBackup.Extension.ToLower
+                ' The extension match ignores case. An unknown extension enqueues nothing, and the
+                ' original file path is then used as the image.
                 Case ".obmeno"
                     ' Always requires an extract, whether we copy to local first depends on where it's located
                     sActionText = "Extract XVA from Obmeno File to Work Location"
@@ -500,6 +500,7 @@ Public Class ExtractWizard
         ' This happens on adding a file, after setting up
         ' ready for next page.
         m_sXVAFile = ""
+        GenerateFileInformation()
 
     End Sub
 
@@ -555,6 +556,7 @@ Public Class ExtractWizard
     Private m_bWasCancelled As Boolean
     Private m_oXVAStr As IO.Stream
     Private m_oVM As VirtualMachine
+    Private m_oZipFile As ZipFile
 
 #End Region
 
@@ -792,7 +794,7 @@ Public Class ExtractWizard
         Dim sOutput As String = txtRestoreFile.Text
 
         ' Delete all files we create
-        m_qFilesToDelete = New Queue(Of String)
+        If IsNothing(m_qFilesToDelete) Then m_qFilesToDelete = New Queue(Of String)
 
         m_bWasCancelled = False
         ' A fresh event is created for each run, so a Set left over from an earlier cancel cannot
@@ -991,6 +993,11 @@ Public Class ExtractWizard
         Catch ex As Exception
             DialogProxy.ShowDialog(ex.Message, "Error", ex.ToString, WindowsFormsAero.TaskDialog.TaskDialogButton.OK, WindowsFormsAero.TaskDialog.TaskDialogIcon.Stop)
             If IO.File.Exists(sLocalFile) Then File.Delete(sLocalFile)
+        Finally
+            If Not IsNothing(m_oZipFile) Then
+                m_oZipFile.Dispose()
+                m_oZipFile = Nothing
+            End If
         End Try
 
         Return sOutput
@@ -1044,6 +1051,7 @@ Public Class ExtractWizard
             Case ".obmeno".ToLower
 
                 Dim zf As New ZipFile(sObmenoFile)
+                m_oZipFile = zf
                 ' The archive is expected to hold the image as its first entry.
                 Dim ze As ZipEntry = zf.Entries(0)
                 lContentLength = ze.UncompressedSize
