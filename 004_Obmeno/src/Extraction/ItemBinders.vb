@@ -85,14 +85,15 @@ Namespace Obmeno.Extraction
         Public Overrides ReadOnly Property DisplayName As String
             Get
 
-                ' If the call below throws, sResult is never assigned and the property returns
-                ' Nothing. The same holds for DisplayType and Size.
+                ' If the call below throws, the property returns the error message instead.
+                ' The same holds for DisplayType and Size.
                 Dim sResult As String
 
                 Try
                     sResult = m_oDisk.DisplayName
                 Catch ex As Exception
                     Debugger.Break()
+                    sResult = "!!!" & ex.Message
                 End Try
 
                 Return sResult
@@ -109,6 +110,7 @@ Namespace Obmeno.Extraction
                     sResult = m_oDisk.DiskTypeInfo.Name
                 Catch ex As Exception
                     Debugger.Break()
+                    sResult = "!!!" & ex.Message
                 End Try
                 Return sResult
 
@@ -124,6 +126,7 @@ Namespace Obmeno.Extraction
                     sResult = General.ReduceBytes(m_oDisk.Capacity)
                 Catch ex As Exception
                     Debugger.Break()
+                    sResult = "!!!" & ex.Message
                 End Try
                 Return sResult
 
