@@ -151,7 +151,7 @@ Public Class JobSchedule
 
         If Me.m_oJob.ScheduleSettings.UseRepetition = True Then
             Me.chkRepeat.Checked = True
-            Me.nudRepeat.Value = Math.Max(1, New Decimal(Me.m_oJob.ScheduleSettings.RepeatInterval.Hours))
+            Me.nudRepeat.Value = Math.Max(1, Math.Min(Me.nudRepeat.Maximum, New Decimal(Math.Truncate(Me.m_oJob.ScheduleSettings.RepeatInterval.TotalHours))))
             Me.nudDuration.Value = Math.Max(1, Math.Min(Me.nudDuration.Maximum, New Decimal(Math.Truncate(Me.m_oJob.ScheduleSettings.RepeatDuration.TotalHours))))
         Else
             Me.chkRepeat.Checked = False

@@ -75,6 +75,22 @@ Public Class ScheduleTests
             .DaysOfMonth = {31}, .MonthsOfYear = MonthsOfYearEnum.All, .StartingFrom = New DateTime(2030, 2, 1, 6, 0, 0), .ExecutionLimit = 1}
         Assert.True(ScheduleTaskManager.CommitSchedule(oJob.UniqueID, oMonthly, "Monthly"))
         Assert.Equal(New DateTime(2030, 3, 31, 6, 0, 0), ScheduleTaskManager.GetBasicTaskInfo(oJob.UniqueID).NextRunTime)
+
+        ' Repeated every 13 hours: read back into the page, which shows its largest interval, 12 hours.
+        oMonthly.UseRepetition = True
+        oMonthly.RepeatInterval = TimeSpan.FromHours(13)
+        oMonthly.RepeatDuration = TimeSpan.FromHours(24)
+        Assert.True(ScheduleTaskManager.CommitSchedule(oJob.UniqueID, oMonthly, "Monthly"))
+        PoolScreens.OnUIThread(
+            Sub()
+                Using oForm As New Form, oSchedule As New JobSchedule
+                    oForm.Controls.Add(oSchedule)
+                    oForm.Show()
+                    oSchedule.LoadUI(New ObmenoJob(ObmenoJob.JobTypeEnum.Backup) With {.UniqueID = oJob.UniqueID})
+                    Assert.True(oSchedule.chkRepeat.Checked)
+                    Assert.Equal(12D, oSchedule.nudRepeat.Value)
+                End Using
+            End Sub)
         Assert.True(ScheduleTaskManager.RemoveSchedule(oJob.UniqueID))
     End Sub
 End Class
