@@ -81,7 +81,7 @@ Public Class JobTreeJobRow
         Me.klblJobName.Values.Image = Me.il16.Images(m_oJob.ImageIndex)
         If m_oJob.ProcForm IsNot Nothing Then
             'Process form in place
-            klblJobName.ForeColor = Color.LightSkyBlue
+            klblJobName.StateCommon.ShortText.Color1 = Color.LightSkyBlue
         Else
             Select Case m_oJob.LastRunStatus
                 Case "Success"
@@ -112,6 +112,9 @@ Public Class JobTreeJobRow
             Threading.Tasks.Task.Factory.StartNew(Sub() GatherJobInfo(m_oJob)).ContinueWith( _
             Sub(prevTask)
                 UpdateBasicDetails()
+                If prevTask.IsFaulted Then
+                    Me.klblStatus.Text = prevTask.Exception.GetBaseException().Message
+                End If
             End Sub, Threading.Tasks.TaskScheduler.FromCurrentSynchronizationContext())
 
         End If
