@@ -430,6 +430,7 @@ Public Class JobWizard
             Me.cboBackupLocation.Text = oFolderBrowser.SelectedPath
         End If
 
+        oFolderBrowser.Dispose()
         oFolderBrowser = Nothing
     End Sub
 
