@@ -19,7 +19,7 @@ Namespace My
 #Region "Methods"
 
         Public Function SavedServerExists(sServer As String, iPort As Integer, sUserName As String) As Boolean
-            Return Not SavedServers.FindIndex(Function(o) (o.Server = sServer)) = -1
+            Return Not SavedServers.FindIndex(Function(o) (o.Server = sServer AndAlso o.Port = iPort AndAlso o.UserName = sUserName)) = -1
         End Function
 
 #End Region
