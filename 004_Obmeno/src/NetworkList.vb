@@ -20,7 +20,11 @@ Public Class NetworkList
     Public Sub ListNetworks(ByVal sServer As String, ByVal iPort As Integer, ByVal sUserName As String, ByVal sPassword As String, Optional ByVal sCurrentSelection As String = Nothing)
         Dim oSession As New XenAPI.Session(sServer, iPort)
         oSession.login_with_password(sUserName, sPassword)
-        ListNetworks(oSession, sCurrentSelection)
+        Try
+            ListNetworks(oSession, sCurrentSelection)
+        Finally
+            oSession.logout()
+        End Try
     End Sub
 
     Public Sub ListNetworks(ByVal oSession As XenAPI.Session, Optional ByVal sCurrentSelection As String = Nothing)
