@@ -14,7 +14,7 @@ Public Class NoftifyPanel
         Me.lblMessage.Text = ex.Message
         ' Full exception details go only in the tooltip.
         Me.ToolTip1.SetToolTip(Me.lblMessage, ex.ToString)
-        Me.Visible = False
+        Me.Visible = True
     End Sub
 
     Friend Sub Clear()
