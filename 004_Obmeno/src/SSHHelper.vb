@@ -142,6 +142,10 @@ Public Class SSHHelper
 				oSSHClient.RunCommand("rmdir " & sTempMountPoint)
 			End If
 
+			If (oSSHClient IsNot Nothing) Then
+				oSSHClient.Dispose()
+			End If
+
 			If (bOK) Then
 				DialogProxy.ShowDialogOK("Connection Successful", "Success", sFinalMessage, WindowsFormsAero.TaskDialog.TaskDialogIcon.ShieldSuccessGreenBar)
 			Else
