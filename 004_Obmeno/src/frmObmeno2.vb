@@ -373,9 +373,16 @@ Public Class frmObmeno2
                                              Return
                                          Finally
                                              ' Finally also runs after the Return in the Catch, so
-                                             ' the version link always leaves its "Checking"
-                                             ' state, whether the download succeeded or not.
-                                             Me.ShowVersionInfo()
+                                             ' while the form is open the version link always leaves
+                                             ' its "Checking" state, whether the download succeeded
+                                             ' or not.
+                                             Try
+                                                 If Not Me.IsDisposed Then Me.ShowVersionInfo()
+                                             Catch exDisposed As ObjectDisposedException
+                                                 'form closed, nothing to update
+                                             Catch exNoHandle As InvalidOperationException
+                                                 'form closed, nothing to update
+                                             End Try
                                          End Try
                                      End Sub)
 
