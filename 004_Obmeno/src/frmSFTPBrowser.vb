@@ -152,11 +152,19 @@ Public Class frmSFTPBrowser
         ' One fixed mount point serves both CIFS and NFS, so each successful Go replaces whatever
         ' the previous one mounted.
         Dim sMountPoint As String = "/mnt/obmeno-restore-mount"
-        Dim oSSHClient As New Renci.SshNet.SshClient(m_oXenDetails.Server, m_oXenDetails.SSHPort, m_oXenDetails.Username, m_oXenDetails.Password)
+        Using oSSHClient As New Renci.SshNet.SshClient(m_oXenDetails.Server, m_oXenDetails.SSHPort, m_oXenDetails.EffectiveSSHUsername, m_oXenDetails.EffectiveSSHPassword)
         Dim oResult As Renci.SshNet.SshCommand
         Dim sCommand As String
 
-        oSSHClient.Connect()
+        Try
+            oSSHClient.Connect()
+        Catch ex As Exception
+            DialogProxy.ShowDialogOK("Connection Error", _
+                           "Error", _
+                           "The settings you have configured have caused the following error :" & vbCrLf & ex.Message, _
+                           WindowsFormsAero.TaskDialog.TaskDialogIcon.SecurityError)
+            Return ""
+        End Try
 
         ' Results are ignored on purpose: umount fails when nothing is mounted. It must run before
         ' rmdir, because rmdir fails on a directory that still holds a mount.
@@ -174,6 +182,7 @@ Public Class frmSFTPBrowser
                            WindowsFormsAero.TaskDialog.TaskDialogIcon.SecurityError)
             sMountPoint = ""
         End If
+        End Using
 
         Return sMountPoint
     End Function
@@ -281,7 +290,7 @@ Public Class frmSFTPBrowser
 
     Private Sub ucSSHBrowser_AfterPopulate() Handles ucSSHBrowser.AfterPopulate
         Me.Cursor = Cursors.Default
-        cboLocation.Enabled = True
+        cboLocation.Enabled = (cboLocationType.SelectedIndex <> 0)
         cboLocationType.Enabled = True
         cmdGo.Enabled = True
     End Sub
