@@ -21,6 +21,7 @@ Public Class frmServerUtils
         ' This download runs on the UI thread before the list is built. Its result is handed to
         ' ucHostUtils for each host selected.
         GatherServerUpdates()
+        LogoutSessions()
         tvServers.Nodes.Clear()
 
         ' Each root node starts with image 9 and a SavedServer tag. The status worker later
@@ -42,12 +43,27 @@ Public Class frmServerUtils
         m_bLoading = False
     End Sub
 
+    Private Sub LogoutSessions()
+        For Each ndOld As TreeNode In tvServers.Nodes
+            If TypeOf ndOld.Tag Is Session Then
+                Try
+                    DirectCast(ndOld.Tag, Session).logout()
+                Catch ex As Exception
+                End Try
+            End If
+        Next
+    End Sub
+
+    Private Sub frmServerUtils_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        LogoutSessions()
+    End Sub
+
     Private Sub GatherServerUpdates()
         Dim oWC As New WebClient
         Try
-            ' A cached copy may be returned. On any failure the previous update data is kept,
-            ' which is empty on first load.
-            oWC.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.CacheIfAvailable)
+            ' The cache is bypassed, so a newly published list is read. On any failure the
+            ' previous update data is kept, which is empty on first load.
+            oWC.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.NoCacheNoStore)
             m_sUpdateData = oWC.DownloadString(New Uri(ucPatchManagment.UpdateURL))
         Catch ex As Exception
         End Try
@@ -85,6 +101,10 @@ Public Class frmServerUtils
             ' parent's tag as the session.
             ndServer.Tag = oSession
 
+            For Each xrPool As XenRef(Of Pool) In Pool.get_all(oSession)
+                xrMaster = Pool.get_master(oSession, CStr(xrPool))
+            Next
+
             For Each xrHost As XenRef(Of Host) In Host.get_all(oSession)
                 oHost = Host.get_record(oSession, CStr(xrHost))
                 ' Copies the reference onto the record, which ucHostUtils receives through the
@@ -101,7 +121,13 @@ Public Class frmServerUtils
             SetNodeState(ndServer, 9, "")
 
             ' ExpandAll touches the control, so it is marshalled to the UI thread.
-            tvServers.Invoke(Sub() ndServer.ExpandAll())
+            tvServers.Invoke(Sub()
+                                 ndServer.ExpandAll()
+                                 If tvServers.SelectedNode Is ndServer Then
+                                     ucSessionUtils.Initialize(ndServer.Text, oSession)
+                                     ucSessionUtils.BringToFront()
+                                 End If
+                             End Sub)
         Catch fEx As Failure
             SetNodeState(ndServer, 1, fEx.Message)
         Catch ex As Exception

@@ -307,6 +307,7 @@ namespace XenAPI
         public Dictionary<string, string> other_config { get; set; } = new Dictionary<string, string>();
 
         public static Pool get_record(Session session, string _pool) => session.Get(st => st.Get<Pool>(_pool));
+        public static XenRef<Host> get_master(Session session, string _pool) => get_record(session, _pool).master;
         public static List<XenRef<Pool>> get_all(Session session) => session.Get(st => st.Refs<Pool>());
         public static Dictionary<XenRef<Pool>, Pool> get_all_records(Session session) => session.Get(st => st.Records<Pool>());
     }

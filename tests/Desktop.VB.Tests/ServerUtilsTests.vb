@@ -31,6 +31,9 @@ Public Class ServerUtilsTests
                 Using oForm As New frmServerUtils
                     oForm.Show()
                     Assert.True(PoolScreens.WaitFor(Function() oForm.tvServers.Nodes.Count = 1 AndAlso oForm.tvServers.Nodes(0).Nodes.Count = 1))
+                    ' The pool's master host (its only one) has the master image once the pool is read.
+                    Assert.True(PoolScreens.WaitFor(Function() oForm.tvServers.Nodes(0).ImageIndex = 9))
+                    Assert.Equal(2, oForm.tvServers.Nodes(0).Nodes(0).ImageIndex)
                     GetType(frmServerUtils).GetField("m_sUpdateData", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(oForm, sUpdates)
                     oForm.tvServers.SelectedNode = oForm.tvServers.Nodes(0).Nodes(0)
                     Assert.Equal("Host Details - xs-sample-1", oForm.ucHostUtils.lblHost.Text)
