@@ -47,6 +47,9 @@ Public Class frmVBDSelector
 
         ' The list is rebuilt from the ticked rows only, so unticking a disk removes it from the
         ' exclusions.
+        If m_oVMItem.ExcludedVDIs Is Nothing Then
+            m_oVMItem.ExcludedVDIs = New List(Of String)
+        End If
         m_oVMItem.ExcludedVDIs.Clear()
         For Each oItem As VBDItem In olvDisks.CheckedObjects
             m_oVMItem.ExcludedVDIs.Add(oItem.VDIUUID)
