@@ -174,7 +174,7 @@ Partial Class ucEmailDefaults
         Me.knudEmailPort.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.knudEmailPort.Location = New System.Drawing.Point(354, 3)
         Me.knudEmailPort.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
-        Me.knudEmailPort.DataBindings.Add(New System.Windows.Forms.Binding("Value", My.MySettings.Default, "DefaultEmailPort", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
+        Me.knudEmailPort.DataBindings.Add(New System.Windows.Forms.Binding("Value", My.MySettings.Default, "DefaultEmailPort", True, System.Windows.Forms.DataSourceUpdateMode.Never))
         Me.knudEmailPort.Name = "knudEmailPort"
         Me.knudEmailPort.Size = New System.Drawing.Size(50, 22)
         Me.knudEmailPort.TabIndex = 47
