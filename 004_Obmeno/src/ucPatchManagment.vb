@@ -37,7 +37,7 @@ Public Class ucPatchManagment
         Try
             Dim strUpdateData As String
             If m_sUpdateData = "" Then
-                wc.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.CacheIfAvailable)
+                wc.CachePolicy = New System.Net.Cache.RequestCachePolicy(System.Net.Cache.RequestCacheLevel.NoCacheNoStore)
                 strUpdateData = wc.DownloadString(New Uri(UpdateURL))
             Else
                 strUpdateData = m_sUpdateData
@@ -55,7 +55,7 @@ Public Class ucPatchManagment
     Private Sub SetupUI()
         lvPatches.Items.Clear()
         ' Without the update list (not reached), no patch is listed.
-        If m_dsXenUpdates Is Nothing OrElse Not m_dsXenUpdates.Tables.Contains("patch") Then Return
+        If m_dsXenUpdates Is Nothing OrElse Not m_dsXenUpdates.Tables.Contains("version") OrElse Not m_dsXenUpdates.Tables.Contains("patch") Then Return
 
         'Get a list of the critical versions
         Dim colVersions = From dr In m_dsXenUpdates.Tables("version") Where Not IsDBNull(dr("serverversions_id")) AndAlso dr("value") = m_oHost.software_version("product_version") AndAlso dr("serverversions_id") = "0"
@@ -80,7 +80,7 @@ Public Class ucPatchManagment
             Dim hp As Host_patch = Host_patch.get_record(m_oSession, hpref)
             Dim pp As Pool_patch = Pool_patch.get_record(m_oSession, hp.pool_patch.opaque_ref)
 
-            Dim li = lvPatches.FindItemWithText(pp.name_label)
+            Dim li = lvPatches.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(x) x.Text = pp.name_label)
             If Not IsNothing(li) Then
                 li.SubItems(1).Text = "Yes"
                 li.SubItems(2).Text = IIf(hp.applied, "Yes", "No")
@@ -100,7 +100,7 @@ Public Class ucPatchManagment
         If lvPatches.SelectedItems.Count > 0 Then
             Dim PatchData As PatchData = lvPatches.SelectedItems(0).Tag
             lnkApplyPatch.Enabled = True
-            lnkRemovePatch.Enabled = Not PatchData.Applied
+            lnkRemovePatch.Enabled = PatchData.Uploaded AndAlso Not PatchData.Applied
             lnkVisitWebSite.Enabled = True
         Else
             lnkApplyPatch.Enabled = False
@@ -164,14 +164,18 @@ Public Class ucPatchManagment
                     'upload the file
                     Dim oSystemProxy = WebRequest.GetSystemWebProxy
                     Dim oTask As XenRef(Of XenAPI.Task) = XenAPI.Task.create(m_oSession, "Uploading", "Uploading path file.")
+                    Try
                     XenAPI.HTTP_actions.put_pool_patch_upload(Sub(bytes As Integer)
                                                               End Sub, Function() False, 50000, m_oHost.address, oSystemProxy, strUpdateFile, oTask, m_oSession.uuid)
+                    Finally
+                    XenAPI.Task.destroy(m_oSession, oTask.opaque_ref)
                     For Each oExtractedFile In oZip.Entries
                     Dim strExtractedFile = IO.Path.Combine(strTempDir, oExtractedFile.FileName)
                     If IO.File.Exists(strExtractedFile) Then
                         IO.File.Delete(strExtractedFile)
                     End If
                     Next oExtractedFile
+                    End Try
 
                 End Using
 
