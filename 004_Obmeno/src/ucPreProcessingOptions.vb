@@ -60,9 +60,9 @@ Public Class ucPreProcessingOptions
             Return cboSnapShotPowerState.SelectedIndex
         End Get
         Set(value As Core.Jobs.VMSettings.eVMActionBeforeSnapshotting)
-            ' ShutdownForced is stored as Shutdown, so the "Allow forced shutdown" item is never
-            ' selected by this setter.
-            If value = Obmeno.Core.Jobs.VMSettings.eVMActionBeforeSnapshotting.ShutdownForced Then value = Obmeno.Core.Jobs.VMSettings.eVMActionBeforeSnapshotting.Shutdown
+            ' ShutdownForced is stored as Shutdown only when the list has no "Allow forced shutdown"
+            ' item at that index.
+            If value = Obmeno.Core.Jobs.VMSettings.eVMActionBeforeSnapshotting.ShutdownForced AndAlso cboSnapShotPowerState.Items.Count <= CInt(value) Then value = Obmeno.Core.Jobs.VMSettings.eVMActionBeforeSnapshotting.Shutdown
             cboSnapShotPowerState.SelectedIndex = value
         End Set
     End Property
