@@ -17,6 +17,7 @@ Public Class ucRemoteBrowser
     Private m_sSelectedFile As String
 
     Private m_bFoldersOnly As Boolean
+    Private m_fntBold As System.Drawing.Font
     ''' <summary>
     ''' Starts True so breadcrumb selection changes during setup and SetBreadCrumbs cannot trigger
     ''' another navigation.
@@ -75,8 +76,9 @@ Public Class ucRemoteBrowser
 
         Dim lDirectories As New List(Of ListViewItem)
         Dim item As ListViewItem
-        ' One bold font is shared by every backup-file row in this listing.
-        Dim fnt As New System.Drawing.Font(lvBrowse.Font, FontStyle.Bold)
+        ' One bold font is shared by every backup-file row in every listing.
+        If m_fntBold Is Nothing Then m_fntBold = New System.Drawing.Font(lvBrowse.Font, FontStyle.Bold)
+        Dim fnt As System.Drawing.Font = m_fntBold
 
         Try
             ' List updates go through ControlInvoke because this method runs off the UI thread.
@@ -146,7 +148,9 @@ Public Class ucRemoteBrowser
                            End Sub)
 
         Catch ex As Exception
+            ControlHelper.ControlInvoke(Me.lvBrowse, Sub() lvBrowse.UseWaitCursor = False)
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Throw
         End Try
 
     End Sub
@@ -173,9 +177,14 @@ Public Class ucRemoteBrowser
         End If
 
         ' The listing runs on a worker thread, and the continuation runs on the context captured
-        ' here, so this must be called from the UI thread. The continuation also runs when
-        ' PopulateList failed, so the path still changes after an error.
+        ' here, so this must be called from the UI thread. After a failed listing the path and
+        ' breadcrumbs stay as they were.
         Task.Run(Sub() Me.PopulateList(sPath)).ContinueWith(Sub(prevTask)
+                                                                             If prevTask.IsFaulted Then
+                                                                                 RaiseEvent AfterPopulate()
+                                                                                 m_bPopulating = False
+                                                                                 Return
+                                                                             End If
                                                                              ' SelectedPath keeps the previous folder until the
                                                                              ' listing finishes.
                                                                              m_sPath = sPath
@@ -305,13 +314,17 @@ Public Class ucRemoteBrowser
 
             Dim sDirSep As String = If(m_bUseSSH, "/", m_sDirectorySeparatorChar)
 
-            NavigateToPath(String.Join(sDirSep, lPath.ToArray))
+            Dim sJoined As String = String.Join(sDirSep, lPath.ToArray)
+            If sDirSep = "/" AndAlso String.IsNullOrEmpty(m_sPathLimit) AndAlso lPath.Count > 0 Then sJoined = sDirSep & sJoined
+
+            NavigateToPath(sJoined)
 
         End If
     End Sub
 
     Private Sub btnCustomLocation_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCustomLocation.Click
         Dim sPath As String = ComponentFactory.Krypton.Toolkit.KryptonInputBox.Show("Enter a custom location", "Custom Path", m_sPath)
+        If String.IsNullOrEmpty(sPath) Then Exit Sub
         NavigateToPath(sPath)
     End Sub
 

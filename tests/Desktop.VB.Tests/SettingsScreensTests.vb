@@ -135,6 +135,44 @@ Public Class SettingsScreensTests
     End Sub
 
     <Fact>
+    Public Sub TheFolderBrowserOpenedWithoutAPathBrowsesAParentCrumbByItsAbsolutePath()
+        Dim sFolder = Path.Combine(m_oEnv.Root, "crumbs", "inner")
+        Directory.CreateDirectory(sFolder)
+        Dim lSteps As New List(Of String)
+        Dim sStep = sFolder
+        While sStep IsNot Nothing
+            lSteps.Insert(0, sStep)
+            sStep = Path.GetDirectoryName(sStep)
+        End While
+
+        ' Opened as a new job's wizard opens it before a location is entered (no path, no limit):
+        ' from the drives down to the folder, then up one crumb. (Its listings end on the UI thread.)
+        PoolScreens.OnUIThread(
+            Sub()
+                Using frm As New frmRemoteFolderBrowser
+                    frm.Initialize(Nothing, "", False, True)
+                    frm.Show()
+                    Dim lv = frm.ucSSHBrowser.lvBrowse
+                    For Each s In lSteps
+                        Dim oItem As ListViewItem = Nothing
+                        Assert.True(PoolScreens.WaitFor(Function()
+                                                            oItem = lv.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) CType(i.Tag, Obmeno.Core.LocationBrowsing.BasicFileInfo).FullName = s)
+                                                            Return oItem IsNot Nothing AndAlso Not CBool(PoolScreens.Member(frm.ucSSHBrowser, "m_bPopulating"))
+                                                        End Function, 20), s)
+                        oItem.Selected = True
+                        PoolScreens.Member(frm.ucSSHBrowser, "lvBrowse_MouseDoubleClick", Nothing, Nothing)
+                        Assert.True(PoolScreens.WaitFor(Function() frm.ucSSHBrowser.SelectedPath = s, 20), s)
+                    Next
+                    Assert.True(PoolScreens.WaitFor(Function() Not CBool(PoolScreens.Member(frm.ucSSHBrowser, "m_bPopulating")), 20))
+                    Dim kbc = CType(PoolScreens.Member(frm.ucSSHBrowser, "kbcPath"), ComponentFactory.Krypton.Toolkit.KryptonBreadCrumb)
+                    kbc.SelectedItem = kbc.SelectedItem.Parent
+                    PoolScreens.WaitFor(Function() frm.ucSSHBrowser.SelectedPath <> sFolder, 20)
+                    Assert.Equal(Path.GetDirectoryName(sFolder), frm.ucSSHBrowser.SelectedPath)
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub TheRefusingLicenceServerGrantsNothingAndTheProgramStaysUnlicensed()
         Dim iPort = PoolScreens.FreePort()
         Dim lDialogs As New List(Of String)
