@@ -110,6 +110,7 @@ Public Class ucRestoreBrowser
         If Not String.IsNullOrEmpty(sPath) Then
             Dim sPathToUse As String
             Dim sSeparatorChar As String
+            Dim sPrefix As String = ""
 
             If m_bUseSSH Then
                 sSeparatorChar = "/"
@@ -124,6 +125,7 @@ Public Class ucRestoreBrowser
                 sPathToUse = sPath.Replace(m_sPathLimit, "")
             Else
                 sPathToUse = sPath
+                sPrefix = sPath.Substring(0, sPath.Length - sPath.TrimStart(sSeparatorChar.ToCharArray()).Length)
             End If
             Dim arrSectons As String() = sPathToUse.Split(sSeparatorChar)
             Dim kbcCurItem As KryptonBreadCrumbItem = kbcPath.RootItem
@@ -132,7 +134,8 @@ Public Class ucRestoreBrowser
                 ' skipped so no blank crumbs appear.
                 If sSection <> "" Then
                     Dim oKBCIPath As New KryptonBreadCrumbItem(sSection, "", il.Images.Item(1))
-                    oKBCIPath.Tag = sSection
+                    oKBCIPath.Tag = sPrefix & sSection
+                    sPrefix = ""
                     kbcCurItem.Items.Add(oKBCIPath)
                     kbcCurItem = oKBCIPath
                 End If
@@ -307,6 +310,8 @@ Public Class ucRestoreBrowser
 
         Catch ex As Exception
             MessageBox.Show(ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            ControlHelper.ControlInvoke(lvBrowse, Sub() lvBrowse.UseWaitCursor = False)
+            Throw
         End Try
     End Function
 
@@ -334,10 +339,15 @@ Public Class ucRestoreBrowser
             sPath = sPath & m_sDirectorySeparatorChar
         End If
 
-        Await PopulateListAsync(sPath)
+        Try
+            Await PopulateListAsync(sPath)
+        Catch
+            m_bPopulating = False
+            Return
+        End Try
 
-        ' Set after the listing, and also when listing failed, because PopulateListAsync catches
-        ' its own errors.
+        ' Set after the listing. A failed listing returns above, so the path and breadcrumbs stay
+        ' as they were.
         m_sPath = sPath
         If String.IsNullOrEmpty(m_sPath) Then
             kbcPath.Text = "Root"
