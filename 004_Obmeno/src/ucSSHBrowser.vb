@@ -28,6 +28,7 @@ Public Class ucSSHBrowser
     Private m_bFoldersOnly As Boolean
     Private m_bPopulating As Boolean
     Private m_oSFTP As SftpClient
+    Private m_oBoldFont As System.Drawing.Font
 #End Region
 
 #Region "Methods"
@@ -52,6 +53,10 @@ Public Class ucSSHBrowser
         lvBrowse.Items.Clear()
     End Sub
 
+    Private Sub ucSSHBrowser_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_oBoldFont IsNot Nothing Then m_oBoldFont.Dispose()
+    End Sub
+
     ''' <summary>
     ''' Runs on a worker thread, so every change to lvBrowse goes through ControlInvoke; items are
     ''' built first and added in one call.
@@ -62,7 +67,8 @@ Public Class ucSSHBrowser
         Dim oBoldFont As System.Drawing.Font
 
         oListViewItems = New List(Of ListViewItem)
-        oBoldFont = New System.Drawing.Font(lvBrowse.Font, FontStyle.Bold)
+        If m_oBoldFont Is Nothing Then m_oBoldFont = New System.Drawing.Font(lvBrowse.Font, FontStyle.Bold)
+        oBoldFont = m_oBoldFont
 
         Try
             'Clear the list.
@@ -111,7 +117,7 @@ Public Class ucSSHBrowser
 
         Catch ex As Exception
             ' On failure the list stays empty and the error message is shown.
-            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Throw
         End Try
 
     End Sub
@@ -126,8 +132,12 @@ Public Class ucSSHBrowser
         ' while loading.
         AddHandler oWorker.DoWork, Sub(s, e) PopulateList(sPath)
         AddHandler oWorker.RunWorkerCompleted, Sub(s, e)
-                                                   m_sPath = sPath
-                                                   RaiseEvent CurrentPathChanged(m_sPath)
+                                                   If e.Error IsNot Nothing Then
+                                                       MessageBox.Show(e.Error.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                                   Else
+                                                       m_sPath = sPath
+                                                       RaiseEvent CurrentPathChanged(m_sPath)
+                                                   End If
                                                    RaiseEvent AfterPopulate()
                                                End Sub
 
