@@ -66,7 +66,7 @@ Public Class ucTaskList
         Dim bOne As Boolean = (lvTasks.SelectedItems.Count = 1)
 
         tsEdit.Enabled = bOne
-        tsbRemove.Enabled = bOne
+        tsbRemove.Enabled = (lvTasks.SelectedItems.Count > 0)
         tsbEdit.Enabled = bOne
 
         If bOne Then
@@ -177,7 +177,11 @@ Public Class ucTaskList
             Dim sPath As String = lvItem.Text
             ' Only the path and arguments are passed here. The working folder and wait flag are
             ' not used.
-            Process.Start(sPath, lvItem.SubItems(1).Text)
+            Try
+                Process.Start(sPath, lvItem.SubItems(1).Text)
+            Catch ex As System.ComponentModel.Win32Exception
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "Execute")
+            End Try
         End If
     End Sub
 
