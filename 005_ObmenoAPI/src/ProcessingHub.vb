@@ -7,7 +7,7 @@ Imports Obmeno.Core.Jobs
 Namespace Obmeno.API
 Public Class ProcessingHub
     Inherits Hub
-    Private m_iClients As Integer = 0
+    Private Shared m_iClients As Integer = 0
 
     Private Sub Trace(ByVal sMessage As String)
         Logger.WriteLine(Context.ConnectionId & " : " & sMessage)
@@ -79,14 +79,14 @@ Public Class ProcessingHub
 
 
     Public Overrides Function OnConnected() As System.Threading.Tasks.Task
-        m_iClients += 1
+        Interlocked.Increment(m_iClients)
         Trace("Client " & Context.ConnectionId & " Connected at " & DateTime.Now.ToString)
         Trace("There are " & CStr(m_iClients) & " clients connected")
         Return MyBase.OnConnected
     End Function
 
     Public Overrides Function OnDisconnected(stopCalled As Boolean) As System.Threading.Tasks.Task
-        m_iClients -= 1
+        Interlocked.Decrement(m_iClients)
         Trace("Client " & Context.ConnectionId & " Disconnected at " & DateTime.Now.ToString)
         Trace("There are " & CStr(m_iClients) & " clients connected")
         Return MyBase.OnDisconnected(stopCalled)
