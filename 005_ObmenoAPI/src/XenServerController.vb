@@ -103,7 +103,7 @@ Public Class XenServerController
 
                             For Each kvpHost As KeyValuePair(Of XenAPI.XenRef(Of XenAPI.Host), XenAPI.Host) In XenAPI.Host.get_all_records(s)
 
-                                If sForHostUUID <> "" AndAlso kvpHost.Key <> sForHostUUID Then Continue For
+                                If sForHostUUID <> "" AndAlso kvpHost.Value.uuid <> sForHostUUID Then Continue For
 
                                 Dim oHost As XenAPI.Host = kvpHost.Value
                                 For Each oPBDRef As XenAPI.XenRef(Of XenAPI.PBD) In oHost.PBDs
@@ -342,8 +342,8 @@ Public Class XenServerController
                                     Dim oMapping As Jobs.NetworkMapping = lstMapping.FirstOrDefault(Function(n) n.SrcNetworkUUID = oNetwork.uuid)
                                     If IsNothing(oMapping) = False Then
                                         If oNetwork.uuid <> oMapping.DestNetworkUUID Then
-                                            XenAPI.VIF.destroy(s, oVIFRef)
                                             oVIF.network = XenAPI.Network.get_by_uuid(s, oMapping.DestNetworkUUID)
+                                            XenAPI.VIF.destroy(s, oVIFRef)
                                             XenAPI.VIF.create(s, oVIF)
                                         End If
                                     End If

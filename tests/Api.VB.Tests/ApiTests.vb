@@ -63,6 +63,12 @@ Public Class ApiTests
 
         Dim lstVMs As List(Of VMItem) = oProxy.ListVMs("localhost", ApiServer.PoolPort, ApiServer.PoolUser, ApiServer.PoolPassword)
         Assert.Subset(lstVMs.Select(Function(v) v.DisplayName).ToHashSet(), New HashSet(Of String) From {"Build Agent", "Debian Small", "Web Server"})
+        ' The storage of one host, named by its UUID, is the pool's SR.
+        Dim oSession As New XenAPI.Session("localhost", ApiServer.PoolPort)
+        oSession.login_with_password(ApiServer.PoolUser, ApiServer.PoolPassword)
+        Dim sHostUUID As String = XenAPI.Host.get_all_records(oSession).Values.Single().uuid
+        oSession.logout()
+        Assert.Equal("Local storage", Assert.Single(oProxy.ListSRs("localhost", ApiServer.PoolPort, ApiServer.PoolUser, ApiServer.PoolPassword, sHostUUID)).Name)
 
         ' The login works; no SSH answers on the port given, so the test as a whole fails.
         Dim oResult As XenServerTestResult = oProxy.TestXenServer("localhost", ApiServer.PoolPort, ApiServer.PoolUser, ApiServer.PoolPassword, ApiServer.FreePort(), "root", "none")
