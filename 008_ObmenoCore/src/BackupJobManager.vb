@@ -70,7 +70,7 @@ Public Class BackupJobManager
                         For Each oJob In oOldJobs
                             Dim oNewJob As ObmenoJob = ConvertJob(oJob)
                             'Yes, I know I'm double converting them, but I want to ensure the json files actually get written
-                            SaveJob(oNewJob)
+                            If Not SaveJob(oNewJob) Then Throw New IOException("Could not save converted job from: " & m_sJobsFile)
                         Next
 
                     End If
@@ -83,7 +83,7 @@ Public Class BackupJobManager
                     If IO.File.Exists(m_sJobsFile) Then IO.File.Move(m_sJobsFile, sNewName)
 
                 Catch ex As Exception
-
+                    GenerateErrorFile(ex, m_sJobsFile)
                 End Try
             End If
 
@@ -93,7 +93,7 @@ Public Class BackupJobManager
 
                     Dim oOldJob As BaseJob = GetOldJobByFileName(sFile)
                     Dim oNewJob As ObmenoJob = ConvertJob(oOldJob)
-                    SaveJob(oNewJob)
+                    If Not SaveJob(oNewJob) Then Throw New IOException("Could not save converted job: " & sFile)
                     'we're done with this job so rename it so we don't try to import it again next time
                     If IO.File.Exists(sFile & ".v95") Then IO.File.Delete(sFile & ".v95")
                     ' Renaming takes the file out of the "*.xj" match, so a converted job is not
@@ -203,7 +203,7 @@ Public Class BackupJobManager
             End While
             oJob.DisplayName = sNewDisplayName
 
-            SaveJob(oJob)
+            If Not SaveJob(oJob) Then Throw New IOException("Could not save imported job: " & oJob.DisplayName)
             ScheduleTaskManager.GetOrRestoreAndSyncSettings(oJob.UniqueID, oJob.ScheduleSettings)
         End If
 
@@ -222,25 +222,36 @@ Public Class BackupJobManager
 
     ''' <summary>
     ''' Replaces a job file so that a failed write leaves the previous content. The current file is
-    ''' moved aside to ".bak", the new JSON is written, and on any exception the ".bak" is moved
-    ''' back. The Finally always removes any ".bak" still left. Returns False on failure instead of
-    ''' throwing.
+    ''' moved aside to ".bak", the new JSON is written, and on any exception the ".bak" is copied
+    ''' back over the job file. The Finally removes any ".bak" still left, unless it could not be
+    ''' put back. Returns False on failure instead of throwing.
     ''' </summary>
     Private Function InternalSaveJob(oJob As ObmenoJob, sJobFile As String) As Boolean
         Dim sBackupFile As String = sJobFile & ".bak"
+        Dim bBackupTaken As Boolean = False
+        Dim bKeepBackup As Boolean = False
         InternalSaveJob = False
         Try
             If File.Exists(sBackupFile) Then File.Delete(sBackupFile)
-            If File.Exists(sJobFile) Then File.Move(sJobFile, sBackupFile)
+            If File.Exists(sJobFile) Then
+                File.Move(sJobFile, sBackupFile)
+                bBackupTaken = True
+            End If
 
             Dim sJSONData As String = JsonConvert.SerializeObject(oJob, Formatting.Indented)
             File.WriteAllText(sJobFile, sJSONData)
             InternalSaveJob = True
 
         Catch ex As Exception
-            If File.Exists(sBackupFile) Then File.Move(sBackupFile, sJobFile)
+            If bBackupTaken Then
+                Try
+                    File.Copy(sBackupFile, sJobFile, True)
+                Catch
+                    bKeepBackup = True
+                End Try
+            End If
         Finally
-            If File.Exists(sBackupFile) Then File.Delete(sBackupFile)
+            If Not bKeepBackup AndAlso File.Exists(sBackupFile) Then File.Delete(sBackupFile)
         End Try
     End Function
 
@@ -408,7 +419,7 @@ Public Class BackupJobManager
             End With
         End If
 
-        If Not String.IsNullOrEmpty(oJob.LastRunMessage) AndAlso Char.IsDigit(oJob.LastRunMessage.First) Then
+        If oJob IsNot Nothing AndAlso Not String.IsNullOrEmpty(oJob.LastRunMessage) AndAlso Char.IsDigit(oJob.LastRunMessage.First) Then
             oJob.LastRunMessage = General.CompressString(oJob.LastRunMessage)
         End If
 
