@@ -151,9 +151,9 @@ Namespace Obmeno.Core
 											 oProcessor = CreateVMProcessor(oVM)
 											 oProcessor.ProcessVM()
 										 Finally
-											 m_oStatus.ProcessingLog.Append(oProcessor.Status.ProcessingLog)
+											 If oProcessor IsNot Nothing Then m_oStatus.ProcessingLog.Append(oProcessor.Status.ProcessingLog)
+											 _pool.Release()
 										 End Try
-										 _pool.Release()
 									 End Sub)
 				laskTasks.Add(asklt)
 			Next
