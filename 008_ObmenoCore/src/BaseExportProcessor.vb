@@ -24,7 +24,7 @@ Namespace Obmeno.Core
         Protected m_oVM As VM
 
         ''' <summary>
-        ''' Filled only when ExcludeBeforeSnapshot is set. It holds the real machine's removed VBDs
+        ''' Filled only when disks are removed from the real machine. It holds the real machine's removed VBDs
         ''' for re-attachment during cleanup.
         ''' </summary>
         Protected m_lstDetachedVDIs As List(Of VDIDetachmentRecord)
@@ -168,9 +168,13 @@ Namespace Obmeno.Core
                 ' the VBD and VDI in the Snapshot which shadow the VBD and VDI we have just marked in the real VM
                 ' *****************************************************************************************************************************************************
                 Dim lstDetachments As List(Of VDIDetachmentRecord) = DetachVDIs(oVMOrSnapshotInfo.Ref)
-                ' These records come from the snapshot's VBDs, so the VDIs destroyed belong to the
-                ' snapshot and the source machine keeps all its disks.
-                DestroySnapshotDetachedVDIs(lstDetachments)
+                ' For a snapshot these records come from the snapshot's VBDs, so the VDIs destroyed
+                ' belong to the snapshot. Otherwise they are kept for re-attachment during cleanup.
+                If oVMOrSnapshotInfo.IsSnapshot Then
+                    DestroySnapshotDetachedVDIs(lstDetachments)
+                Else
+                    m_lstDetachedVDIs = lstDetachments
+                End If
             End If
 
             ' *****************************************************************************************************************************************************
@@ -180,8 +184,11 @@ Namespace Obmeno.Core
 
             ' The machine is restored only when the pre-action really changed its power state. A
             ' machine that was already halted stays halted, because a ShutDown setting would
-            ' otherwise start it through SafeStart.
-            If ePrePowerState <> ePostPowerState Then
+            ' otherwise start it through SafeStart. Without a snapshot the machine itself is
+            ' exported, so CleanUpExportBasedJob restores it after the export.
+            oVMOrSnapshotInfo.PreProcessingState = ePrePowerState
+            oVMOrSnapshotInfo.PostProcessingState = ePostPowerState
+            If oVMOrSnapshotInfo.IsSnapshot AndAlso ePrePowerState <> ePostPowerState Then
                 ' *****************************************************************************************************************************************************
                 ' Restores the Power State of the machine
                 ' *****************************************************************************************************************************************************
@@ -514,6 +521,9 @@ Namespace Obmeno.Core
                 Else
                     VM.set_name_label(m_oSession, oVMOrSnapInfo.Ref, oVMOrSnapInfo.OriginalName)
                     AttachVDIs(m_lstDetachedVDIs)
+                    If oVMOrSnapInfo.PreProcessingState <> oVMOrSnapInfo.PostProcessingState Then
+                        UnPerformPreAction(oVMOrSnapInfo.Ref, m_oJob.VMs.VMActionBeforeSnapshotting)
+                    End If
                 End If
             End If
         End Sub
