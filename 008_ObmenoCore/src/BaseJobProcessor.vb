@@ -274,6 +274,7 @@ Namespace Obmeno.Core
                     If m_oSSHClient.IsConnected Then
                         m_oSSHClient.Disconnect
                     End If
+                    m_oSSHClient.Dispose()
                 Catch
                 End Try
                 m_oSSHClient = Nothing
@@ -374,7 +375,7 @@ Namespace Obmeno.Core
                         ' already started.
                         Dim str() As String = item.Split("*"c)
                         sProcess = str(0)
-                        Dim psi As Process = New Process
+                        Using psi As Process = New Process
                         psi.StartInfo.FileName = sProcess
                         psi.StartInfo.Arguments = str(1)
                         psi.StartInfo.WorkingDirectory = str(2)
@@ -385,6 +386,7 @@ Namespace Obmeno.Core
                         Else
                             RaiseUpdate("Process " & sProcess & " No Exit code available. Not waiting for Exit")
                         End If
+                        End Using
                     Catch ex As Exception
                         Dim sMsg As String = "Launching [" & sProcess & "] caused " & ex.Message
                         Melvevan.Libraries.VelviTia.ErrorHandling.DebugHelper.LogMessage(sMsg)
@@ -482,6 +484,7 @@ Namespace Obmeno.Core
 
         Private Async Function ProcessJobAsync(oJobManager As BackupJobManager) As Task
 
+            Dim bLockedByThisRun As Boolean = False
             Try
 
                 Me.m_swJob = Stopwatch.StartNew()
@@ -491,8 +494,9 @@ Namespace Obmeno.Core
                     If Me.m_oJob.JobState.HasFlag(ObmenoJob.JobStateEnum.Locked) Then
                         Throw New InvalidOperationException("The Job cannot be run as it was already in the Locked State")
                     End If
-                    ' Locked and Running are set together. Finally resets them to Normal.
+                    ' Locked and Running are set together. Finally resets them to Normal when this run set them.
                     oJobManager.SetJobState(m_oJob, ObmenoJob.JobStateEnum.Locked Or ObmenoJob.JobStateEnum.Running)
+                    bLockedByThisRun = True
                     LogInfo("Job [" & m_oJob.DisplayName & "] has been set to " & m_oJob.JobStateString)
                 End If
 
@@ -541,7 +545,7 @@ Namespace Obmeno.Core
                 Me.m_oJob.LastRun.Duration = Me.m_swJob.Elapsed
                 Me.m_oJob.LastRun.Message = Me.m_oStatus.GetCompressedLog
                 Me.m_oJob.LastRun.Status = Me.m_oStatus.OverallStatusString
-                If oJobManager IsNot Nothing Then
+                If oJobManager IsNot Nothing AndAlso bLockedByThisRun Then
                     oJobManager.SetJobState(m_oJob, ObmenoJob.JobStateEnum.Normal)
                     LogInfo("Job [" & m_oJob.DisplayName & "] has been set to " & m_oJob.JobStateString)
                 End If
