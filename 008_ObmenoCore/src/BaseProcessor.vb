@@ -315,7 +315,7 @@ Public MustInherit Class BaseProcessor
             InternalDisconnect()
             ExecuteTasks(False)
 
-            m_oJob.LastRun.Duration = m_swJob.Elapsed
+            m_oJob.LastRun.Duration = If(m_swJob Is Nothing, TimeSpan.Zero, m_swJob.Elapsed)
             m_oJob.LastRun.Message = m_oStatus.GetCompressedLog()
             m_oJob.LastRun.Status = If(bSuccess, "Success", "Failed. See Log.")
 
@@ -345,7 +345,7 @@ Public MustInherit Class BaseProcessor
 
             If bSend Then
                 Dim eP As Net.Mail.MailPriority
-                If bSuccess Then eP = Net.Mail.MailPriority.High Else eP = Net.Mail.MailPriority.Normal
+                If bSuccess Then eP = Net.Mail.MailPriority.Normal Else eP = Net.Mail.MailPriority.High
                 General.SendEmail(General.DeCompressString(oJob.LastRun.Message, True), "", oJob.Email.PrimaryEmailAddress, oJob.Email.SecondaryEmailAddress, oJob.Email.EmailFromAddress, "Obmeno " & oJob.LastRun.Status.ToUpper & ". The job [" & oJob.DisplayName & "] has completed with status [" & oJob.LastRun.Status & "]", oJob.Email.SMTPServer, oJob.Email.EmailPort, oJob.Email.EmailUserName, Encryption.Utils.Decrypt(oJob.Email.EmailPassword), oJob.Email.UseSSL, eP)
                 Dim s = "The completion email was sent"
                 Melvevan.Libraries.VelviTia.ErrorHandling.DebugHelper.LogMessage(s)
@@ -829,7 +829,7 @@ Public MustInherit Class BaseProcessor
 
                 ' Only stderr lines starting with "curl" are kept, and just the last one is
                 ' logged. If there is none, the failure leaves no log entry.
-                Dim oErrors As IEnumerable(Of String) = oCmd.Error.Split(Environment.NewLine).Where(Function(s) s.StartsWith("curl"))
+                Dim oErrors As IEnumerable(Of String) = oCmd.Error.Split({ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Where(Function(s) s.StartsWith("curl"))
 
                 'Log the final error so that it is shown to the user.
                 If oErrors.Count > 0 Then
