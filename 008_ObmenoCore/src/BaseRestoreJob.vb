@@ -30,10 +30,10 @@ Namespace Obmeno.Core
                 ' VB "=" treats Nothing and "" as equal here, so an unset or blank folder falls
                 ' back to the system temp directory.
                 If m_sTempFolder = "" Then
-                    ' GetTempFileName creates a new zero-byte file on disk on every read, and only
-                    ' its directory is returned. Serializing the job reads this getter, so the
+                    ' The system temp directory is returned without a trailing separator, and no
+                    ' file is created. Serializing the job reads this getter, so the
                     ' saved XML holds the resolved temp path, not a blank.
-                    Return System.IO.Path.GetDirectoryName(My.Computer.FileSystem.GetTempFileName)
+                    Return System.IO.Path.GetTempPath().TrimEnd(System.IO.Path.DirectorySeparatorChar)
                 Else
                     Return m_sTempFolder
                 End If
