@@ -261,7 +261,7 @@ Public MustInherit Class BaseVMProcessor
                     LogError("Error running : " & oCmd.CommandText)
                     LogError(oCmd.Error)
                 Case FailedCommandAction.LogWarning
-                    LogError("Error running : " & oCmd.CommandText)
+                    LogWarning("Error running : " & oCmd.CommandText)
                     LogWarning(oCmd.Error)
                 Case Else
                     'NOP
