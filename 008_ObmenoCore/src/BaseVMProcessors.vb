@@ -32,7 +32,7 @@ Public MustInherit Class BaseBackupVMProcessor
         Dim sOutStream As IO.Stream = Nothing
         Dim oBaseStream As IO.Stream = InternalGetLocalStream(oObmenoFI)
         If m_oJob.Transfer.MaximumBytesPerSecond.HasValue Then
-            sOutStream = New ThrottledStream(oBaseStream)
+            sOutStream = New ThrottledStream(oBaseStream, m_oJob.Transfer.MaximumBytesPerSecond.Value)
         Else
             sOutStream = oBaseStream
         End If
@@ -173,13 +173,16 @@ Public Class SSHBackupVMProcessor
     Protected Overrides Sub PerformPostVMProcessingTasks(oObmenoFI As ObmenoFileInfo)
         'Can't guarantee that this path does NOT have spaces.
         m_oSSHClient.RunCommand(String.Format("chmod 666 {0}", QuoteShellArgument(oObmenoFI.ProcessingFile)))
-        m_oSSHClient.RunCommand(String.Format("mv {0} {1}", QuoteShellArgument(oObmenoFI.ProcessingFile), QuoteShellArgument(oObmenoFI.ObmenoFile)))
+        Dim oCommandMv As SshCommand = m_oSSHClient.RunCommand(String.Format("mv {0} {1}", QuoteShellArgument(oObmenoFI.ProcessingFile), QuoteShellArgument(oObmenoFI.ObmenoFile)))
+        If oCommandMv.ExitStatus <> 0 Then
+            Throw New ApplicationException(oCommandMv.Error)
+        End If
         If Not m_oJob.Backup.ApplyRetentionFirst Then
             EnforceRetentionPeriods(oObmenoFI, False)
         End If
     End Sub
     Protected Overrides Sub FinalizeExportFileBasedJob(oObmenoFI As ObmenoFileInfo)
-        If Not m_oSSHClient Is Nothing Then
+        If Not m_oSSHClient Is Nothing AndAlso Not oObmenoFI Is Nothing Then
             If m_oSSHClient.IsConnected Then
                 Dim lSize As Long = m_oSSHClient.GetSSHFileSize(oObmenoFI.ObmenoFile)
                 If lSize > 0 Then
@@ -262,7 +265,7 @@ Public Class SSHBackupVMProcessor
             Dim currentFiles = m_oSSHClient.RunCommand("ls " & QuoteShellArgument(sUNIXClean & "/") & QuoteShellFileMask(sSearch))
             ' ls prints one path per line when its output is not a terminal, so splitting on line
             ' feed gives one entry per file.
-            Dim aFiles As String() = currentFiles.Result.TrimEnd().Split(Convert.ToChar(10))
+            Dim aFiles As String() = currentFiles.Result.TrimEnd().Split(New Char() {Convert.ToChar(10)}, StringSplitOptions.RemoveEmptyEntries)
             Array.Sort(aFiles, New ObmenoFileInfo.BackupDateComparer())
             iDelete = aFiles.Length - (m_oJob.Backup.RetentionCount - bReduceCount)
             If iDelete > 0 Then
