@@ -33,6 +33,7 @@ Public Class BasicFileInfo
         Me.Name = oDrive.RootDirectory.Name
         Me.FullName = oDrive.RootDirectory.FullName
         Me.IsDirectory = True
+        Me.IsDrive = True
         Me.IsRegularFile = False
 
         ' VolumeLabel throws on a drive that is not ready, such as an empty removable drive, so it
