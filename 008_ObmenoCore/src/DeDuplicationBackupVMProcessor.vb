@@ -33,9 +33,11 @@ Public Class DeDuplicationBackupVMProcessor
     ''' </summary>
     Protected Overrides Sub PerformPostVMProcessingTasks(oObmenoFI As ObmenoFileInfo)
         Dim bForce As Boolean = GetEnforceFullBackup(oObmenoFI)
-        CreateDifferentialFile(oObmenoFI, bForce)
+        Dim sMasterUsed As String = CreateDifferentialFile(oObmenoFI, bForce)
         EnforceRetentionPeriods(oObmenoFI)
-        LogError("Master File could not be determined")
+        If String.IsNullOrEmpty(sMasterUsed) Then
+            LogError("Master File could not be determined")
+        End If
     End Sub
 
     Protected Overrides Function PrepareDestinationFile(sMachineLabel As String) As ObmenoFileInfo
@@ -83,9 +85,13 @@ Public Class DeDuplicationBackupVMProcessor
                 ' The export is kept unless a diff file was produced.
                 If File.Exists(sDiffFile) Then
                     File.Delete(oObmenoFI.ProcessingFile)
+                    oObmenoFI.ObmenoFile = sDiffFile
+                    LogInfo("Differencing process complete.")
+                Else
+                    LogError("The differencing process did not produce a file. A Standard Obmeno file has been created.")
+                    File.Move(oObmenoFI.ProcessingFile, oObmenoFI.ObmenoFile)
+                    sMasterFile = ""
                 End If
-                oObmenoFI.ObmenoFile = sDiffFile
-                LogInfo("Differencing process complete.")
 
             Catch ex As Exception
                 LogError("Unable to start the differencing process. Error " & ex.Message)
