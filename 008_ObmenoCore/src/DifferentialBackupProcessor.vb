@@ -166,6 +166,8 @@ Public Class DifferentialBackupProcessor
                 '=============================================================
                 If IO.File.Exists(sDiffFile) Then
                     IO.File.Delete(oObmenoFI.ProcessingFile)
+                Else
+                    Throw New IO.FileNotFoundException("The difference file was not created.", sDiffFile)
                 End If
 
                 oObmenoFI.ObmenoFile = sDiffFile
