@@ -38,6 +38,8 @@ Public Class DifferentialRestoreVMProcessor : Inherits BaseVMRestoreProcessor
 
 #End Region
 
+    Private m_oMasterZip As ZipFile = Nothing
+
     Protected Overrides ReadOnly Property ActionVerb As String
         Get
             Return "Differential Restore"
@@ -136,6 +138,10 @@ Public Class DifferentialRestoreVMProcessor : Inherits BaseVMRestoreProcessor
             Throw ex
 
         Finally
+            If m_oMasterZip IsNot Nothing Then
+                m_oMasterZip.Dispose()
+                m_oMasterZip = Nothing
+            End If
             If xExistingMachine IsNot Nothing Then
                 'We must remove existing (non-template)
                 RaiseVMAction("Removing Pre-existing Machine...", True)
@@ -168,7 +174,7 @@ Public Class DifferentialRestoreVMProcessor : Inherits BaseVMRestoreProcessor
                 Dim sDiskName = asParts(0)
                 Dim sUserDevice = asParts(1)
                 'Sometimes, there will be no extension (unsure what that derives from)
-                Dim sExtension = asParts(2)
+                Dim sExtension = If(asParts.Length > 2, asParts(2), String.Empty)
                 Dim oFound = ahDevicesByName.FirstOrDefault(Function(x) x.Key.userdevice = sUserDevice)
 
                 'if Found.Key is Null - we have a NEW VDI
@@ -270,6 +276,12 @@ Public Class DifferentialRestoreVMProcessor : Inherits BaseVMRestoreProcessor
             Loop While eStatus = task_status_type.pending
 
             Dim sResult = XenAPI.Task.get_record(m_oSession, .opaque_ref)
+            Select Case eStatus
+                Case task_status_type.cancelled
+                    Throw New ApplicationException("User Aborted the Restore at " & DateTime.Now.ToShortDateString() & " " & DateTime.Now.ToShortTimeString())
+                Case task_status_type.failure
+                    Throw New ApplicationException(String.Join(Environment.NewLine, sResult.error_info))
+            End Select
         End With
     End Sub
 
@@ -279,7 +291,8 @@ Public Class DifferentialRestoreVMProcessor : Inherits BaseVMRestoreProcessor
     ''' </summary>
     Private Function GetZippedStream(sSourceFile As String, sEntryName As String) As Stream
 
-        Dim oEntry = ZipFile.Read(sSourceFile).Entries.FirstOrDefault(Function(e) e.FileName = sEntryName)
+        m_oMasterZip = ZipFile.Read(sSourceFile)
+        Dim oEntry = m_oMasterZip.Entries.FirstOrDefault(Function(e) e.FileName = sEntryName)
         If oEntry Is Nothing Then Throw New ApplicationException("The File did not contain an " & sEntryName & " Entry")
         Return oEntry.OpenReader()
 
