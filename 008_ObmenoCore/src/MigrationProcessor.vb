@@ -161,6 +161,11 @@ Namespace Obmeno.Core
 					End If
 
 				End If
+
+				If Not m_oDestinationSSHClient Is Nothing Then
+					m_oDestinationSSHClient.Dispose()
+					m_oDestinationSSHClient = Nothing
+				End If
 			End Try
 
 			Return bMigrationComplete
@@ -209,7 +214,11 @@ Namespace Obmeno.Core
 			Threading.Thread.Sleep(2000)
 
 			Me.m_oTmrProgress.Start()
-			Me.m_oMigrateCmd.EndExecute(ar)
+			Try
+				Me.m_oMigrateCmd.EndExecute(ar)
+			Finally
+				Me.m_oTmrProgress.Stop()
+			End Try
 
 			PostCommandResults(m_oMigrateCmd)
 
