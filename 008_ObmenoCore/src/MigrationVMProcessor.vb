@@ -110,8 +110,8 @@ Public Class MigrationVMProcessor
         Finally
             FinalizeExportBasedJob(oVMExportSnap)
 
-            ' Runs whether or not the new copy succeeded.
-            If oExistingNewVMRef IsNot Nothing Then CleanUpPreexitingMachine(m_oDestSession, oExistingNewVMRef)
+            ' Runs only when the new copy succeeded.
+            If oExistingNewVMRef IsNot Nothing AndAlso bOKToFinalize Then CleanUpPreexitingMachine(m_oDestSession, oExistingNewVMRef)
 
             If oVMExportSnap IsNot Nothing AndAlso bOKToFinalize = False Then
 
