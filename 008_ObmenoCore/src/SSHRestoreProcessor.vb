@@ -81,7 +81,7 @@ Namespace Obmeno.Core
                 DoLegacyDecompression(sObmenoFile, oObmenoFI, sXVAFileToImport, bIsLegacy)
 
                 '# Get the XVA file size for progress reporting
-                lXVASizeBytes = ServerTools.GetSSHFileSize(m_oSSHClient, sObmenoFile)
+                lXVASizeBytes = ServerTools.GetSSHFileSize(m_oSSHClient, sXVAFileToImport)
 
                 '# Dream of the progress tracker
                 Dim oProgress As ProgressStatistic = CreateProgressStats(Nothing)
@@ -132,6 +132,7 @@ Namespace Obmeno.Core
 
                 '# Go Go Go
                 oCmd.EndExecute(oAR)
+                m_oTmrProgress.Stop()
 
                 '# Update the source stream position
                 oProgress.Finish()
@@ -172,6 +173,10 @@ Namespace Obmeno.Core
                 AddError(ex.Message)
 
             Finally
+
+                If m_oTmrProgress IsNot Nothing Then
+                    m_oTmrProgress.Dispose()
+                End If
 
                 '# If we were using a temp mount, let's remove it
                 If m_oSSHClient IsNot Nothing Then
