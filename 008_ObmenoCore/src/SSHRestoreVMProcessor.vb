@@ -163,9 +163,9 @@ Public Class SSHRestoreVMProcessor : Inherits BaseVMRestoreProcessor
                     Throw New ApplicationException("Error extracting compressed file (Tried Tar). Details : " & cmdResult.Error)
                 End If
 
-                ' The search covers the whole base path, not just the temp folder, for
+                ' The search covers only the temp folder, for
                 ' <MachineName>.xva.
-                cmdResult = m_oSSHClient.RunCommand($"find {ShellQuote(sBaseRemotePath)} -name {ShellQuote(m_oVMStatus.MachineName & ".xva")}")
+                cmdResult = m_oSSHClient.RunCommand($"find {ShellQuote(sTempFolder)} -name {ShellQuote(m_oVMStatus.MachineName & ".xva")}")
                 If cmdResult.ExitStatus <> 0 Then
                     Throw New ApplicationException("Could not find the extracted file. Details : " & cmdResult.Error)
                 End If
