@@ -229,12 +229,13 @@ Namespace Obmeno.Core
             Else
 
                 '# It's a plain and simple xva or xva.gz file - ie use the legacy approach
-                Dim i As Integer = sObmenoFile.IndexOf("#")
+                Dim sFileName As String = Path.GetFileName(sObmenoFile)
+                Dim i As Integer = sFileName.IndexOf("#")
 
-                ' Everything before the first '#' of the full path is kept, so C:\b\Web#1.xva
-                ' gives C:\b\Web.
+                ' Everything before the first '#' of the file name is kept, so C:\b\Web#1.xva
+                ' gives Web.
                 If i <> -1 Then
-                    sMachine = sObmenoFile.Substring(0, i)
+                    sMachine = sFileName.Substring(0, i)
                 Else
                     sMachine = Path.GetFileNameWithoutExtension(sObmenoFile)
                 End If
