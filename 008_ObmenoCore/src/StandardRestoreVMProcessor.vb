@@ -12,6 +12,8 @@ Namespace Obmeno.Core
     Public Class StandardRestoreVMProcessor
         Inherits BaseVMRestoreProcessor
 
+        Private m_oRestoreZip As ZipFile
+
 #Region "Constructors"
 
         Public Sub New(oJob As ObmenoJob, oSession As Session, oSSHClient As SshClient, cancellationToken As CancellationToken)
@@ -98,6 +100,11 @@ Namespace Obmeno.Core
 
             Finally
 
+                If m_oRestoreZip IsNot Nothing Then
+                    m_oRestoreZip.Dispose()
+                    m_oRestoreZip = Nothing
+                End If
+
                 ' sObmenoFile was reassigned to the merged temp path, so only that temp file is
                 ' deleted here, never the chosen backup.
                 If bMergedXVA Then
@@ -124,6 +131,7 @@ Namespace Obmeno.Core
 
             If Path.GetExtension(sObmenoFile).ToLower = ".obmeno".ToLower Then
                 Dim oZip As ZipFile = New ZipFile(sObmenoFile)
+                m_oRestoreZip = oZip
                 ' Only the first entry of the archive is streamed. sMachine takes that entry's
                 ' name.
                 Dim ZE As ZipEntry = oZip.Entries(0)
@@ -133,11 +141,12 @@ Namespace Obmeno.Core
                 'Stream reader needed so caller can intercept
                 oStream = ZE.OpenReader()
             Else
-                ' The name before the first '#' includes any directory, e.g. "C:\b\web#1.xva"
-                ' gives "C:\b\web".
-                Dim iPos As Integer = sObmenoFile.IndexOf("#")
+                ' The name before the first '#' of the file name, e.g. "C:\b\web#1.xva"
+                ' gives "web".
+                Dim sFileName As String = Path.GetFileName(sObmenoFile)
+                Dim iPos As Integer = sFileName.IndexOf("#")
                 If iPos <> -1 Then
-                    sMachine = sObmenoFile.Substring(0, iPos)
+                    sMachine = sFileName.Substring(0, iPos)
                 Else
                     sMachine = Path.GetFileNameWithoutExtension(sObmenoFile)
                 End If
