@@ -160,7 +160,7 @@ Public Class StreamXferManager
                 RaiseEvent LogWarning("Command finished with Exit Code = " & oCmd.ExitStatus & ". This is expected, but your VM should be checked manually.")
             Case Else
 
-                Dim sLines As String() = oCmd.Error.Split(Environment.NewLine)
+                Dim sLines As String() = oCmd.Error.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
                 Dim oLines As IEnumerable(Of String) = From s As String In sLines
                                                         Where s.StartsWith("curl")
 
@@ -437,9 +437,13 @@ Public Class StreamXferManager
 
 
         m_oTransferCmd.EndExecute(oAsync)
+        m_oTmrProgress.Stop()
+        m_oTmrProgress.Dispose()
+        oSROutputReader.Dispose()
         oStats.Finish()
 
         PostCommandResults(m_oTransferCmd)
+        m_oTransferCmd.Dispose()
 
         Dim oTask As Task = GetCompletedTask(oDestinationSession, m_oDestTaskRef)
 
@@ -468,7 +472,7 @@ Public Class StreamXferManager
         Dim sCommand As String = "curl -H 'Transfer-Encoding:' -k -T '{0}' '{1}'"
         m_oTransferCmd = oSSHCLient.CreateCommand(String.Format(sCommand, EscapeShellArg(sFile), EscapeShellArg(sURL)))
 
-        RaiseEvent LogInfo("Import Command is : " & sCommand)
+        RaiseEvent LogInfo("Import Command is : " & MaskSessionId(m_oTransferCmd.CommandText))
 
         'by using the Async version we allow this thread to loop and not block
         Dim oAsync = m_oTransferCmd.BeginExecute(Sub() m_oTmrProgress.Enabled = False)
@@ -480,9 +484,13 @@ Public Class StreamXferManager
 
 
         m_oTransferCmd.EndExecute(oAsync)
+        m_oTmrProgress.Stop()
+        m_oTmrProgress.Dispose()
+        oSROutputReader.Dispose()
         oStats.Finish()
 
         PostCommandResults(m_oTransferCmd)
+        m_oTransferCmd.Dispose()
 
         Dim oTask As Task = GetCompletedTask(m_oSession, m_oTaskRef)
 
@@ -511,6 +519,7 @@ Public Class StreamXferManager
 
         'Need to assign a timer that monitors the log files
         m_oTmrProgress = New System.Timers.Timer(2000)
+        Dim oSpaceError As Exception = Nothing
 
         AddHandler m_oTmrProgress.Elapsed, Sub(a0, a1)
                                                Dim lFreeSpacePercentage As Long = fSpaceCheck()
@@ -519,7 +528,9 @@ Public Class StreamXferManager
 
                                                    sMessages.AppendLine("Root Partition on XenServer is at : " & lFreeSpacePercentage & "%")
                                                    sMessages.AppendLine("The Backup was stopped because the free space on the XenServer Root partition dropped below 90%. This may indicate a failed mount point and processing was aborted to prevent server failure.")
-                                                   Throw New ApplicationException(sMessages.ToString)
+                                                   oSpaceError = New ApplicationException(sMessages.ToString)
+                                                   m_oTmrProgress.Stop()
+                                                   m_oTransferCmd.CancelAsync()
                                                Else
                                                    ParseCURLProgress(oStats, oSROutputReader, True, 1)
                                                End If
@@ -550,10 +561,15 @@ Public Class StreamXferManager
 
 
         m_oTransferCmd.EndExecute(oAsync)
+        m_oTmrProgress.Stop()
+        m_oTmrProgress.Dispose()
+        oSROutputReader.Dispose()
         oStats.Finish()
 
         'Check SSHCommand result
         PostCommandResults(m_oTransferCmd)
+        m_oTransferCmd.Dispose()
+        If oSpaceError IsNot Nothing Then Throw oSpaceError
 
         Dim oTask As Task = GetCompletedTask(m_oSession, m_oTaskRef)
 
