@@ -221,6 +221,7 @@ Namespace Obmeno.Core
                                                                          ' xDest.
                                                                          xDest.PutNextEntry(sEntryName).Comment = JsonConvert.SerializeObject(oVDI, Formatting.Indented)
                                                                          RaiseVMAction("Generating Delta for Virtual Hard Disk : " & oVBD.device, True)
+                                                                         Try
                                                                          Dim oDeltaRes As XenAPI.Task = m_oStreamManager.ExportStreamFromURL(m_oSession, sDeltaURL, xDest)
                                                                          Select Case oDeltaRes.status
                                                                              Case task_status_type.cancelled
@@ -230,9 +231,11 @@ Namespace Obmeno.Core
                                                                              Case task_status_type.success
                                                                                  RaiseVMAction("Download complete.", True)
                                                                          End Select
+                                                                         Finally
                                                                          Try
                                                                              VDI.destroy(m_oSession, oSnapRef)
                                                                          Catch exDestroy As Exception
+                                                                         End Try
                                                                          End Try
                                                                  End Select
                                                              End Sub)
