@@ -151,7 +151,7 @@ Namespace Obmeno.Core
                 ' Only a snapshot made for this call is removed. When ProcessDelta rebuilds from
                 ' an existing master, it passes False so the master survives.
                 If Not bResult AndAlso bIsInControlOfSnapshot AndAlso oVMOrSnap.IsSnapshot Then
-                    KillVMAndStorage(m_oDestSession, oVMOrSnap.Ref, False, False)
+                    KillVMAndStorage(m_oSession, oVMOrSnap.Ref, False, False)
                 End If
             End Try
             Return bResult
