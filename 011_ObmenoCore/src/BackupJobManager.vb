@@ -124,6 +124,9 @@ Public Class BackupJobManager
     Public Function ImportJob(ByVal sFileName As String) As BaseJob
         Dim iCount As Integer = 1
         Dim oJob As BaseJob = Utils.Load(Of BaseJob)(sFileName, Nothing)
+        If oJob Is Nothing Then
+            Throw New InvalidDataException("The file does not contain a job: " & sFileName)
+        End If
         ' A fresh UniqueID gives the import its own file, so importing never overwrites an
         ' existing job, even when the same file is imported twice. Run data is cleared as
         ' well.
