@@ -293,7 +293,7 @@ Public MustInherit Class JobProcessor
                 ' started when sArgs(3) throws, so it runs but is reported as a launch failure.
                 sArgs = sTask.Split("*"c)
                 sTaskName = sArgs(0)
-                Dim oProc As New Process
+                Using oProc As New Process
                 oProc.StartInfo.FileName = sTaskName
                 oProc.StartInfo.Arguments = sArgs(1)
                 oProc.StartInfo.WorkingDirectory = sArgs(2)
@@ -306,6 +306,7 @@ Public MustInherit Class JobProcessor
                 Else
                     RaiseUpdate("Process " & sTaskName & " No Exit code available. Not waiting for Exit")
                 End If
+                End Using
             Catch ex As Exception
                 ' Launch failures go only to the debug log, not the processing log or Update
                 ' event, and the loop continues with the next task.
@@ -341,6 +342,7 @@ Public MustInherit Class JobProcessor
             Else
                 ' Clearing the flag swaps in a fresh unsignalled event, so a thread still waiting
                 ' on the old instance is not woken by later aborts.
+                If Not IsNothing(m_AbortEvent) Then m_AbortEvent.Dispose()
                 m_AbortEvent = New Threading.AutoResetEvent(False)
             End If
 
@@ -365,6 +367,7 @@ Public MustInherit Class JobProcessor
         If Not Me.disposedValue Then
             If disposing Then
                 InternalDispose()
+                If Not IsNothing(m_AbortEvent) Then m_AbortEvent.Dispose()
             End If
         End If
         Me.disposedValue = True
