@@ -118,14 +118,14 @@ Public Class ObmenoFileInfo
             Me.BaseExtension = ObmenoFileInfo.EXTENSION
             sFileTitle = System.IO.Path.GetFileNameWithoutExtension(sFileTitle)
         ElseIf sFileTitle.EndsWith(ObmenoFileInfo.XVA_EXTENSION) Then
-            Me.BaseExtension = ObmenoFileInfo.EXTENSION
+            Me.BaseExtension = ObmenoFileInfo.XVA_EXTENSION
             sFileTitle = System.IO.Path.GetFileNameWithoutExtension(sFileTitle)
         End If
 
         Dim nameparts() As String = sFileTitle.Split(ObmenoFileInfo.FILENAME_SPLITTER)
         If nameparts.Length >= 2 Then
             Me.BaseMachineLabel = nameparts(0)
-            Me.FileTimeStampLabel = nameparts(1)
+            Me.FileTimeStampLabel = System.Text.RegularExpressions.Regex.Replace(nameparts(1), "\.\d+$", "")
             ' Names are written with en-AU month names, so that culture is tried first and the
             ' current culture second. If both fail, FileTimeStamp is written back as
             ' Date.MinValue.
