@@ -38,6 +38,7 @@ Public Class ScheduleTaskManager
 
             ' Only the first trigger is read; CreateOrUpdate registers at most one trigger per
             ' task.
+            If oTask.Definition.Triggers.Count > 0 Then
             Dim oTrigger As Trigger = oTask.Definition.Triggers(0)
 
             oSettings.StartingFrom = oTrigger.StartBoundary
@@ -97,6 +98,8 @@ Public Class ScheduleTaskManager
 
 
             End Select
+
+            End If
 
             ' Only the built-in service accounts are copied back; any other user name and its
             ' stored password stay as they are in the settings.
@@ -373,7 +376,7 @@ Public Class ScheduleTaskManager
             ' existed.
             If oSettings.ScheduleEnabled = True Then
 
-                bReturn = CreateOrUpdate(sJobUniqueId, oSettings, ts, oTask, sExePath, sJobUniqueId, OBMENO_DESCRIPTION_PREFIX + sDescription)
+                bReturn = CreateOrUpdate(sJobUniqueId, oSettings, ts, oTask, sExePath, sJobUniqueId, sDescription)
 
                 ' Looked up again so the stored XML is the one the scheduler now holds.
                 oTask = ts.FindTask(sUniqueId, True)
