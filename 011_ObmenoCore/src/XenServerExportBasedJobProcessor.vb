@@ -106,17 +106,19 @@ Public MustInherit Class XenServerExportBasedJobProcessor
             oCurrState = VM.get_power_state(m_oSession, oVMRef)
             PerformPreAction(oVMRef, ExportBasedJob.VMActionBeforeSnapshotting)
             Dim oNewStat As vm_power_state = VM.get_power_state(m_oSession, oVMRef)
-            ' oRetVal is replaced here. The saved power states are not carried over, and
-            ' OriginalName becomes sMachine.
-            oRetVal = GenerateSnaphot(oVMRef, sMachine, sVMOrSnapshotName)
+            Try
+                ' oRetVal is replaced here. The saved power states are not carried over, and
+                ' OriginalName becomes sMachine.
+                oRetVal = GenerateSnaphot(oVMRef, sMachine, sVMOrSnapshotName)
 
-            ' XenAPI snapshots are flagged as templates; this clears the flag on the snapshot.
-            VM.set_is_a_template(m_oSession, oRetVal.Ref, False)
-
-            ' The power state is restored only when the snapshot pre-action actually changed it.
-            If oCurrState <> oNewStat Then
-                UnPerformPreAction(oVMRef, ExportBasedJob.VMActionBeforeSnapshotting)
-            End If
+                ' XenAPI snapshots are flagged as templates; this clears the flag on the snapshot.
+                VM.set_is_a_template(m_oSession, oRetVal.Ref, False)
+            Finally
+                ' The power state is restored only when the snapshot pre-action actually changed it.
+                If oCurrState <> oNewStat Then
+                    UnPerformPreAction(oVMRef, ExportBasedJob.VMActionBeforeSnapshotting)
+                End If
+            End Try
         End If
 
         Return oRetVal
