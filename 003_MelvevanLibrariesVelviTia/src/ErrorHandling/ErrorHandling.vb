@@ -8,7 +8,7 @@ Public Class cDebugInfo
     Private m_sCompanyName As String
     Private m_sProductVersion As String
     Private m_sAssemblyVersion As String
-    Private Const DATE_FORMAT As String = "dd-MMM-yyy hh:mm:ss"
+    Private Const DATE_FORMAT As String = "dd-MMM-yyy HH:mm:ss"
 
     Public Sub New()
         Dim oVersionInfo As FileVersionInfo = GetVersionInfo()
