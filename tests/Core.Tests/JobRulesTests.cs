@@ -58,7 +58,7 @@ namespace Obmeno.Core.Tests
             job.Email = new EmailDetails
             {
                 SendEmail = true, SMTPServer = "localhost", UseSSL = false,
-                EmailFromAddress = "obmeno@example.com", PrimaryEmailAddress = "admin@example.com"
+                EmailFromAddress = "obmeno@example.com", PrimaryEmailAddress = "admin@example.com;ops@example.com"
             };
             using (var mail = SmtpStandIn.MailDrop.Start(0, Path.Combine(folder, "mail")))
             {
@@ -73,6 +73,8 @@ namespace Obmeno.Core.Tests
                 string message = File.ReadAllText(Directory.GetFiles(mail.Folder).Single());
                 Assert.Contains("Subject: Obmeno SUCCESS. The job [" + job.DisplayName + "] has completed with status [Success]", message);
                 Assert.Contains("To: admin@example.com", message);
+                // Two addresses written with ';', as the settings screens take them, both get the mail.
+                Assert.Contains("To: admin@example.com, ops@example.com", message);
                 Assert.Contains("Executing 'Before' Processes", message);
 
                 job.Email.EmailOnlyOnErrors = true;

@@ -214,7 +214,7 @@ namespace Melvevan.Libraries.VelviTia.EmailHelpers
             MailMessage message = new MailMessage();
 
             message.From = new MailAddress(email.FromAddress);
-            message.To.Add(email.ToAddress);
+            message.To.Add(email.ToAddress.Replace(";", ","));
             message.Subject = email.Subject;
             message.Priority = email.Priority;
             message.Body = email.Body;
@@ -222,7 +222,7 @@ namespace Melvevan.Libraries.VelviTia.EmailHelpers
 
             if (!String.IsNullOrEmpty(email.CcAddress))
             {
-                message.CC.Add(email.CcAddress);
+                message.CC.Add(email.CcAddress.Replace(";", ","));
             }
             if (!String.IsNullOrEmpty(email.BccAddress))
             {
