@@ -490,6 +490,7 @@ Public Class RestoreWizard
             If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 ktxtLocation.Text = frm.SelectedFile
             End If
+            frm.Dispose()
             frm = Nothing
 
         End If
@@ -522,6 +523,7 @@ Public Class RestoreWizard
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ktxtWorkFolder.Text = frm.SelectedPath
         End If
+        frm.Dispose()
         frm = Nothing
 
     End Sub
