@@ -270,6 +270,7 @@ namespace Obmeno.Core.JobProcessors
                 try
                 {
                     if (_sshHClient.IsConnected) _sshHClient.Disconnect();
+                    _sshHClient.Dispose();
                 }
                 catch { }
                 _sshHClient = null;
@@ -541,6 +542,7 @@ namespace Obmeno.Core.JobProcessors
                                 proc.WaitForExit();
                                 await Task.CompletedTask;
                                 _jobLogger.Info($"Process {oTask.Process} Exited with code = {proc.ExitCode}");
+                                proc.Dispose();
                             }
                             else
                             {
