@@ -260,12 +260,14 @@ Public MustInherit Class BaseProcessor
     End Sub
     Private Sub ProcessJob(oJobManager As BackupJobManager)
         Dim bSuccess As Boolean
+        Dim bLockedByThisRun As Boolean = False
 
         Try
             If oJobManager IsNot Nothing Then
                 ' A job already marked Locked is refused before this instance locks it.
                 If oJobManager.GetJobState(m_oJob).HasFlag(BackupJobManager.JobStateEnum.Locked) Then Throw New InvalidOperationException("The Job cannot be run as it was already in the Locked State")
                 oJobManager.LockJob(m_oJob)
+                bLockedByThisRun = True
             End If
 
             m_oStatus.JobUniqueId = m_oJob.UniqueID
@@ -319,7 +321,7 @@ Public MustInherit Class BaseProcessor
             m_oJob.LastRun.Message = m_oStatus.GetCompressedLog()
             m_oJob.LastRun.Status = If(bSuccess, "Success", "Failed. See Log.")
 
-            If oJobManager IsNot Nothing Then
+            If oJobManager IsNot Nothing AndAlso bLockedByThisRun Then
                 oJobManager.UnlockJob(m_oJob)
                 oJobManager.SaveJob(m_oJob)
             End If
@@ -589,7 +591,7 @@ Public MustInherit Class BaseProcessor
                     AddError("Error running : " & RunSSHCommand.CommandText)
                     AddError(RunSSHCommand.Error)
                 Case FailedCommandAction.LogWarning
-                    AddError("Error running : " & RunSSHCommand.CommandText)
+                    AddWarning("Error running : " & RunSSHCommand.CommandText)
                     AddWarning(RunSSHCommand.Error)
             End Select
         End If
