@@ -211,8 +211,6 @@ namespace Obmeno.Core.VMProcessors.Base
             var oCmd = _sshClient.CreateCommand(string.Format(sCmd, asParams));
             oCmd.Execute();
             // A non-zero exit status counts as failure; what happens next depends on eFailAction.
-            // With LogWarning the command text is still logged as an error, which raises the
-            // overall status to FatalError.
             if (oCmd.ExitStatus != 0)
             {
                 switch (eFailAction)
@@ -226,7 +224,7 @@ namespace Obmeno.Core.VMProcessors.Base
                         LogError(oCmd.Error);
                         break;
                     case FailedCommandAction.LogWarning:
-                        LogError($"Error running : {oCmd.CommandText}");
+                        LogWarning($"Error running : {oCmd.CommandText}");
                         LogWarning(oCmd.Error);
                         break;
                     default:
