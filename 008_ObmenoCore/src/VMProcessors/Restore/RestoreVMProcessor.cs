@@ -25,6 +25,8 @@ namespace Obmeno.Core.VMProcessors.Restore
 	#region Differential Restore. RCE Client = XAPI, Decompression | Merge Client = N/A, Decompression=Local
 	public class DifferentialRestoreVMProcessor : BaseVMRestoreProcessor
     {
+		private ZipFile _masterZip;
+
 		public DifferentialRestoreVMProcessor(ObmenoJob oJob, SessionAndInfo oSession, SshClient oSSHClient, CancellationToken cancellationToken, JobLogger jobLogger) :
 			base(oJob, oSession, oSSHClient, cancellationToken, jobLogger)
 		{
@@ -150,6 +152,9 @@ namespace Obmeno.Core.VMProcessors.Restore
 			}
 			finally
 			{
+				_masterZip?.Dispose();
+				_masterZip = null;
+
 				if (oExistingVMRef != null)
 				{
 					RaiseVMAction("Removing Pre-existing Machine...", true);
@@ -319,7 +324,7 @@ namespace Obmeno.Core.VMProcessors.Restore
 		{
 			Stream oReturn;
 
-			ZipFile oZipFile = ZipFile.Read(sSourceFile);
+			ZipFile oZipFile = _masterZip = ZipFile.Read(sSourceFile);
 			//XVAFile
 			ZipEntry itemEntry = oZipFile.Entries.FirstOrDefault(e => e.FileName == sEntryName);
 
@@ -535,7 +540,7 @@ namespace Obmeno.Core.VMProcessors.Restore
 					if (oSSHCmd.ExitStatus != 0) throw new NonRecoverableProcessingError("Error extracting compressed file (Tried Tar). Details : " + oSSHCmd.Error);
 
 					//Find 
-					oSSHCmd = _sshClient.RunCommand(string.Format("find {0} -name {1}", QuoteForShell(sDecompressionBaseDir), QuoteForShell(_vmStatus.MachineName + ObmenoStandardFile.XVA_EXTENSION)));
+					oSSHCmd = _sshClient.RunCommand(string.Format("find {0} -name {1}", QuoteForShell(sTempFolder), QuoteForShell(_vmStatus.MachineName + ObmenoStandardFile.XVA_EXTENSION)));
 
 					if (oSSHCmd.ExitStatus != 0) throw new NonRecoverableProcessingError("Could not find the extracted file. Details : " + oSSHCmd.Error);
 
@@ -579,6 +584,8 @@ namespace Obmeno.Core.VMProcessors.Restore
 	#region Standard Restore : RCE Client = XAPI, Decompression | Client=Local
 	public class StandardRestoreVMProcessor : BaseVMRestoreProcessor
     {
+		private ZipFile _restoreZip;
+
 		public StandardRestoreVMProcessor(ObmenoJob oJob, SessionAndInfo oSession, SshClient oSSHClient, CancellationToken cancellationToken, IJobLogger jobLogger) :
 				base(oJob, oSession, oSSHClient, cancellationToken, jobLogger)
 		{
@@ -678,6 +685,9 @@ namespace Obmeno.Core.VMProcessors.Restore
 			}
 			finally
 			{
+				_restoreZip?.Dispose();
+				_restoreZip = null;
+
 				//Temp File and ShutDown
 				if (bTmpMergeFileCreated)
 				{
@@ -705,7 +715,7 @@ namespace Obmeno.Core.VMProcessors.Restore
 			// The extension compare ignores case. A zip backup is read from its first entry only.
 			if (System.IO.Path.GetExtension(sObmenoFile).ToLower() == ObmenoStandardFile.XBACKUP_EXTENSION.ToLower())
 			{
-				ZipFile zip = new ZipFile(sObmenoFile);
+				ZipFile zip = _restoreZip = new ZipFile(sObmenoFile);
 				ZipEntry itemEntry = zip[0];
 
 				sMachine = itemEntry.FileName;
