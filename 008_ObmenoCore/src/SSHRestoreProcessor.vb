@@ -254,7 +254,7 @@ Namespace Obmeno.Core
                     If oSSHCmd.ExitStatus <> 0 Then Throw New ApplicationException("Error extracting compressed file (Tried Tar). Details : " & oSSHCmd.Error)
 
                     '# Find the Name of the XVA file - tar will honour the UNC Path contained in the archive
-                    oSSHCmd = m_oSSHClient.RunCommand(String.Format("find {0} -name {1}", QuoteShellArgument(sLocalRestorePath), QuoteShellArgument(m_sMachine & ".xva")))
+                    oSSHCmd = m_oSSHClient.RunCommand(String.Format("find {0} -name {1}", QuoteShellArgument(strLocWorking), QuoteShellArgument(m_sMachine & ".xva")))
 
                     ' find also exits 0 when nothing matches; the empty result then makes mv fail
                     ' below.
