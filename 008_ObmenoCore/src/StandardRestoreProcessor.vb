@@ -11,6 +11,8 @@ Namespace Obmeno.Core
     Public Class StandardRestoreProcessor
         Inherits BaseRestoreJobProcessor
 
+        Private m_oRestoreZip As ZipFile
+
         Protected Overrides ReadOnly Property ActionVerb() As String
             Get
                 Return "Restore"
@@ -191,6 +193,11 @@ Namespace Obmeno.Core
                 End If
 
             Finally
+                If m_oRestoreZip IsNot Nothing Then
+                    m_oRestoreZip.Dispose()
+                    m_oRestoreZip = Nothing
+                End If
+
                 '# Update the source stream position
                 oProgress.Finish()
 
@@ -211,6 +218,7 @@ Namespace Obmeno.Core
 
                 '# Get the zip file
                 Dim oZipFile As New ZipFile(sObmenoFile)
+                m_oRestoreZip = oZipFile
 
                 '# First entry is the desired one
                 Dim oZipEntry As ZipEntry = oZipFile.Entries(0)
