@@ -362,7 +362,7 @@ namespace Obmeno.Core
                     Microsoft.Win32.TaskScheduler.Task? oTask = ts.FindTask(sJobUniqueId, true);
                     if (oSettings.ScheduleEnabled == true)
                     {
-                        bRet = CreateOrUpdate(sJobUniqueId, oSettings, ts, oTask, path, sJobUniqueId, OBMENO_DESCRIPTION_PREFIX + sDescription);
+                        bRet = CreateOrUpdate(sJobUniqueId, oSettings, ts, oTask, path, sJobUniqueId, sDescription);
                         // The task is looked up again after registration so the saved XML matches
                         // what the scheduler actually stored.
                         oTask = ts.FindTask(sJobUniqueId, true);

@@ -40,6 +40,7 @@ Public Class ScheduleTests
                     Assert.Equal(New DateTime(2030, 1, 11, 10, 30, 0), oInfo.NextRunTime)
                     Assert.Contains("Obmeno.JobRunner.exe</Command>", oJob.ScheduleSettings.TaskDefinition)
                     Assert.Contains("<Arguments>-u " & oJob.UniqueID & "</Arguments>", oJob.ScheduleSettings.TaskDefinition)
+                    Assert.Contains("<Description>Obmeno Job - Nightly</Description>", oJob.ScheduleSettings.TaskDefinition)
 
                     oSchedule.chkPaused.Checked = True
                     oSchedule.CommitSchedule(oJob.UniqueID, "Nightly")
