@@ -33,6 +33,12 @@ namespace Obmeno.Core.Tests
             Assert.True(JobManager.IsJobLocked(job.UniqueID));
             Assert.True(JobManager.UnlockJob(job.UniqueID));
             Assert.False(JobManager.IsJobLocked(job.UniqueID));
+
+            // Saving a restore job, whose temp folder is unset, leaves no empty temp file behind.
+            string[] TempFiles() => Directory.GetFiles(Path.GetTempPath(), "tmp*.tmp");
+            var before = TempFiles();
+            JobManager.SaveJob(new ObmenoJob(ObmenoJob.JobTypeEnum.Restore) { DisplayName = "Store test restore" });
+            Assert.Empty(TempFiles().Except(before));
         }
 
         [Fact]

@@ -52,9 +52,7 @@ namespace Obmeno.Core.Jobs
             {
                 if (string.IsNullOrEmpty(_tempFolder))
                 {
-                    var temp = System.IO.Path.GetTempFileName();
-                    var tempDir = System.IO.Path.GetDirectoryName(temp);
-                    return tempDir;
+                    return System.IO.Path.GetTempPath().TrimEnd(System.IO.Path.DirectorySeparatorChar);
                 }
                 else
                     return _tempFolder;

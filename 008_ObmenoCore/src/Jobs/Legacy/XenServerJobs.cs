@@ -350,8 +350,7 @@ namespace Obmeno.Core.Jobs.Legacy
 		public string StorageId { get; set; }
 		private string m_sTempFolder;
 		/// <summary>
-		/// When unset, this returns the system temp folder by creating an empty temp file there,
-		/// and the file is never deleted.
+		/// When unset, this returns the system temp folder.
 		/// </summary>
 		public string TempFolder
 		{
@@ -359,8 +358,7 @@ namespace Obmeno.Core.Jobs.Legacy
 			{
 				if (string.IsNullOrEmpty(m_sTempFolder))
 				{
-					string tmp = Path.GetTempFileName();
-					return Path.GetDirectoryName(tmp);
+					return Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar);
 				}
 				else
 					return m_sTempFolder;

@@ -22,11 +22,10 @@ namespace Obmeno.Core.Jobs.Legacy
             get
             {
                 // Only an empty string means the system temp folder; a null value is returned as
-                // null. GetTempFileName also creates an empty file each time this runs.
+                // null.
                 if (_tempFolder == "")
                 {
-                    string tempFileName = Path.GetTempFileName();
-                    return Path.GetDirectoryName(tempFileName);
+                    return Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar);
                 }
                 else
                     return _tempFolder;
