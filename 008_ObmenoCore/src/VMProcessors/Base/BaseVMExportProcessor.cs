@@ -176,27 +176,32 @@ namespace Obmeno.Core.VMProcessors.Base
             {
                 if (bForceSnapshot || !bShouldCreateCopy)
                 {
-                    result = GenerateSnaphot(oVM, sVMOrSnapshotName);
-
-                    // Otherwise the snapshot includes the excluded disks, and they are detached
-                    // from the snapshot and their copies destroyed straight away.
-                    if (!m_oVMInfo.ExcludeBeforeSnapshot)
+                    try
                     {
-                        //Detach VDIs and then Remove Them
-                        List<VDIDetachmentRecord> lstDetachments = DetachVDIs(result.Ref);
-                        DestroySnapshotDetachedVDIs(lstDetachments);
-                    }
-                    else if (m_oVMInfo.ExcludeBeforeSnapshot)
-                    {
-                        //Re-attach the VDIs detached before the snapshot
-                        AttachVDIs(m_lstDetachedVDIs);
-                        // Cleared so FinalizeExportBasedJob does not attach the same disks again.
-                        m_lstDetachedVDIs.Clear();
-                    }
+                        result = GenerateSnaphot(oVM, sVMOrSnapshotName);
 
-                    //Check state and done if needed
-                    if (ePreProcessingState != ePostProcessingState)
-                        UnPerformPreAction(oVM.opaque_ref, _job.VMs.VMActionBeforeSnapshotting);
+                        // Otherwise the snapshot includes the excluded disks, and they are detached
+                        // from the snapshot and their copies destroyed straight away.
+                        if (!m_oVMInfo.ExcludeBeforeSnapshot)
+                        {
+                            //Detach VDIs and then Remove Them
+                            List<VDIDetachmentRecord> lstDetachments = DetachVDIs(result.Ref);
+                            DestroySnapshotDetachedVDIs(lstDetachments);
+                        }
+                        else if (m_oVMInfo.ExcludeBeforeSnapshot)
+                        {
+                            //Re-attach the VDIs detached before the snapshot
+                            AttachVDIs(m_lstDetachedVDIs);
+                            // Cleared so FinalizeExportBasedJob does not attach the same disks again.
+                            m_lstDetachedVDIs.Clear();
+                        }
+                    }
+                    finally
+                    {
+                        //Check state and done if needed
+                        if (ePreProcessingState != ePostProcessingState)
+                            UnPerformPreAction(oVM.opaque_ref, _job.VMs.VMActionBeforeSnapshotting);
+                    }
                 }
                 else //Lets not create a snapshot
                 {
