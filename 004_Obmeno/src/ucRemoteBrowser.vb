@@ -40,6 +40,10 @@ Public Class ucRemoteBrowser
         End Get
     End Property
 
+    Private Sub ucRemoteBrowser_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If m_fntBold IsNot Nothing Then m_fntBold.Dispose()
+    End Sub
+
     Public Sub Initialize(ByVal oObmenoServerConfig As ObmenoServerConfig, ByVal sPath As String, ByVal sPathLimit As String, ByVal bPathIsFixed As Boolean, ByVal bFoldersOnly As Boolean)
 
         m_oLocationAPIProxy = ProxyFactory.CreateLocatonProxy(oObmenoServerConfig, Nothing)
