@@ -101,6 +101,8 @@ Public Class MigrationWizard
         ucSrcServerDetails.SSHPort = m_oJob.SourceServer.SSHPort
         ucSrcServerDetails.Username = m_oJob.SourceServer.UserName
         ucSrcServerDetails.Password = m_oJob.SourceServer.Password
+        ucSrcServerDetails.SSHUsername = m_oJob.SourceServer.SSHUserName
+        ucSrcServerDetails.SSHPassword = m_oJob.SourceServer.SSHPassword
         ucSrcServerDetails.Initialize(m_oObmenoServerConfig, ObmenoCoreSettings.Instance.SavedServers)
 
         ucDestServerDetails.Server = m_oJob.Migrate.DestinationServer.ServerAddress
@@ -226,6 +228,8 @@ Public Class MigrationWizard
             m_oJob.Migrate.DestinationServer.SSHPort = ucDestServerDetails.SSHPort
             m_oJob.Migrate.DestinationServer.UserName = ucDestServerDetails.Username
             m_oJob.Migrate.DestinationServer.Password = ucDestServerDetails.Password
+            m_oJob.Migrate.DestinationServer.SSHUserName = ucDestServerDetails.SSHUsername
+            m_oJob.Migrate.DestinationServer.SSHPassword = ucDestServerDetails.SSHPassword
             m_oJob.Migrate.StartDestinationMachine = chkStartAfter.Checked
             ' Only the first selected storage entry is used. wpSR_Commit refuses to leave the
             ' storage page with no selection, so index 0 exists here.

@@ -24,9 +24,15 @@ Public Class MigrationWizardTests
         PoolScreens.OnUIThread(
             Sub()
                 Using oWizard As New MigrationWizard With {.AvailableGroups = New List(Of String)}
-                    oWizard.Initialize(New ObmenoJob(ObmenoJob.JobTypeEnum.Migration), Nothing)
+                    ' The job's source SSH login is loaded into the wizard.
+                    Dim oNewJob As New ObmenoJob(ObmenoJob.JobTypeEnum.Migration)
+                    oNewJob.SourceServer.ServerAddress = PoolScreens.Host
+                    oNewJob.SourceServer.SSHPort = m_oEnv.SSHPort
+                    oNewJob.SourceServer.SSHUserName = "src-ssh"
+                    oWizard.Initialize(oNewJob, Nothing)
                     oWizard.Show()
                     PoolScreens.WaitFor(Function() oWizard.wiz.SelectedPage IsNot Nothing)
+                    Assert.Equal("src-ssh", oWizard.ucSrcServerDetails.SSHUsername)
                     For Each oDetails In {oWizard.ucSrcServerDetails, oWizard.ucDestServerDetails}
                         oDetails.Server = PoolScreens.Host
                         oDetails.Username = PoolScreens.User
@@ -34,6 +40,7 @@ Public Class MigrationWizardTests
                     Next
                     oWizard.ucSrcServerDetails.Port = PoolScreens.PoolPort
                     oWizard.ucDestServerDetails.Port = 8581
+                    oWizard.ucDestServerDetails.SSHUsername = "dest-ssh"
                     ' The pages' connection tests (SSH by password) are passed by: the host's shell
                     ' takes a key.
                     oWizard.wiz.NextPage(Nothing, True)
@@ -64,6 +71,7 @@ Public Class MigrationWizardTests
         JobManager.SaveJob(oJob)
         oJob = JobManager.GetJob(oJob.UniqueID)
         Assert.Equal(8581, oJob.Migrate.DestinationServer.Port)
+        Assert.Equal("dest-ssh", oJob.Migrate.DestinationServer.SSHUserName)
         oJob.SourceServer.SSHUserName = Environment.UserName
         oJob.SourceServer.SSHKeyFile = m_oEnv.SSHKeyFile
         Dim oProcessor = JobProcessors.BaseJobProcessor.CreateProcessor(oJob)
