@@ -149,6 +149,7 @@ Public Class ucPatchManagment
             DialogProxy.ShowDialogOK("Patch Applied", "Patch", strResult, TaskDialog.TaskDialogIcon.Information)
         Else
             Dim strTempFile As String = Nothing
+            Dim strPatchRef As String = Nothing
             Try
                 'If the update is not mmediately applied download it
                 'Download the update as a zip file
@@ -167,6 +168,8 @@ Public Class ucPatchManagment
                     Try
                     XenAPI.HTTP_actions.put_pool_patch_upload(Sub(bytes As Integer)
                                                               End Sub, Function() False, 50000, m_oHost.address, oSystemProxy, strUpdateFile, oTask, m_oSession.uuid)
+                    'The upload task's result holds the new patch's reference
+                    strPatchRef = Xml.Linq.XElement.Parse(XenAPI.Task.get_result(m_oSession, oTask.opaque_ref)).Value
                     Finally
                     XenAPI.Task.destroy(m_oSession, oTask.opaque_ref)
                     For Each oExtractedFile In oZip.Entries
@@ -185,6 +188,11 @@ Public Class ucPatchManagment
             Finally
                 If IO.File.Exists(strTempFile) Then IO.File.Delete(strTempFile)
             End Try
+            'Apply the uploaded patch, then list the host's patches again
+            Dim strResult = Pool_patch.apply(m_oSession, strPatchRef, m_oHost.opaque_ref)
+            DialogProxy.ShowDialogOK("Patch Applied", "Patch", strResult, TaskDialog.TaskDialogIcon.Information)
+            m_oHost.patches = Host.get_record(m_oSession, m_oHost.opaque_ref).patches
+            SetupUI()
         End If
     End Sub
 #Region "Dialog Events"

@@ -330,6 +330,7 @@ namespace XenAPI
         public static Task get_record(Session session, string _task) => session.Get(st => st.Get<Task>(_task));
         public static task_status_type get_status(Session session, string _task) => get_record(session, _task).status;
         public static double get_progress(Session session, string _task) => get_record(session, _task).progress;
+        public static string get_result(Session session, string _task) => get_record(session, _task).result;
         public static List<XenRef<Task>> get_all(Session session) => session.Get(st => st.Refs<Task>());
         public static Dictionary<XenRef<Task>, Task> get_all_records(Session session) => session.Get(st => st.Records<Task>());
         public static void destroy(Session session, string _task) => session.Set(st => st.Remove<Task>(_task));
