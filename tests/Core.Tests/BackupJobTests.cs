@@ -82,6 +82,13 @@ namespace Obmeno.Core.Tests
             var taken = snapshots.Single(s => !s.name_label.EndsWith("2020-Jan-02-00-00"));
             Assert.Contains(job.UniqueID, taken.tags);
             Assert.Contains("owned_by_obmeno", taken.tags);
+
+            // A retention count of 0 keeps every snapshot, before and after the new one is taken.
+            job.Backup.RetentionCount = 0;
+            job.Backup.ApplyRetentionFirst = true;
+            processor = await RunAsync(job);
+            Assert.True(processor.Status.OverallStatus == RunStatusEnum.Info, File.ReadAllText(processor.Status.LogFile));
+            Assert.Equal(3, VM.get_snapshots(session, vm.opaque_ref).Count(r => VM.get_record(session, r).name_label.Contains(job.UniqueID)));
             session.logout();
         }
 

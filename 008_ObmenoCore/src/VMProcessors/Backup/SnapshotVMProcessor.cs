@@ -99,7 +99,8 @@ namespace Obmeno.Core.VMProcessors.Backup
             // For example, with retention 5 and 5 snapshots found, pre-retention removes 1,
             // leaving 4 before the new one is taken, and post-retention then removes none.
             iRemovedSets = Convert.ToInt32(iFoundSnaps - (_job.Backup.RetentionCount - iNoOfSnapshotsToLeave));
-            if (iRemovedSets > 0)
+            // A retention count of 0 (or none) keeps every snapshot, as in the other retention checks.
+            if (iRemovedSets > 0 && _job.Backup.RetentionCount > 0)
             {
                 RaiseVMAction($"Removing {iRemovedSets} old Snapshots...", true);
                 // Sorting by snapshot time puts the oldest first, so those are the ones removed.
