@@ -106,11 +106,11 @@ namespace Obmeno
             // 
             // kpnlBackground
             // 
-            this.kpnlBackground.Controls.Add(this.kbtnPrevious);
-            this.kpnlBackground.Controls.Add(this.kbtnNext);
-            this.kpnlBackground.Controls.Add(this.pnlSpacer);
-            this.kpnlBackground.Controls.Add(this.kbtnOK);
             this.kpnlBackground.Controls.Add(this.kbtnCancel);
+            this.kpnlBackground.Controls.Add(this.kbtnOK);
+            this.kpnlBackground.Controls.Add(this.pnlSpacer);
+            this.kpnlBackground.Controls.Add(this.kbtnNext);
+            this.kpnlBackground.Controls.Add(this.kbtnPrevious);
             this.kpnlBackground.Dock = System.Windows.Forms.DockStyle.Fill;
             this.kpnlBackground.Location = new System.Drawing.Point(0, 0);
             this.kpnlBackground.Margin = new System.Windows.Forms.Padding(4, 3, 4, 3);

@@ -156,6 +156,9 @@ namespace Obmeno.Desktop.Tests
             }, (f, waitFor) =>
             {
                 if (!(f is frmSavedLocationEdit edit)) return;
+                // The control bar shows its buttons left to right as designed: OK, then Cancel.
+                var bar = Get<WizardControlBar>(edit, "wizControl");
+                Assert.True(Get<Control>(bar, "kbtnOK").Left < Get<Control>(bar, "kbtnCancel").Left);
                 var location = Get<LocalLocationConfiguration>(edit, "ucLocation");
                 location.RootPath = folder;
                 var test = location.CheckPathAsync(true);
