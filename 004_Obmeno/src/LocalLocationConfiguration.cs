@@ -4,6 +4,8 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.Runtime.CompilerServices;
+using System.Text;
+using System.Text.Json;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using Krypton.Toolkit;
@@ -141,22 +143,26 @@ namespace Obmeno
 
                 Cursor.Current = Cursors.AppStarting;
 
-                // Every value is escaped because the credentials go in the query string; '&' or
-                // '=' in a password would otherwise split it into extra parameters. Null text
-                // becomes an empty parameter rather than being left out.
-                string urlParams = $"Path={Uri.EscapeDataString(location ?? string.Empty)}&UNCDomain={Uri.EscapeDataString(domain ?? string.Empty)}&UNCUserName={Uri.EscapeDataString(user ?? string.Empty)}&UNCPassword={Uri.EscapeDataString(password ?? string.Empty)}";
+                // The credentials go as JSON in the request body.
+                BrowseCredentials creds = new BrowseCredentials { Path = location, UNCDomain = domain, UNCUserName = user, UNCPassword = password };
                 // SSH details are sent only after UpdateServerDetails has supplied them; without
                 // them the server tests the path with the UNC credentials alone.
                 if (_serverDetails != null)
-                    urlParams += $"&SSHHost={Uri.EscapeDataString(_serverDetails.ServerAddress ?? string.Empty)}&SSHPort={_serverDetails.SSHPort}&SSHUserName={Uri.EscapeDataString(_serverDetails.EffectiveSSHUsername ?? string.Empty)}&SSHPassword={Uri.EscapeDataString(_serverDetails.EffectiveSSHPassword ?? string.Empty)}";
+                {
+                    creds.SSHHost = _serverDetails.ServerAddress;
+                    creds.SSHPort = _serverDetails.SSHPort;
+                    creds.SSHUserName = _serverDetails.EffectiveSSHUsername;
+                    creds.SSHPassword = _serverDetails.EffectiveSSHPassword;
+                }
 
                 // The callback is the only place testResult is replaced; if it never runs, the
                 // empty result built above is what gets shown and returned.
-                await RESTHelpers.ExecuteGet<PathTestResult>(ObmenoAPIConnection.Instance.HTTPClient, "api/fs/testpath?" + urlParams, (s, o) =>
+                await RESTHelpers.ExecutePost<PathTestResult>(ObmenoAPIConnection.Instance.HTTPClient, "api/fs/testpath", (s, o) =>
                   {
                       testResult = o;
                       return;
-                  }, e => throw new ApplicationException(e)
+                  }, e => throw new ApplicationException(e),
+                  new StringContent(JsonSerializer.Serialize(creds), Encoding.UTF8, "application/json")
                   );
                 // Silent callers still get the result back but see no window; failures still raise
                 // the error box either way.

@@ -1,5 +1,7 @@
 using Melvevan.Libraries.VelviTia.Extensions;
 using System.Net.Http.Json;
+using System.Text;
+using System.Text.Json;
 using Obmeno.APIInteraction;
 using Obmeno.Core.Artifacts;
 using ObmenoStandardFile = Obmeno.Core.ObmenoFiles.ObmenoStandardFile;
@@ -73,13 +75,12 @@ namespace Obmeno
 
             bc.Path = path;
 
-            // Every value is escaped and null becomes empty, so the query always carries all keys,
-            // even for a local browse with no SSH host.
-            string urlParams = $"Path={Uri.EscapeDataString(bc.Path ?? string.Empty)}&SSHHost={Uri.EscapeDataString(bc.SSHHost ?? string.Empty)}&SSHPort={bc.SSHPort}&SSHUserName={Uri.EscapeDataString(bc.SSHUserName ?? string.Empty)}&SSHPassword={Uri.EscapeDataString(bc.SSHPassword ?? string.Empty)}&UNCDomain={Uri.EscapeDataString(bc.UNCDomain ?? string.Empty)}&UNCUserName={Uri.EscapeDataString(bc.UNCUserName ?? string.Empty)}&UNCPassword={Uri.EscapeDataString(bc.UNCPassword ?? string.Empty)}";
+            // The credentials go as JSON in the request body.
+            var body = new StringContent(JsonSerializer.Serialize(bc), Encoding.UTF8, "application/json");
 
             // Only the success callback replaces _lastResult. After a failed request the previous
             // listing stays, and the next BuildItemsList redraws it.
-            await RESTHelpers.ExecuteGet<FileSystemEntries?>(ObmenoAPIConnection.Instance.HTTPClient! , "api/fs?"+urlParams, (s, o) => 
+            await RESTHelpers.ExecutePost<FileSystemEntries?>(ObmenoAPIConnection.Instance.HTTPClient! , "api/fs", (s, o) => 
             {
                 _lastResult = o;
                 Cursor.Current = Cursors.Default;
@@ -89,7 +90,7 @@ namespace Obmeno
                 DialogProxy.ShowOK("Cannot browse " + path, "Error", e, MessageBoxIcon.Error);
                 klblPath.Text = e;
                 klblPath.StateCommon.ShortText.Color1 = Color.Crimson;
-            });
+            }, body);
 
             Application.DoEvents();
         }

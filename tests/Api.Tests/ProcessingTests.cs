@@ -5,6 +5,8 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net.Http;
+using System.Text;
+using System.Text.Json;
 using System.Threading.Tasks;
 using Obmeno.API.Host;
 using Obmeno.APIInteraction;
@@ -112,6 +114,9 @@ namespace Obmeno.API.Tests
             Assert.Equal($"There is no Processor for Job with Unique Id [{job.UniqueID}]", error);
         }
 
+        private static StringContent Body(string path) =>
+            new StringContent(JsonSerializer.Serialize(new BrowseCredentials { Path = path }), Encoding.UTF8, "application/json");
+
         [Fact]
         public async Task TheFileRoutesListAFolderAndTestAPathForTheKeyTheClientsSend()
         {
@@ -123,22 +128,27 @@ namespace Obmeno.API.Tests
             string error = null;
 
             FileSystemEntries entries = null;
-            await RESTHelpers.ExecuteGet<FileSystemEntries>(api.HTTPClient, "api/fs?Path=" + Uri.EscapeDataString(folder), (s, e) => entries = e, e => error = e);
+            await RESTHelpers.ExecutePost<FileSystemEntries>(api.HTTPClient, "api/fs", (s, e) => entries = e, e => error = e, Body(folder));
             Assert.Null(error);
             Assert.Equal(new[] { "a.txt", "sub" }, entries.Items.Select(i => i.Name).OrderBy(n => n));
             Assert.True(entries.Items.Single(i => i.Name == "sub").IsFolder);
+            // Credentials in a query string are not taken: a GET lists nothing.
+            entries = null;
+            await RESTHelpers.ExecuteGet<FileSystemEntries>(api.HTTPClient, "api/fs?Path=" + Uri.EscapeDataString(folder), (s, e) => entries = e, e => error = e);
+            Assert.Null(entries);
+            Assert.NotNull(error);
 
             PathTestResult test = null;
-            await RESTHelpers.ExecuteGet<PathTestResult>(api.HTTPClient, "api/fs/testpath?Path=" + Uri.EscapeDataString(folder), (s, r) => test = r, e => error = e);
+            await RESTHelpers.ExecutePost<PathTestResult>(api.HTTPClient, "api/fs/testpath", (s, r) => test = r, e => error = e, Body(folder));
             Assert.True(test.Success, test.ToString());
-            await RESTHelpers.ExecuteGet<PathTestResult>(api.HTTPClient, "api/fs/testpath?Path=" + Uri.EscapeDataString(Path.Combine(folder, "missing")), (s, r) => test = r, e => error = e);
+            await RESTHelpers.ExecutePost<PathTestResult>(api.HTTPClient, "api/fs/testpath", (s, r) => test = r, e => error = e, Body(Path.Combine(folder, "missing")));
             Assert.False(test.Success, test.ToString());
 
             using (var client = RESTHelpers.GetHTTPClient(_server.Url))
             {
                 client.DefaultRequestHeaders.Remove("API_KEY");
                 client.DefaultRequestHeaders.Add("API_KEY", "another key");
-                await RESTHelpers.ExecuteGet<FileSystemEntries>(client, "api/fs?Path=" + Uri.EscapeDataString(folder), null, e => error = e);
+                await RESTHelpers.ExecutePost<FileSystemEntries>(client, "api/fs", null, e => error = e, Body(folder));
                 Assert.Equal("The API_KEY header is missing or not valid", error);
             }
         }

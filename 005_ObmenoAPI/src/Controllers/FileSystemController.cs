@@ -15,8 +15,8 @@ namespace Obmeno.API.Controllers
     [ApiKey]
     public class FileSystemController : ControllerBase
     {
-        [HttpGet]
-        public async Task<IActionResult> Browse([FromQuery] BrowseCredentials creds)
+        [HttpPost]
+        public async Task<IActionResult> Browse([FromBody] BrowseCredentials creds)
         {
             try
             {
@@ -28,8 +28,8 @@ namespace Obmeno.API.Controllers
             }
         }
 
-        [HttpGet("testpath")]
-        public async Task<IActionResult> TestPath([FromQuery] BrowseCredentials creds)
+        [HttpPost("testpath")]
+        public async Task<IActionResult> TestPath([FromBody] BrowseCredentials creds)
         {
             return Ok(await Browser.TestPathAsync(creds));
         }

@@ -24,9 +24,9 @@ namespace Obmeno
             await HandleResponse<T>(response, onSuccess, onError);
         }
 
-        internal static async Task ExecutePost<T>(HttpClient client, string relativeURI, Action<string, T> onSuccess, Action<string> onError)
+        internal static async Task ExecutePost<T>(HttpClient client, string relativeURI, Action<string, T> onSuccess, Action<string> onError, HttpContent content = null)
         {
-            HttpResponseMessage response = await client.PostAsync(relativeURI, null);
+            HttpResponseMessage response = await client.PostAsync(relativeURI, content);
             await HandleResponse(response, onSuccess, onError);
         }
 
