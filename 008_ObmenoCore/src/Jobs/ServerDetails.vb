@@ -16,7 +16,7 @@ Public Class ServerDetails
     <JsonIgnore>
     Public Property Password As String
         Get
-            Return Utils.Decrypt(EncryptedPassword, "")
+            Return Utils.Decrypt(EncryptedPassword, "ENCRYPTION_KEY_PLACEHOLDER")
         End Get
         Set(value As String)
             Me.EncryptedPassword = Utils.Encrypt(value, "ENCRYPTION_KEY_PLACEHOLDER")
@@ -26,7 +26,7 @@ Public Class ServerDetails
     <JsonIgnore>
     Public Property SSHPassword As String
         Get
-            Return Utils.Decrypt(EncryptedSSHPassword, "")
+            Return Utils.Decrypt(EncryptedSSHPassword, "ENCRYPTION_KEY_PLACEHOLDER")
         End Get
         Set(value As String)
             Me.EncryptedSSHPassword = Utils.Encrypt(value, "ENCRYPTION_KEY_PLACEHOLDER")

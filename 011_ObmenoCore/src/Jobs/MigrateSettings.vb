@@ -40,7 +40,7 @@ Namespace Jobs
         <Newtonsoft.Json.JsonIgnore()>
         Public Property LocationPassword As String
             Get
-                Return Melvevan.Libraries.VelviTia.Encryption.Utils.Decrypt(Me.EncryptedLocationPassword, "")
+                Return Melvevan.Libraries.VelviTia.Encryption.Utils.Decrypt(Me.EncryptedLocationPassword, "ENCRYPTION_KEY_PLACEHOLDER")
             End Get
             Set(value As String)
                 Me.EncryptedLocationPassword = Melvevan.Libraries.VelviTia.Encryption.Utils.Encrypt(value, "ENCRYPTION_KEY_PLACEHOLDER")

@@ -184,7 +184,7 @@ Public Class ServerDetails
     Property EncryptedPassword As String
     <Newtonsoft.Json.JsonIgnore> Property Password As String
         Get
-            Return Encryption.Utils.Decrypt(EncryptedPassword, "")
+            Return Encryption.Utils.Decrypt(EncryptedPassword, ENC_KEY)
         End Get
         Set(value As String)
             EncryptedPassword = Encryption.Utils.Encrypt(value, ENC_KEY)
@@ -195,7 +195,7 @@ Public Class ServerDetails
     Property EncryptedSSHPassword As String
     <Newtonsoft.Json.JsonIgnore> Property SSHPassword As String
         Get
-            Return Encryption.Utils.Decrypt(EncryptedSSHPassword, "")
+            Return Encryption.Utils.Decrypt(EncryptedSSHPassword, ENC_KEY)
         End Get
         Set(value As String)
             EncryptedSSHPassword = Encryption.Utils.Encrypt(value, ENC_KEY)
