@@ -146,7 +146,7 @@ Public Class frmProcessing
         ' text.
         If IsNothing(m_oJob) Then
 
-            If m_bUnattended Then
+            If Not m_bUnattended Then
                 MessageBox.Show("Job " & m_sUUID & " not found")
             End If
 
