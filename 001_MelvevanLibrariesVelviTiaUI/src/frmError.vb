@@ -5,7 +5,8 @@ Friend Class frmError
 
 #Region "Fields"
     Private m_sDebugFile As String
-    Private m_sSupportEmail As String
+    ' The library's support address (its settings' SupportEmail default); Send mails the report here.
+    Private m_sSupportEmail As String = "support@licensing.example"
     Private m_sProduct As String
 
     Private m_sTrace As String
