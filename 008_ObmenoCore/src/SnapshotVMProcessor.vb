@@ -160,8 +160,9 @@ Namespace Obmeno.Core
             Dim iMaxAcceptableCount As Integer? = Me.m_oJob.Backup.RetentionCount - iTolerance
             Dim iSnapshotsToPurge As Integer = iCurrentSnapshotCount - iMaxAcceptableCount
 
-            ' Delete the oldest to reach the acceptable snapshot count
-            If iSnapshotsToPurge > 0 Then
+            ' Delete the oldest to reach the acceptable snapshot count; a retention count of 0 (or
+            ' none) keeps every snapshot.
+            If iSnapshotsToPurge > 0 AndAlso Me.m_oJob.Backup.RetentionCount > 0 Then
                 RaiseVMAction("Removing " & iSnapshotsToPurge & " old Snapshots...", True)
 
                 ' Sorted ascending, so index 0 is the oldest snapshot.
