@@ -141,6 +141,9 @@ Public Class RestoreWizard
         m_oJob.Restore.ObmenoFileName = Path.GetFileName(ktxtLocation.Text)
         m_oJob.Restore.WithRestore = chkWithRestore.Checked
         m_oJob.Restore.TempFolder = ktxtWorkFolder.Text
+        ' The engine names the restored machine after the chosen file when no name is set; a name it
+        ' set for an earlier run of this wizard is cleared.
+        m_oJob.Restore.RestoredVMName = Nothing
         m_oJob.Transfer.MaximumBytesPerSecond = Nothing
         lblStatus.Text = "Ready."
 

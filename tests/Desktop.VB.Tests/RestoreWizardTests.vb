@@ -54,6 +54,18 @@ Public Class RestoreWizardTests
                     Assert.True(oWizard.ucNetworkMappingList.GetMappings().All(Function(m) m.DestNetworkUUID <> ""))
                     oWizard.wiz.NextPage()
                     Assert.Same(oWizard.wpResults, oWizard.wiz.SelectedPage)
+
+                    ' Another machine's backup restored from the same wizard gets its own name and
+                    ' leaves the first restored VM in place.
+                    Dim sOther = Path.Combine(Path.GetDirectoryName(sBackup), "Other Machine" & Path.GetFileName(sBackup).Substring(Path.GetFileName(sBackup).IndexOf("#"c)))
+                    File.Copy(sBackup, sOther)
+                    oWizard.ktxtLocation.Text = sOther
+                    oWizard.wiz.PreviousPage()
+                    oWizard.wiz.PreviousPage()
+                    Assert.Same(oWizard.wpProcessing, oWizard.wiz.SelectedPage)
+                    oWizard.cmdStart.PerformClick()
+                    Assert.True(PoolScreens.WaitFor(Function() oWizard.wiz.SelectedPage Is oWizard.wpNetwork), oWizard.txtResults.Text)
+                    Assert.Equal("ObmenoRestore-Other Machine", XenAPI.VM.get_name_label(m_oEnv.Login(), CStr(PoolScreens.Member(oWizard, "m_sRestoredVMRef"))))
                     oWizard.Close()
                 End Using
             End Sub)
