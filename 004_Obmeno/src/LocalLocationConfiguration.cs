@@ -4,8 +4,7 @@ using System.ComponentModel;
 using System.Diagnostics;
 using System.Drawing;
 using System.Runtime.CompilerServices;
-using System.Text;
-using System.Text.Json;
+using System.Net.Http.Json;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using Krypton.Toolkit;
@@ -162,7 +161,7 @@ namespace Obmeno
                       testResult = o;
                       return;
                   }, e => throw new ApplicationException(e),
-                  new StringContent(JsonSerializer.Serialize(creds), Encoding.UTF8, "application/json")
+                  JsonContent.Create(creds)
                   );
                 // Silent callers still get the result back but see no window; failures still raise
                 // the error box either way.

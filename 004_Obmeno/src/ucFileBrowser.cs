@@ -1,7 +1,5 @@
 using Melvevan.Libraries.VelviTia.Extensions;
 using System.Net.Http.Json;
-using System.Text;
-using System.Text.Json;
 using Obmeno.APIInteraction;
 using Obmeno.Core.Artifacts;
 using ObmenoStandardFile = Obmeno.Core.ObmenoFiles.ObmenoStandardFile;
@@ -76,7 +74,7 @@ namespace Obmeno
             bc.Path = path;
 
             // The credentials go as JSON in the request body.
-            var body = new StringContent(JsonSerializer.Serialize(bc), Encoding.UTF8, "application/json");
+            var body = JsonContent.Create(bc);
 
             // Only the success callback replaces _lastResult. After a failed request the previous
             // listing stays, and the next BuildItemsList redraws it.
