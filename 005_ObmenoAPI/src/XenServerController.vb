@@ -285,7 +285,7 @@ Public Class XenServerController
     ''' <param name="sPassword">Password for username</param>
     ''' <param name="sVMRef">Reference of VM to work on</param>
     ''' <param name="bThrowOnError">Indicates if we rethrow errors that are not XenServer failures</param>
-    ''' <returns>True if started or XenServer refused the start, False on other errors</returns>
+    ''' <returns>True if started or already running, False on other errors</returns>
     <HttpGet, Route("safestart")>
     Public Function SafeStart(<FromUri(Name:="server")> sServer As String,
                               <FromUri(Name:="port")> iPort As Integer,
@@ -302,7 +302,7 @@ Public Class XenServerController
                                         Return True
                                     End Function)
         Catch ex As XenAPI.Failure
-            bResult = True 'Just ignore, the VM might already be started
+            bResult = ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" 'Just ignore, the VM might already be started
         Catch ex As Exception
             If bThrowOnError Then Throw ex
         End Try

@@ -710,7 +710,7 @@ Public MustInherit Class BaseProcessor
             SafeStart = True
         Catch ex As Failure
             AddWarning(ex.Message)
-            SafeStart = True
+            SafeStart = ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" ' Already running
         Catch ex As Exception
             If bThrowOnError Then
                 Throw ex
@@ -726,7 +726,7 @@ Public MustInherit Class BaseProcessor
             SafeResume = True
         Catch ex As Failure
             AddWarning(ex.Message)
-            SafeResume = True
+            SafeResume = ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" ' Already running
         Catch ex As Exception
             If bThrowOnError Then
                 Throw ex
@@ -742,7 +742,7 @@ Public MustInherit Class BaseProcessor
             SafeUnpause = True
         Catch ex As Failure
             AddWarning(ex.Message)
-            SafeUnpause = True
+            SafeUnpause = ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" ' Already running
         Catch ex As Exception
             If bThrowOnError Then
                 Throw ex

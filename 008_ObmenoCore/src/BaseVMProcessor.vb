@@ -543,7 +543,7 @@ Public MustInherit Class BaseVMProcessor
 
         Catch ex As XenAPI.Failure
             LogWarning(ex.Message)
-            Return True
+            Return ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" ' Already running
         Catch ex As Exception
             If bThrowOnError Then
                 Throw ex 'rethrow
@@ -564,7 +564,7 @@ Public MustInherit Class BaseVMProcessor
 
         Catch ex As XenAPI.Failure
             LogWarning(ex.Message)
-            Return True
+            Return ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" ' Already running
         Catch ex As Exception
             If bThrowOnError Then
                 Throw ex 'rethrow
@@ -582,7 +582,7 @@ Public MustInherit Class BaseVMProcessor
             Return True
         Catch ex As XenAPI.Failure
             LogWarning(ex.Message)
-            Return True
+            Return ex.ErrorDescription(0) = "VM_BAD_POWER_STATE" AndAlso ex.ErrorDescription.Last = "running" ' Already running
         Catch ex As Exception
             If bThrowOnError Then
                 Throw ex 'rethrow

@@ -144,8 +144,8 @@ namespace Obmeno.Core
         }
 
         /// <summary>
-        /// A refusal by XenServer counts as done (logged as a warning); other errors give false or
-        /// are thrown.
+        /// A VM already running counts as done; other refusals by XenServer (logged as a warning)
+        /// and other errors give false, or the latter are thrown.
         /// </summary>
         public static bool SafeStart(Session oSession, string sVMRef, bool bThrowOnError, IJobLogger jobLogger)
         {
@@ -173,7 +173,7 @@ namespace Obmeno.Core
             catch (Failure ex)
             {
                 Log(jobLogger, RunStatusEnum.Warning, ex.Message);
-                return true;
+                return ex.ErrorDescription.FirstOrDefault() == "VM_BAD_POWER_STATE" && ex.ErrorDescription.Last() == "running";
             }
             catch (Exception ex)
             {

@@ -63,6 +63,9 @@ Public Class ApiTests
 
         Dim lstVMs As List(Of VMItem) = oProxy.ListVMs("localhost", ApiServer.PoolPort, ApiServer.PoolUser, ApiServer.PoolPassword)
         Assert.Subset(lstVMs.Select(Function(v) v.DisplayName).ToHashSet(), New HashSet(Of String) From {"Build Agent", "Debian Small", "Web Server"})
+        ' A machine already running counts as started; a start the pool refuses for a suspended one does not.
+        Assert.True(oProxy.SafeStart("localhost", ApiServer.PoolPort, ApiServer.PoolUser, ApiServer.PoolPassword, lstVMs.First(Function(v) v.DisplayName = "Debian Small").Ref, False))
+        Assert.False(oProxy.SafeStart("localhost", ApiServer.PoolPort, ApiServer.PoolUser, ApiServer.PoolPassword, lstVMs.First(Function(v) v.DisplayName = "Build Agent").Ref, False))
         ' The storage of one host, named by its UUID, is the pool's SR.
         Dim oSession As New XenAPI.Session("localhost", ApiServer.PoolPort)
         oSession.login_with_password(ApiServer.PoolUser, ApiServer.PoolPassword)
