@@ -239,8 +239,8 @@ namespace Obmeno
         private void AssginFileItem(ListViewItem lvItem, IObmenoArtifactProperties fileProps, long lLength, int iImageIndex)
         {
             lvItem.Text = fileProps.DisplayName;
-            lvItem.SubItems.Add(fileProps.Extension);
             lvItem.SubItems.Add(fileProps.FileType);
+            lvItem.SubItems.Add(fileProps.Extension);
             lvItem.SubItems.Add(fileProps.BackupDateString);
             lvItem.SubItems.Add(lLength.AsByteString("0.00"));
             lvItem.ImageIndex = iImageIndex;

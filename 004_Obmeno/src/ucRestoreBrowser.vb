@@ -88,8 +88,8 @@ Public Class ucRestoreBrowser
     ''' </summary>
     Private Sub AssginFileItem(ByVal lvItem As ListViewItem, ByVal oFile As BaseObmenoFile, ByVal lLength As Long, ByVal iImageIndex As Integer)
         lvItem.Text = oFile.DisplayName
-        lvItem.SubItems.Add(oFile.Extension)
         lvItem.SubItems.Add(oFile.FileType)
+        lvItem.SubItems.Add(oFile.Extension)
         lvItem.SubItems.Add(oFile.BackupDateString)
         lvItem.SubItems.Add(General.ReduceBytes(lLength, "0.00"))
         lvItem.ImageIndex = iImageIndex
@@ -289,8 +289,8 @@ Public Class ucRestoreBrowser
                             lvItem.Tag = oFSI
                             lvItems.Add(lvItem)
                         ElseIf oFSI.Name.EndsWith(".xva.gz") Then
-                            lvItem.SubItems.Add(".xva.gz")
                             lvItem.SubItems.Add("Backup")
+                            lvItem.SubItems.Add(".xva.gz")
                             lvItem.SubItems.Add("")
                             lvItem.SubItems.Add(General.ReduceBytes(oFSI.Length, "0.00"))
                             lvItem.ImageIndex = 2

@@ -122,8 +122,10 @@ namespace Obmeno.Desktop.Tests
             string folder = Path.Combine(_env.Root, "backups");
             Directory.CreateDirectory(Path.Combine(folder, "sub"));
             File.WriteAllText(Path.Combine(folder, "notes.txt"), "not a backup");
+            File.WriteAllText(Path.Combine(folder, "Debian Small.xva"), "");
             PathTestResult tested = null;
             List<string> listed = null;
+            string[] backupRow = null;
 
             OnUIThread(waitFor =>
             {
@@ -151,6 +153,7 @@ namespace Obmeno.Desktop.Tests
                     var lv = Get<ListView>(Get<ucFileBrowser>(browser, "ucSSHBrowser"), "lvBrowse");
                     Assert.True(waitFor(() => lv.Items.Count > 0));
                     listed = lv.Items.Cast<ListViewItem>().Select(i => i.Text).ToList();
+                    backupRow = lv.Items.Cast<ListViewItem>().Single(i => i.Text == "Debian Small").SubItems.Cast<ListViewItem.ListViewSubItem>().Select(c => c.Text).Take(3).ToArray();
                     Assert.Equal(folder, browser.SelectedBasePath);
                 }
             }, (f, waitFor) =>
@@ -172,7 +175,9 @@ namespace Obmeno.Desktop.Tests
             Assert.True(tested.Success);
             Assert.Contains(tested.Tests, t => t.TestName.StartsWith("Write test") && t.Status == true);
             Assert.DoesNotContain(folder, File.ReadAllText(ObmenoCoreSettings.SettingsFile));
-            Assert.Equal(new[] { "sub" }, listed);
+            Assert.Equal(new[] { "Debian Small", "sub" }, listed.OrderBy(n => n, StringComparer.Ordinal));
+            // Name, Type, Ext, as the columns read.
+            Assert.Equal(new[] { "Debian Small", "Backup", ".xva" }, backupRow);
         }
     
         [Fact]
