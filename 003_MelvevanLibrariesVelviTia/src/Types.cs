@@ -347,13 +347,10 @@ namespace Melvevan.Libraries.VelviTia
                             result = (T)ExtendedChangeType(longResult, t);
                         }
                         break;
-                    // Structs and reference types without a specific TypeCode land here. The
-                    // unchecked cast throws InvalidCastException when obj is not assignable to T,
-                    // because exact T matches were already taken above.
+                    // Structs and reference types without a specific TypeCode, such as Guid or
+                    // TimeSpan, go to the TypeConverter below; exact T matches were taken above.
                     case TypeCode.Object:
-                        successful = true;
-                        result = (T)obj;
-                        break;
+                        goto default;
                     case TypeCode.SByte:
                         sbyte sbyteResult;
                         if (sbyte.TryParse(obj.ToString(), NumberStyles.Any, cultureInfo, out sbyteResult))
@@ -412,8 +409,8 @@ namespace Melvevan.Libraries.VelviTia
 
                         // only at this point do we try for a specific T ... is it a type converter?
                         TypeConverter tc = TypeDescriptor.GetConverter(t);
-                        // Only types outside every case above reach the TypeConverter lookup. The
-                        // converter is asked about the runtime type of obj.
+                        // Only TypeCode.Object and types outside every case above reach the
+                        // TypeConverter lookup. The converter is asked about the runtime type of obj.
                         if (tc.CanConvertFrom(obj.GetType()))
                         {
                             successful = true;
