@@ -144,8 +144,8 @@ namespace Obmeno.Core
         }
 
         /// <summary>
-        /// A VM already running counts as done; other refusals by XenServer (logged as a warning)
-        /// and other errors give false, or the latter are thrown.
+        /// A VM already running counts as done. Other refusals by XenServer are logged as a warning
+        /// and give false; other errors give false or are thrown.
         /// </summary>
         public static bool SafeStart(Session oSession, string sVMRef, bool bThrowOnError, IJobLogger jobLogger)
         {
